@@ -10,6 +10,7 @@ Namespace Global.TradEConnectDC
     ''' Values are bound in order to the parameters @p0, @p1, ... of the SQL text.
     ''' </summary>
     Public Class DBHelper
+        Private Shared ReadOnly mobjEnsureLock As New Object()
 
         Public Shared Function OpenConnection() As IDbConnection
             Dim strType As String = CalnoRixRegReader.getDatabaseType()
@@ -51,7 +52,16 @@ Namespace Global.TradEConnectDC
             Using objConn As IDbConnection = OpenConnection(), objCmd As IDbCommand = NewCommand(objConn, strSQL, values)
                 Dim dtResult As New DataTable()
                 Using objReader As IDataReader = objCmd.ExecuteReader()
-                    dtResult.Load(objReader)
+                    ' Filled by hand: DataTable.Load would carry over the declared key and VARCHAR lengths as constraints,
+                    ' which SQLite itself doesn't enforce.
+                    For intIndex As Integer = 0 To objReader.FieldCount - 1
+                        dtResult.Columns.Add(objReader.GetName(intIndex), objReader.GetFieldType(intIndex))
+                    Next
+                    Dim objValues(objReader.FieldCount - 1) As Object
+                    While objReader.Read()
+                        objReader.GetValues(objValues)
+                        dtResult.Rows.Add(objValues)
+                    End While
                 End Using
                 Return dtResult
             End Using
@@ -59,9 +69,15 @@ Namespace Global.TradEConnectDC
 
         ''' <summary>
         ''' Creates the SQLite database file from the shipped script Database\tecsystem.sql when the file is missing.
-        ''' Returns False when the database can't be opened.
+        ''' Returns False when the database can't be opened. One caller at a time, so that no one reads a half-made file.
         ''' </summary>
         Public Shared Function EnsureDatabase() As Boolean
+            SyncLock mobjEnsureLock
+                Return EnsureDatabaseFile()
+            End SyncLock
+        End Function
+
+        Private Shared Function EnsureDatabaseFile() As Boolean
             Dim strType As String = CalnoRixRegReader.getDatabaseType()
             If strType = CalnoRixConstant.DatabaseType.SQLite Then
                 Dim strFile As String = CalnoRixRegReader.getDatabaseDirectory() & CalnoRixRegReader.getDatabaseName() & ".db3"

@@ -10,6 +10,10 @@ Namespace Global.CLord.Utilities
         Inherits CalnoRix.Utilities.CalnoRixExceptionEvent
     End Class
 
+    Public Class CLordPassword
+        Inherits CalnoRix.Utilities.CalnoRixPassword
+    End Class
+
     Public Class CLordException
         Inherits CalnoRix.Utilities.CalnoRixException
 
