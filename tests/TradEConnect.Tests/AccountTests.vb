@@ -25,6 +25,13 @@ Public Class AccountTests
         Return objPassword.EncryptPassword()
     End Function
 
+    Private Sub ChangePassword(ByVal frmChange As frmChangePassword, ByVal strOld As String, ByVal strNew As String)
+        frmChange.Controls.Find("txtOldPassword", True)(0).Text = strOld
+        frmChange.Controls.Find("txtNewPassword", True)(0).Text = strNew
+        frmChange.Controls.Find("txtConfirmNewPassword", True)(0).Text = strNew
+        GetType(frmChangePassword).GetMethod("OK_Button_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frmChange, New Object() {Nothing, EventArgs.Empty})
+    End Sub
+
     <Fact>
     Public Sub SeededAdministratorLogsInWithPasswordAdmin()
         Dim objAccount As Account = Nothing
@@ -54,12 +61,13 @@ Public Class AccountTests
         Assert.False(LoginPasswordMatches("NO" & strUserID, "SECRET1", objAccount))
         Assert.Null(objAccount.UserID)
 
-        ' frmChangePassword: the old password is checked against the stored form, then the new form is stored.
-        Dim objForm As New Account()
-        objForm.UserID = strUserID
-        objForm.LoadRecord()
-        Assert.Equal(Encrypted("SECRET1"), objForm.Password)
-        objForm.ChangePassword(strUserID, Encrypted("SECRET2"))
+        ' frmChangePassword checks the old password against the stored form and stores the new one's.
+        Using frmChange As New frmChangePassword()
+            frmChange.FormUserID = strUserID
+            frmChange.Bind_Controls()
+            ChangePassword(frmChange, "SECRET1", "SECRET2")
+            Assert.Equal(System.Windows.Forms.DialogResult.OK, frmChange.DialogResult)
+        End Using
         Assert.True(LoginPasswordMatches(strUserID, "SECRET2", objAccount))
         Assert.NotEqual(CalnoRixConstant.MinDate, objAccount.PasswordChangeDate)
 
