@@ -3,7 +3,7 @@ Imports TradEConnectUC
 Imports System.Xml
 Imports TradEPermit.UC
 
-Partial Public Class ClordDataAdapter
+Partial Public Class CalnorixDataAdapter
     Private mobjAccount As TradEConnectUC.Account
 
     Public Property Account() As TradEConnectUC.Account
@@ -512,4 +512,9 @@ Partial Public Class ClordDataAdapter
 #End Region
 
 
+End Class
+
+''' <summary>The adapter under its other name.</summary>
+Public Class ClordDataAdapter
+    Inherits CalnorixDataAdapter
 End Class

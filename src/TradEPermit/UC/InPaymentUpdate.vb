@@ -1,0 +1,34 @@
+Namespace Global.TradEPermit.UC
+
+    ''' <summary>An update of an InPayment declaration: the declaration as amended and the update part, saved under one job number.</summary>
+    Public Class InPaymentUpdate
+        Inherits PermitRecord
+
+        Public ReadOnly Property InPayment As InPayment
+        Public ReadOnly Property InPaymentUpdate As New DeclarationUpdate
+
+        Public Sub New()
+            InPayment = New InPayment()
+        End Sub
+
+        Public Sub New(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String)
+            MyBase.New(strJobNumber, strCRNumber, strUserID)
+            InPayment = New InPayment(strJobNumber, strCRNumber, strUserID)
+        End Sub
+
+        ''' <summary>The message type goes to the message and header of the declaration; the callers pass "" as strReference.</summary>
+        Public Sub New(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String, ByVal strMessageType As String, ByVal strReference As String)
+            Me.New(strJobNumber, strCRNumber, strUserID)
+            InPayment.TradeNetMessage.MessageType = strMessageType
+            InPayment.Header.MessageType = strMessageType
+        End Sub
+
+        Public Sub Save()
+            SaveRecord()
+        End Sub
+
+        Public Sub LoadRecord(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String, ByVal strMessageType As String)
+            LoadGraph(strJobNumber, strCRNumber, strUserID)
+        End Sub
+    End Class
+End Namespace
