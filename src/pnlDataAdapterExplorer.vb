@@ -212,6 +212,15 @@ Public Class pnlDataAdapterExplorer
 
     End Sub
 
+    ''' <summary>
+    ''' The declarations of this CR number that import can bring in (ttec_ted_trade_net_message), newest first, in the column
+    ''' order EditButton_Click reads: job number, user ID, message type, date created, message status.
+    ''' </summary>
+    Public Function LoadTradeNetMessages() As DataTable
+        Return TradEConnectDC.DBHelper.GetDataTable("SELECT Job_Number, User_ID, Message_Type, Date_Created, Message_Status FROM ttec_ted_trade_net_message " & _
+            "WHERE CR_Number = @p0 AND Message_Type IN ('IPTDEC', 'INPDEC', 'OUTDEC', 'TNPDEC', 'COODEC') ORDER BY Date_Created DESC", AppPublicVariables.pstrCRNumber)
+    End Function
+
     Public Sub LoadList()
         Try
             mobjProgressBar.Visible = True

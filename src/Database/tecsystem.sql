@@ -8,3 +8,143 @@ CREATE TABLE IF NOT EXISTS ttec_audit_trail (
 CREATE TABLE IF NOT EXISTS ttec_error_log (
   Error_ID INTEGER PRIMARY KEY AUTOINCREMENT, Error_DateTime DATETIME, Error_Type TEXT, Error_Message TEXT,
   Error_Source TEXT, Stack_Trace TEXT);
+
+-- == model ==
+-- TradEPermit.UC: one table per part class (PermitRecord maps JobNumber -> Job_Number), keyed by Job_Number, CR_Number, User_ID.
+CREATE TABLE IF NOT EXISTS ttec_ted_trade_net_message (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Message_Type TEXT, Message_Status TEXT, Date_Created DATETIME,
+  Permit_Print_Indicator INTEGER, Received_Interchange_Number TEXT, Task_ID TEXT);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_trade_net_message ON ttec_ted_trade_net_message (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_header (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Additional_Recipient_ID1 TEXT, Additional_Recipient_ID2 TEXT,
+  Additional_Recipient_ID3 TEXT, Application_Type TEXT, Banker_Guarantee_Code TEXT,
+  Certificate_Additional_Information1 TEXT, Certificate_Additional_Information2 TEXT,
+  Certificate_Additional_Information3 TEXT, Certificate_Additional_Information4 TEXT,
+  Certificate_Additional_Information5 TEXT, Declarant_ID TEXT, Declaration_Indicator INTEGER,
+  Declaration_Type TEXT, Issuing_Authority_ID TEXT, Message_Reference TEXT, Message_Type TEXT,
+  Previous_Permit_Number TEXT, Submission_Datetime DATETIME, UCR_Date TEXT, UCRID TEXT, UCR_Sequence TEXT,
+  Duty_Exemption_Indicator INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_header ON ttec_ted_header (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_cargo (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Cargo_Packing_Type TEXT,
+  Exhibition_Temporary_Import_Period DATETIME, Exhibition_Temporary_Import_Period_Start DATETIME,
+  Receipt_Location_Code TEXT, Receipt_Location_Name_Address TEXT, Release_Location_Code TEXT,
+  Release_Location_Name_Address TEXT, Removal_Start_Date DATETIME, Storage_Location_Code TEXT,
+  Supply_Indicator INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_cargo ON ttec_ted_cargo (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_certificate (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Application_Product_Type TEXT, Currency_Code TEXT,
+  Entry_Year INTEGER, GSP_Donor_Country TEXT, Preference_Content_Percent INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_certificate ON ttec_ted_certificate (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_certificate_details (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Certificate_Type TEXT, Copies_Numeric INTEGER,
+  Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_certificate_details ON ttec_ted_certificate_details (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_certificate_details_others (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Details_Item TEXT, Details_Type TEXT, Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_certificate_details_others ON ttec_ted_certificate_details_others (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_summary (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Number_Of_Items INTEGER, Total_Amount_Payable REAL,
+  Total_CIFFOB_Amount REAL, Total_Customs_Duty_Amount REAL, Total_Customs_Duty_Refund_Amount REAL,
+  Total_Excise_Duty_Amount REAL, Total_Excise_Duty_Refund_Amount REAL, Total_Goods_Services_Tax_Amount REAL,
+  Total_Goods_Services_Tax_Refund_Amount REAL, Total_Gross_Weight_UOM TEXT, Total_Gross_Weight_Value REAL,
+  Total_Other_Tax_Amount REAL, Total_Other_Tax_Refund_Amount REAL, Total_Outer_Pack_UOM TEXT,
+  Total_Outer_Pack_Value REAL);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_summary ON ttec_ted_summary (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_header_remarks (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Remarks TEXT, Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_header_remarks ON ttec_ted_header_remarks (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_header_customs_procedure_code (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Customs_Procedure_Code TEXT, Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_header_customs_procedure_code ON ttec_ted_header_customs_procedure_code (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_header_customs_processing_code (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Additional_Sequence_Number INTEGER, Processing_Code_One TEXT,
+  Processing_Code_Three TEXT, Processing_Code_Two TEXT, Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_header_customs_processing_code ON ttec_ted_header_customs_processing_code (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_cargo_transport_equipment (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Equipment_ID TEXT, Equipment_Weight_Measure_Numeric INTEGER,
+  Sequence_Number INTEGER, Size_Code TEXT, Size_Type_Code TEXT, Transport_Equipment_Seal_ID TEXT,
+  Type_Code TEXT);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_cargo_transport_equipment ON ttec_ted_cargo_transport_equipment (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_transport (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Arrival_Date DATETIME, Departure_Date DATETIME,
+  Direction TEXT, Discharge_Port TEXT, Final_Destination_Country TEXT, Loading_Final_Port TEXT,
+  Loading_Next_Port TEXT, Loading_Port TEXT, MAWBOUCROBL_Number TEXT, Net_Register_Tonnage REAL,
+  Sequence_Number INTEGER, Towing_Vessel_ID TEXT, Towing_Vessel_Name TEXT, Transport_ID TEXT,
+  Transport_Mode_Code TEXT, Vessel_Location_Code TEXT, Vessel_Location_Name TEXT, Vessel_Name TEXT,
+  Vessel_Nationality TEXT, Vessel_Type TEXT);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_transport ON ttec_ted_transport (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_party (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, City_Name TEXT, Country_Code TEXT, Country_Subentity TEXT,
+  Country_Subentity_Code TEXT, IC_Number TEXT, Name1 TEXT, Party_Address1 TEXT, Party_Address2 TEXT,
+  Party_Address3 TEXT, Party_CR_Number TEXT, Party_Name1 TEXT, Party_Name2 TEXT, Party_Name3 TEXT,
+  Postal_Zone TEXT, Telephone_Number TEXT, Type TEXT);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_party ON ttec_ted_party (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_licence (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, ID_Number TEXT, Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_licence ON ttec_ted_licence (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_supporting_doc_ref (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Document_ID TEXT, File_Name TEXT, Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_supporting_doc_ref ON ttec_ted_supporting_doc_ref (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_invoice (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Freight_Charge_Amount REAL, Freight_Charge_Currency_Code TEXT,
+  Freight_Charge_Exchange_Rate REAL, Freight_Charge_Percent REAL, Insurance_Charge_Amount REAL,
+  Insurance_Charge_Currency_Code TEXT, Insurance_Charge_Exchange_Rate REAL, Insurance_Charge_Percent REAL,
+  Invoice_Date DATETIME, Invoice_Number TEXT, Other_Taxable_Charge_Amount REAL,
+  Other_Taxable_Charge_Currency_Code TEXT, Other_Taxable_Charge_Exchange_Rate REAL,
+  Other_Taxable_Charge_Percent REAL, Sequence_Number INTEGER, Supplier_Manufacturer_Code TEXT,
+  Supplier_Manufacturer_Name1 TEXT, Supplier_Manufacturer_Name2 TEXT, Total_Invoice_Amount REAL,
+  Total_Invoice_Currency_Code TEXT, Total_Invoice_Exchange_Rate REAL, Unit_Price_Term_Type TEXT);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_invoice ON ttec_ted_invoice (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_item (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Alcohol_Percent_Quantity REAL, Brand_Name TEXT,
+  CIFFOB_Amount REAL, Country_Origin TEXT, Current_Lot_Number TEXT, Customs_Duty_Rate_Amount REAL,
+  Customs_Duty_Rate_UOM TEXT, Customs_Duty_Rate_Value REAL, Customs_Duty_Refund_Amount REAL,
+  Dangerous_Goods_Indicator TEXT, Dutiable_Quantity REAL, Dutiable_UOM TEXT, Engine_Capacity_Code TEXT,
+  Engine_Capacity_Value REAL, Excise_Duty_Rate_Amount REAL, Excise_Duty_Rate_UOM TEXT,
+  Excise_Duty_Rate_Value REAL, Excise_Duty_Refund_Amount REAL, Goods_Services_Tax_Amount REAL,
+  Goods_Services_Tax_Percent INTEGER, Goods_Services_Tax_Refund_Amount REAL, HS_Code TEXT,
+  In_HAWBHUCRHBL_Number TEXT, In_MAWBOUCROBL_Number TEXT, In_Pack_Quantity INTEGER, In_Pack_UOM TEXT,
+  Inmost_Pack_Quantity INTEGER, Inmost_Pack_UOM TEXT, Inner_Pack_Quantity INTEGER, Inner_Pack_UOM TEXT,
+  Item_Invoice_Number TEXT, Item_Quantity REAL, Item_UOM TEXT, Last_Selling_Price_Amount REAL, Marking TEXT,
+  Model_Description TEXT, Optional_Item_Charge_Amount REAL, Optional_Item_Charge_Currency_Code TEXT,
+  Optional_Item_Charge_Exchange_Rate REAL, Original_Registration_Date DATETIME, Other_Tax_Amount REAL,
+  Other_Tax_Rate_UOM TEXT, Other_Tax_Rate_Value REAL, Other_Tax_Refund_Amount REAL,
+  Out_HAWBHUCRHBL_Number TEXT, Out_MAWBOUCROBL_Number TEXT, Outer_Pack_Quantity INTEGER, Outer_Pack_UOM TEXT,
+  Preferential_Code TEXT, Previous_Lot_Number TEXT, Sequence_Number INTEGER, Total_Dutiable_Quantity REAL,
+  Total_Dutiable_UOM TEXT, Unit_Price_Amount REAL, Unit_Price_Currency_Code TEXT,
+  Unit_Price_Exchange_Rate REAL);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_item ON ttec_ted_item (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_item_certificate (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Item_Number INTEGER, Certificate_HS_Code TEXT,
+  Content_Percent INTEGER, Item_Certificate_Quantity REAL, Item_Certificate_UOM TEXT,
+  Item_Invoice_Date DATETIME, Item_Invoice_Number TEXT, Item_Value REAL, Manufacturing_Cost_Date DATETIME,
+  Origin_Criterion1 TEXT, Origin_Criterion2 TEXT, Origin_Criterion3 TEXT, Textile_Category_Code TEXT,
+  Textile_Quota_Quantity REAL, Textile_Quota_UOM TEXT);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_item_certificate ON ttec_ted_item_certificate (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_item_certificate_description (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Description1 TEXT, Description2 TEXT, Description3 TEXT,
+  Description4 TEXT, Description5 TEXT, Description_Type TEXT, Item_Number INTEGER, Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_item_certificate_description ON ttec_ted_item_certificate_description (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_item_casc_product (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, CASC_Product_Code TEXT, CASC_Product_Quantity REAL,
+  CASC_Product_UOM TEXT, Item_Number INTEGER, Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_item_casc_product ON ttec_ted_item_casc_product (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_item_casc_product_additional (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Additional_Sequence_Number INTEGER, CASC_Code_One TEXT,
+  CASC_Code_Three TEXT, CASC_Code_Two TEXT, CASC_Product_Code TEXT, End_Use_Description1 TEXT,
+  Item_Number INTEGER, Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_item_casc_product_additional ON ttec_ted_item_casc_product_additional (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_item_description (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Description1 TEXT, Description10 TEXT, Description11 TEXT,
+  Description2 TEXT, Description3 TEXT, Description4 TEXT, Description5 TEXT, Description6 TEXT,
+  Description7 TEXT, Description8 TEXT, Description9 TEXT, Description_Type TEXT, Item_Number INTEGER,
+  Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_item_description ON ttec_ted_item_description (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_item_marks_and_numbers (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Item_Number INTEGER, Marks_And_Numbers TEXT,
+  Sequence_Number INTEGER);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_item_marks_and_numbers ON ttec_ted_item_marks_and_numbers (Job_Number, CR_Number, User_ID);
+CREATE TABLE IF NOT EXISTS ttec_ted_declaration_update (
+  Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Update_Indicator_Code TEXT);
+CREATE INDEX IF NOT EXISTS ix_ttec_ted_declaration_update ON ttec_ted_declaration_update (Job_Number, CR_Number, User_ID);

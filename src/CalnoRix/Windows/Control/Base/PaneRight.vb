@@ -1,0 +1,28 @@
+' Placeholder (owned by issue 6): CalnoRix.Windows.Control.Base.PaneRight with the members pnlDataAdapterExplorer uses.
+Namespace Global.CalnoRix.Windows.Control.Base
+    Public Class PaneRight
+        Inherits System.Windows.Forms.UserControl
+
+        Friend WithEvents btnAdd As New Button
+        Friend WithEvents btnEdit As New Button
+        Friend WithEvents btnPrint As New Button
+        Friend WithEvents btnFilters As New Button
+        Friend WithEvents btnDelete As New Button
+        Friend WithEvents btnDuplicate As New Button
+        Friend WithEvents lvList As New ListView
+        Friend PaneCaption1 As New PaneCaption
+        Friend PaneCaption2 As New PaneCaption
+
+        Protected Overridable Sub EditButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+            Throw New NotImplementedException("Pending")
+        End Sub
+
+        Protected Sub lvList_ColumnClick(ByVal sender As Object, ByVal e As ColumnClickEventArgs)
+            Throw New NotImplementedException("Pending")
+        End Sub
+
+        Public Sub FillComboColumns()
+            Throw New NotImplementedException("Pending")
+        End Sub
+    End Class
+End Namespace

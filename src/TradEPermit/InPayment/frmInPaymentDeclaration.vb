@@ -1,0 +1,19 @@
+' Placeholder (owned by issue 8): TradEPermit.InPayment.frmInPaymentDeclaration with the members pnlDataAdapterExplorer, frmMain and pnlMain call.
+Namespace Global.TradEPermit.InPayment
+    Public Class frmInPaymentDeclaration
+        Inherits System.Windows.Forms.Form
+
+        Public Property RecordType As String
+        Public Property CRNumber As String
+        Public Property UserID As String
+        Public Property MailboxID As String
+
+        Public Sub New(ByVal objInPayment As Global.TradEPermit.UC.InPayment)
+            Throw New NotImplementedException("Pending")
+        End Sub
+
+        Public Sub Bind_Controls()
+            Throw New NotImplementedException("Pending")
+        End Sub
+    End Class
+End Namespace
