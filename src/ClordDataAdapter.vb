@@ -105,8 +105,8 @@ Partial Public Class CalnorixDataAdapter
             strJobNumber = strCurrentDate & strPadding
             ' The date part is always 8 characters, so a valid job number needs exactly 4 sequence
             ' digits. A sequence of 10000 or more matches no case above, leaves the padding empty
-            ' and fails this length check.
-            If Len(strJobNumber.Trim) <> 12 Then
+            ' and fails this length check, as does a sequence past the end of the account's range.
+            If Len(strJobNumber.Trim) <> 12 OrElse lngPermitSequence > objSeqNumber.PermitEndSequence Then
                 objCLordException = New CLord.Utilities.CLordException("Invalid Job Number. Please check User Profile.")
                 Throw objCLordException
             End If
@@ -389,6 +389,7 @@ Partial Public Class CalnorixDataAdapter
                 vstrErrorMessage = strErrorMessage
             End If
         Catch ex As System.Exception
+            vstrErrorMessage = ex.Message
             ' The event log entry is written only for administrators. The error database entry is
             ' written for every user.
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -433,9 +434,8 @@ Partial Public Class CalnorixDataAdapter
             'Load the message into object
             objXmlDoc.LoadXml(strTradeNetMessage)
             objXmlNodeList = objXmlDoc.GetElementsByTagName("TransactionSet")
-            ' A message with no TransactionSet element returns False without setting an error
-            ' message.
-            If objXmlNodeList.Count = 0 Then Return False
+            ' A message with no TransactionSet element is refused with this message.
+            If objXmlNodeList.Count = 0 Then Throw New CLord.Utilities.CLordException("No TransactionSet in the message.")
             For Each objXmlNode As XmlNode In objXmlNodeList
                 objChildXmlNodeList = objXmlNode.ChildNodes
                 For Each objChildXmlNode As XmlNode In objChildXmlNodeList
@@ -503,6 +503,7 @@ Partial Public Class CalnorixDataAdapter
             Return blnResult
         Catch ex As System.Exception
             clExc = New CLord.Utilities.CLordException("TradEConnect Error - " & ex.Message)
+            vstrErrorMessage = ex.Message
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CLord.Utilities.CLordExceptionEvent.Log(ex)
             End If

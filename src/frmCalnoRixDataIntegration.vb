@@ -19,6 +19,7 @@ Public Class frmCalnoRixDataIntegration
     Dim mstrMailboxID As String
     Dim mbolDataImportCompleted As Boolean
     Dim arrImportedDataFiles As ArrayList
+    Dim mstrInputFiles() As String = New String() {}
 
 
     ''' <summary>
@@ -96,6 +97,7 @@ Public Class frmCalnoRixDataIntegration
             End If
 
             Dim strFileName As String
+            mstrInputFiles = OpenFileDialog1.FileNames
             ' Checking stops at the first file that fails to load. The text box keeps the last
             ' valid name, or is cleared by ValidateXML.
             For Each strFileName In OpenFileDialog1.FileNames
@@ -122,9 +124,9 @@ Public Class frmCalnoRixDataIntegration
             lblStatusinfo.Visible = True
             Dim arrList As New ArrayList
 
-            ' Import walks every file picked in the dialog, not the single path shown in the text
-            ' box.
-            For Each strInput As String In OpenFileDialog1.FileNames
+            ' Import walks every file picked in the dialog (or, for Get Permits, waiting in the data
+            ' directory), not the single path shown in the text box.
+            For Each strInput As String In mstrInputFiles
                 ' A file can disappear between picking and importing, so it is reported and
                 ' skipped rather than loaded.
                 If File.Exists(strInput) Then
@@ -188,6 +190,17 @@ Public Class frmCalnoRixDataIntegration
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Get Permits: imports every message file waiting in the configured data directory as Import does, and archives
+    ''' them to the configured archive directory.
+    ''' </summary>
+    Public Sub GetPermits()
+        Dim strDataDir As String = Path.Combine(CalnoRixRegReader.ProgramDirectory(), CalnoRixRegReader.getUsefulLink("TradEConnect_DataIntegration_DataDirectory"))
+        txtArchiveDir.Text = Path.Combine(CalnoRixRegReader.ProgramDirectory(), CalnoRixRegReader.getUsefulLink("TradEConnect_DataIntegration_ArchiveDirectory"))
+        If Directory.Exists(strDataDir) Then mstrInputFiles = Directory.GetFiles(strDataDir, "*.xml")
+        btnImport_Click(btnImport, EventArgs.Empty)
+    End Sub
+
     Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
         Me.Close()
     End Sub
@@ -233,9 +246,9 @@ Public Class frmCalnoRixDataIntegration
 
             Dim frmSplash As New frmBackupSplash
 
-            ' One name per calendar day in yyyyMMdd form, so every run on the same day targets the
-            ' same zip path.
-            Dim strZipFileName As String = "ArchiveData." & Date.Now.Date.ToString("yyyyMMdd") & ".zip"
+            ' One name per run in yyyyMMdd.HHmmss form, so a later run on the same day does not
+            ' overwrite an earlier archive whose files are already deleted.
+            Dim strZipFileName As String = "ArchiveData." & Date.Now.ToString("yyyyMMdd.HHmmss") & ".zip"
 
 
             ' Upper bound is Count - 1, so the array holds exactly Count paths (3 files give

@@ -13,6 +13,10 @@ Namespace Global.CalnoRix.Windows.Control.Base
         Friend PaneCaption1 As New PaneCaption
         Friend PaneCaption2 As New PaneCaption
 
+        Public Sub New()
+            Controls.AddRange(New System.Windows.Forms.Control() {btnAdd, btnEdit, btnPrint, btnFilters, btnDelete, btnDuplicate, lvList, PaneCaption1, PaneCaption2})
+        End Sub
+
         Protected Overridable Sub EditButton_Click(ByVal sender As Object, ByVal e As EventArgs)
             Throw New NotImplementedException("Pending")
         End Sub
