@@ -233,8 +233,10 @@ Partial Public Class CalnorixDataAdapter
                                                                 ' Moves to the next procedure code slot only after
                                                                 ' every child of this information element has been
                                                                 ' read. The counter is cleared after the Header
-                                                                ' section.
+                                                                ' section; the processing-code counter restarts for
+                                                                ' the next procedure code.
                                                                 intCPCount = intCPCount + 1
+                                                                intCPCPCount = 0
                                                             Case "SubmissionDatetime"
                                                                 ' Expects at least 14 digits with no separators:
                                                                 ' year(4), month(2), day(2), hour(2), minute(2),

@@ -419,12 +419,10 @@ Partial Public Class CalnorixDataAdapter
                                                                             Case "Telephone"
                                                                                 partiesObj.TelephoneNumber = FourthLevelNode.InnerText.Trim
 
-                                                                                objCertificateOfOrigin.Parties.Add(partiesObj)
-
-
                                                                         End Select
                                                                     End If
                                                                 Next
+                                                                objCertificateOfOrigin.Parties.Add(partiesObj)
                                                             Case "DeclaringAgentParty"
                                                                 partiesObj = New TradEPermit.UC.Party(strJobNumber & strCRNumber & strUserID & "AE")
                                                                 partiesObj.JobNumber = strJobNumber

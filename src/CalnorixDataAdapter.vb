@@ -186,9 +186,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                 ' Each processing code carries its parent's
                                                                                 ' SequenceNumber plus its own
                                                                                 ' AdditionalSequenceNumber of e + 1. e counts
-                                                                                ' processing codes across the Header, and it is set
-                                                                                ' back to 0 after a Remarks element and after the
-                                                                                ' Header loop.
+                                                                                ' the processing codes of this procedure code.
                                                                                 objInPayment.HeaderCustomsProcedureCodes(i).HeaderCustomsProcessingCodes(e).SequenceNumber = objInPayment.HeaderCustomsProcedureCodes(i).SequenceNumber
                                                                                 objInPayment.HeaderCustomsProcedureCodes(i).HeaderCustomsProcessingCodes(e).AdditionalSequenceNumber = e + 1
                                                                                 For Each xmlNodeCPC As XmlNode In xmlNodeCPCInf
@@ -213,6 +211,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 ' Header and is set back to 0 when the Header loop
                                                                 ' ends.
                                                                 i = i + 1
+                                                                e = 0
                                                             Case "SubmissionDatetime"
                                                                 ' The text must start with 14 digits in the form
                                                                 ' yyyyMMddHHmmss, and any characters after the 14th

@@ -92,6 +92,24 @@ Public Class DataAdapterTests
     End Sub
 
     <Fact>
+    Public Sub ProcessingCodesOfLaterProcedureCodesAndADeclarantWithoutTelephoneAreKept()
+        Dim strCR As String = NewAccount()
+        Dim strError As String = ""
+        Dim strSecondCode As String = "<CustomsProcedureCodeInformation><CustomsProcedureCode>BKT</CustomsProcedureCode>" &
+            "<CPCProcessingCode><ProcessingCodeOne>Q1</ProcessingCodeOne></CPCProcessingCode></CustomsProcedureCodeInformation><SubmissionDatetime>"
+        Assert.True(Import(DataFile("InPayment").Replace("<SubmissionDatetime>", strSecondCode), strError), strError)
+        Assert.True(Import(DataFile("TranshipmentMovement").Replace("<SubmissionDatetime>", strSecondCode), strError), strError)
+        Assert.True(Import(DataFile("CertificateOfOrigin").Replace("<Telephone>61234567</Telephone>", ""), strError), strError)
+
+        Dim objInPayment As New TradEPermit.UC.InPayment
+        objInPayment.LoadRecord(mstrToday & "0001", strCR, strCR, "IPTDEC")
+        Assert.Equal("Q1", objInPayment.HeaderCustomsProcedureCodes(1).HeaderCustomsProcessingCodes(0).ProcessingCodeOne)
+        Dim objCertificate As New TradEPermit.UC.CertificateOfOrigin
+        objCertificate.LoadRecord(mstrToday & "0003", strCR, strCR, "COODEC")
+        Assert.Equal("DT", objCertificate.Parties(0).Type)
+    End Sub
+
+    <Fact>
     Public Sub JobNumbersFollowTheRangeAndRestartEachDay()
         Dim strCR As String = NewAccount()
         Dim strError As String = ""
