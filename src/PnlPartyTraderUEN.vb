@@ -788,4 +788,20 @@ Public Class PnlPartyTraderUEN
     End Sub
 #End Region
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        mobjPartyTrader = New TradEConnectUC.UENPartyTrader
+        mfrmPartyTrader = New UENPartyTrader.frmUENPartyTrader(mobjPartyTrader)
+        mfrmPartyTrader.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjPartyTrader = mobjPartyTraderMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmPartyTrader = New UENPartyTrader.frmUENPartyTrader(mobjPartyTrader)
+        mfrmPartyTrader.ShowDialog()
+    End Sub
+#End Region
 End Class

@@ -125,7 +125,7 @@ Partial Public Class pnlAccount
         Try
             ' The manager is refreshed before the list is rebuilt so each timer tick shows current
             ' data.
-            AccountMgr.GetInstanceRefresh()
+            TradEConnectUC.AccountMgr.GetInstanceRefresh()
             Me.lvList.AllowColumnReorder = True
             ' Sorting is by item text (the account's ToString), so row order differs from the
             ' array order built below.
@@ -159,7 +159,7 @@ Partial Public Class pnlAccount
             ' The list is cleared before refilling so reloads replace rows instead of appending
             ' them.
             lvList.Items.Clear()
-            mobjAccountMgr = AccountMgr.GetInstance
+            mobjAccountMgr = TradEConnectUC.AccountMgr.GetInstance
 
             ' The array is sized to exactly the manager count. With no accounts this gives an
             ' empty array, and AddRange adds nothing.
@@ -332,4 +332,20 @@ Partial Public Class pnlAccount
     End Sub
 #End Region
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdd.Click
+        mobjAccount = New Account
+        mfrmAccount = New Account.frmAccount(mobjAccount)
+        mfrmAccount.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjAccount = mobjAccountMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmAccount = New Account.frmAccount(mobjAccount)
+        mfrmAccount.ShowDialog()
+    End Sub
+#End Region
 End Class

@@ -364,4 +364,20 @@ Public Class pnlCASCProduct
         ObjectHasChange(sender, e)
     End Sub
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        mobjCASCProduct = New TradEConnectUC.CASCProductLinkHS
+        mfrmCASCProduct = New frmCASCProductCode(mobjCASCProduct)
+        mfrmCASCProduct.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjCASCProduct = mobjCASCProductMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmCASCProduct = New frmCASCProductCode(mobjCASCProduct)
+        mfrmCASCProduct.ShowDialog()
+    End Sub
+#End Region
 End Class

@@ -128,7 +128,7 @@ Public Class pnlCountry
         btnFilters.Enabled = False
         PaneCaption1.Caption = "Maintenance - Country Code"
         PaneCaption2.Caption = "Country Code"
-        Call CountryMgr.GetInstanceRefresh()
+        Call TradEConnectUC.CountryMgr.GetInstanceRefresh()
 
     End Sub
 
@@ -168,7 +168,7 @@ Public Class pnlCountry
             lvList.Items.Clear()
             ' Replaces any manager assigned through the CountryMgr property with the one from
             ' GetInstance on every load.
-            mobjCountryMgr = CountryMgr.GetInstance
+            mobjCountryMgr = TradEConnectUC.CountryMgr.GetInstance
 
             ' With Step set to 1, one PerformStep per country fills the bar exactly at the last
             ' entry.
@@ -319,6 +319,22 @@ Public Class pnlCountry
 
     Private Sub mobjCountry_ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs) Handles mobjCountry.ObjectChanged
         ObjectHasChange(sender, e)
+    End Sub
+#End Region
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdd.Click
+        mobjCountry = New Country
+        mfrmCountry = New Country.frmCountry(mobjCountry)
+        mfrmCountry.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjCountry = mobjCountryMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmCountry = New Country.frmCountry(mobjCountry)
+        mfrmCountry.ShowDialog()
     End Sub
 #End Region
 End Class

@@ -373,4 +373,20 @@ Public Class pnlCustomsProcedureCode
 
 #End Region
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        mobjCustomsProcedureCode = New CustomsProcedureCodeLinkHS
+        mfrmCustomsProcedureCode = New frmCustomsProcedureCode(mobjCustomsProcedureCode)
+        mfrmCustomsProcedureCode.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjCustomsProcedureCode = mobjCustomsProcedureCodeMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmCustomsProcedureCode = New frmCustomsProcedureCode(mobjCustomsProcedureCode)
+        mfrmCustomsProcedureCode.ShowDialog()
+    End Sub
+#End Region
 End Class

@@ -516,4 +516,20 @@ Public Class pnlHarmoniseSystemCode
         End Set
     End Property
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        mobjHarmoniseSystemCode = New TradEConnectUC.HarmoniseSystemCode
+        mfrmHarmoniseSystemCode = New HarmoniseSystemCode.frmHarmoniseSystemCode(mobjHarmoniseSystemCode)
+        mfrmHarmoniseSystemCode.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjHarmoniseSystemCode = mobjHarmoniseSystemCodeMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmHarmoniseSystemCode = New HarmoniseSystemCode.frmHarmoniseSystemCode(mobjHarmoniseSystemCode)
+        mfrmHarmoniseSystemCode.ShowDialog()
+    End Sub
+#End Region
 End Class

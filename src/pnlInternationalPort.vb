@@ -3,7 +3,7 @@ Imports TradEConnectUC
 Imports System.Windows.Forms
 Imports CalnoRix.Utilities
 Imports TradEConnectDC
-Imports InternationalPort
+Imports TradEConnectUC.InternationalPort
 Public Class pnlInternationalPort
     Inherits CalnoRix.Windows.Control.Base.PaneRight
 
@@ -110,7 +110,7 @@ Public Class pnlInternationalPort
         End If
 
         Dim mobjPoint As Point
-        If e.Button = Windows.Forms.MouseButtons.Right Then
+        If e.Button = System.Windows.Forms.MouseButtons.Right Then
             ' The menu position is the click point offset by DisplayRectangle.Location, relative
             ' to lvList. For example, a location of (0,0) and a click at (40,12) shows the menu at
             ' (40,12).
@@ -304,4 +304,20 @@ Public Class pnlInternationalPort
 
 #End Region
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        mobjInternationalPort = New TradEConnectUC.InternationalPort
+        mfrmInternationalPort = New frmInternationalPort(mobjInternationalPort)
+        mfrmInternationalPort.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjInternationalPort = mobjInternationalPortMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmInternationalPort = New frmInternationalPort(mobjInternationalPort)
+        mfrmInternationalPort.ShowDialog()
+    End Sub
+#End Region
 End Class

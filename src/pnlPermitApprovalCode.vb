@@ -193,4 +193,20 @@ Public Class pnlPermitApprovalCode
   Private Sub mobjPermitApprovalCode_ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs) Handles mobjPermitApprovalCode.ObjectChanged
     ObjectHasChange(sender, e)
   End Sub
+#Region "Add and Edit"
+  ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+  Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    mobjPermitApprovalCode = New TradEConnectUC.PermitApprovalCode
+    mfrmPermitApprovalCode = New PermitApprovalCode.frmPermitApprovalCode(mobjPermitApprovalCode)
+    mfrmPermitApprovalCode.ShowDialog()
+  End Sub
+
+  ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+  Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    If lvList.SelectedItems.Count = 0 Then Exit Sub
+    mobjPermitApprovalCode = mobjPermitApprovalCodeMgr.Item(lvList.SelectedItems(0).Tag)
+    mfrmPermitApprovalCode = New PermitApprovalCode.frmPermitApprovalCode(mobjPermitApprovalCode)
+    mfrmPermitApprovalCode.ShowDialog()
+  End Sub
+#End Region
 End Class

@@ -244,4 +244,20 @@ Public Class pnlProhibitionOrderType
     Private Sub mobjProhibitionOrderType_ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs) Handles mobjProhibitionOrderType.ObjectChanged
         Me.ObjectHasChange(sender, e)
     End Sub
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdd.Click
+        mobjProhibitionOrderType = New TradEConnectUC.ProhibitionOrderType
+        mfrmProhibitionOrderType = New ProhibitionOrderType.frmProhibitionOrderType(mobjProhibitionOrderType)
+        mfrmProhibitionOrderType.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjProhibitionOrderType = mobjProhibitionOrderTypeMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmProhibitionOrderType = New ProhibitionOrderType.frmProhibitionOrderType(mobjProhibitionOrderType)
+        mfrmProhibitionOrderType.ShowDialog()
+    End Sub
+#End Region
 End Class

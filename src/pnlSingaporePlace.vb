@@ -7,7 +7,7 @@ Public Class pnlSingaporePlace
     ''' </summary>
     Private WithEvents mobjSingaporePlace As TradEConnectUC.SingaporePlace
     Private mobjSingaporePlaceMgr As TradEConnectUC.SingaporePlaceMgr
-    Private WithEvents mfrmSingaporePlace As SingaporePlace.frmSingaporePlace
+    Private WithEvents mfrmSingaporePlace As TradEConnectUC.SingaporePlace.frmSingaporePlace
     Private mbolItemExisted As Boolean = False
     ''' <summary>
     ''' Until MainProgressBar is set, progress goes to this bar, which this panel never adds to its
@@ -265,4 +265,20 @@ Public Class pnlSingaporePlace
     Private Sub mobjSingaporePlace_ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs) Handles mobjSingaporePlace.ObjectChanged
         ObjectHasChange(sender, e)
     End Sub
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdd.Click
+        mobjSingaporePlace = New TradEConnectUC.SingaporePlace
+        mfrmSingaporePlace = New TradEConnectUC.SingaporePlace.frmSingaporePlace(mobjSingaporePlace)
+        mfrmSingaporePlace.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjSingaporePlace = mobjSingaporePlaceMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmSingaporePlace = New TradEConnectUC.SingaporePlace.frmSingaporePlace(mobjSingaporePlace)
+        mfrmSingaporePlace.ShowDialog()
+    End Sub
+#End Region
 End Class

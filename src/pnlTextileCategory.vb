@@ -354,4 +354,20 @@ Public Class pnlTextileCategory
     End Sub
 #End Region
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        mobjTextileCategory = New TradEConnectUC.TextileCategory
+        mfrmTextileCategory = New TextileCategory.frmTextileCategory(mobjTextileCategory)
+        mfrmTextileCategory.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjTextileCategory = mobjTextileCategoryMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmTextileCategory = New TextileCategory.frmTextileCategory(mobjTextileCategory)
+        mfrmTextileCategory.ShowDialog()
+    End Sub
+#End Region
 End Class

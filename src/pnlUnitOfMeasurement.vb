@@ -236,4 +236,20 @@ Public Class pnlUnitOfMeasurement
         ObjectHasChange(sender, e)
     End Sub
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdd.Click
+        mobjUnitOfMeasurement = New TradEConnectUC.UnitOfMeasurement
+        mfrmUnitOfMeasurement = New UnitOfMeasurement.frmUnitOfMeasurement(mobjUnitOfMeasurement)
+        mfrmUnitOfMeasurement.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjUnitOfMeasurement = mobjUnitOfMeasurementMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmUnitOfMeasurement = New UnitOfMeasurement.frmUnitOfMeasurement(mobjUnitOfMeasurement)
+        mfrmUnitOfMeasurement.ShowDialog()
+    End Sub
+#End Region
 End Class
