@@ -200,10 +200,10 @@ Partial Public Class pnlAccount
                     mAccountItems(pintIndex).SubItems.Insert(15, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjAccount.RegistrationDate)))
                 End If
 
-                ' Only status values 1 and 0 are given a label.
+                ' Status 1 is labelled Active; any other value InActive.
                 If mobjAccount.UserLoginStatus = 1 Then
                     mAccountItems(pintIndex).SubItems.Insert(16, New ListViewItem.ListViewSubItem(Nothing, "Active"))
-                ElseIf mobjAccount.UserLoginStatus = 0 Then
+                Else
                     mAccountItems(pintIndex).SubItems.Insert(16, New ListViewItem.ListViewSubItem(Nothing, "InActive"))
                 End If
                 If mobjAccount.UserLastLoginDateTime = CalnoRixConstant.MinDate Then
@@ -296,24 +296,24 @@ Partial Public Class pnlAccount
                     For Each mitmAccount In lvList.Items
                         If Convert.ToString(mitmAccount.Tag) = mobjAccount.UserID Then
                             mitmAccount.SubItems(1).Text = mobjAccount.Name1
-                            mitmAccount.SubItems(1).Text = mobjAccount.Name2
-                            mitmAccount.SubItems(1).Text = mobjAccount.Name3
-                            mitmAccount.SubItems(2).Text = mobjAccount.Address1
-                            mitmAccount.SubItems(3).Text = mobjAccount.Address2
-                            mitmAccount.SubItems(4).Text = mobjAccount.TelephoneNumber
-                            mitmAccount.SubItems(5).Text = mobjAccount.FaxNumber
-                            mitmAccount.SubItems(6).Text = mobjAccount.Email
-                            mitmAccount.SubItems(7).Text = Convert.ToDateTime(mobjAccount.PasswordChangeDate).ToString
-                            mitmAccount.SubItems(8).Text = mobjAccount.Role
-                            mitmAccount.SubItems(9).Text = mobjAccount.Department
-                            mitmAccount.SubItems(10).Text = mobjAccount.Nationality
-                            mitmAccount.SubItems(11).Text = mobjAccount.ICNumber
-                            mitmAccount.SubItems(12).Text = mobjAccount.MailboxID
-                            mitmAccount.SubItems(13).Text = Convert.ToDateTime(mobjAccount.RegistrationDate).ToString
-                            mitmAccount.SubItems(14).Text = CStr(mobjAccount.UserLoginStatus)
-                            mitmAccount.SubItems(15).Text = Convert.ToDateTime(mobjAccount.UserLastLoginDateTime).ToString
-                            mitmAccount.SubItems(16).Text = mobjAccount.UserLastLoginHostName
-                            mitmAccount.SubItems(17).Text = mobjAccount.UserLastLoginHostIP
+                            mitmAccount.SubItems(2).Text = mobjAccount.Name2
+                            mitmAccount.SubItems(3).Text = mobjAccount.Name3
+                            mitmAccount.SubItems(4).Text = mobjAccount.Address1
+                            mitmAccount.SubItems(5).Text = mobjAccount.Address2
+                            mitmAccount.SubItems(6).Text = mobjAccount.TelephoneNumber
+                            mitmAccount.SubItems(7).Text = mobjAccount.FaxNumber
+                            mitmAccount.SubItems(8).Text = mobjAccount.Email
+                            mitmAccount.SubItems(9).Text = Convert.ToDateTime(mobjAccount.PasswordChangeDate).ToString
+                            mitmAccount.SubItems(10).Text = mobjAccount.Role
+                            mitmAccount.SubItems(11).Text = mobjAccount.Department
+                            mitmAccount.SubItems(12).Text = mobjAccount.Nationality
+                            mitmAccount.SubItems(13).Text = mobjAccount.ICNumber
+                            mitmAccount.SubItems(14).Text = mobjAccount.MailboxID
+                            mitmAccount.SubItems(15).Text = Convert.ToDateTime(mobjAccount.RegistrationDate).ToString
+                            mitmAccount.SubItems(16).Text = CStr(mobjAccount.UserLoginStatus)
+                            mitmAccount.SubItems(17).Text = Convert.ToDateTime(mobjAccount.UserLastLoginDateTime).ToString
+                            mitmAccount.SubItems(18).Text = mobjAccount.UserLastLoginHostName
+                            mitmAccount.SubItems(19).Text = mobjAccount.UserLastLoginHostIP
                             Exit For
                         End If
                     Next

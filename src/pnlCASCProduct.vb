@@ -73,7 +73,7 @@ Public Class pnlCASCProduct
                     ' The record is deleted before it leaves the manager and the list, so if
                     ' Delete throws, the row stays visible and the error is shown and logged.
                     objCASCProduct.Delete()
-                    mobjCASCProductMgr.Remove(objCASCProduct.InhouseShortCode)
+                    mobjCASCProductMgr.Remove(objCASCProduct.InhouseShortCode & objCASCProduct.CASCProductCode)
                     lvList.SelectedItems(0).Remove()
                     PaneCaption2.Caption = "CASC Product Code |                                                                                                   Total Record Found : " & lvList.Items.Count.ToString
                 End If
@@ -85,7 +85,7 @@ Public Class pnlCASCProduct
                 For Each objItem In lvList.SelectedItems
                     objCASCProduct = mobjCASCProductMgr.Item(objItem.Tag)
                     objCASCProduct.Delete()
-                    mobjCASCProductMgr.Remove(objCASCProduct.InhouseShortCode)
+                    mobjCASCProductMgr.Remove(objCASCProduct.InhouseShortCode & objCASCProduct.CASCProductCode)
                     objItem.Remove()
                 Next
             End If

@@ -55,7 +55,7 @@ Public Class pnlCustomsProcedureCode
         EditButton_Click(btnEdit, System.EventArgs.Empty)
     End Sub
 
-    Protected Overrides Sub DeleteButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDelete.Click
+    Protected Overrides Sub DeleteButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             ' Does nothing when no item is selected.
             If lvList.SelectedItems.Count > 0 Then

@@ -128,9 +128,9 @@ Public Class pnlHarmoniseSystemCode
                     ' matching SubItems entry.
                     If lv.Columns.Item(iCntCol).Text = "Description_2" Or lv.Columns.Item(iCntCol).Text = "Description_3" Or lv.Columns.Item(iCntCol).Text = "Description_4" Then
                         strDesc1 = ""
+                    Else
                         objWriter.Write(Chr(34) & lv.Items(iCntRow).SubItems(iCntCol).Text.Replace(Chr(34), Chr(34) & Chr(34)) & Chr(34) & ",")
                     End If
-                    objWriter.Write(Chr(34) & lv.Items(iCntRow).SubItems(iCntCol).Text.Replace(Chr(34), Chr(34) & Chr(34)) & Chr(34) & ",")
                 Next
                 objWriter.WriteLine()
             Next

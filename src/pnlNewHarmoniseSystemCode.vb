@@ -108,9 +108,9 @@ Public Class pnlNewHarmoniseSystemCode
                 For col = 0 To lv.Columns.Count - 1
                     If lv.Columns(col).Text = "Description_2" Or lv.Columns(col).Text = "Description_3" Or lv.Columns(col).Text = "Description_4" Then
                         Dim strDesc_234 As String = ""
+                    Else
                         fs.Write("""" & lv.Items(row).SubItems(col).Text.Replace("""", """""") & """,")
                     End If
-                    fs.Write("""" & lv.Items(row).SubItems(col).Text.Replace("""", """""") & """,")
 
                 Next
                 fs.WriteLine()
@@ -314,16 +314,16 @@ Public Class pnlNewHarmoniseSystemCode
                     arlListViewItem(intCounter).SubItems.Insert(36, New ListViewItem.ListViewSubItem(Nothing, mobjHarmonisedSystemCode.ReferenceID))
                     arlListViewItem(intCounter).SubItems.Insert(37, New ListViewItem.ListViewSubItem(Nothing, mobjHarmonisedSystemCode.EffectiveDate))
                     arlListViewItem(intCounter).SubItems.Insert(38, New ListViewItem.ListViewSubItem(Nothing, mobjHarmonisedSystemCode.ExpiryDate))
-
+                    intCounter += 1
                 End If
 
-                intCounter += 1
                 Me.mobjProgressBar.PerformStep()
             Next
 
 
             ' Redrawing is suspended while the whole array is added in one AddRange call, instead
             ' of repainting for each row.
+            ReDim Preserve arlListViewItem(intCounter - 1)
             Me.lvList.BeginUpdate()
             Me.lvList.Items.AddRange(arlListViewItem)
             Me.lvList.EndUpdate()

@@ -334,16 +334,14 @@ Public Class pnlOldHarmoniseSystemCode
                     lvItem(mi).SubItems.Insert(36, New ListViewItem.ListViewSubItem(Nothing, mobjHarmoniseSystemCode.ReferenceID))
                     lvItem(mi).SubItems.Insert(37, New ListViewItem.ListViewSubItem(Nothing, mobjHarmoniseSystemCode.EffectiveDate))
                     lvItem(mi).SubItems.Insert(38, New ListViewItem.ListViewSubItem(Nothing, mobjHarmoniseSystemCode.ExpiryDate))
-
+                    mi += 1
                 End If
-                ' Advances for every entry, skipped or not, so the progress bar takes Count steps
-                ' and ends at Maximum.
-                mi += 1
                 mobjProgressBar.PerformStep()
             Next
 
             ' The whole batch is added between BeginUpdate and EndUpdate, so the list repaints
             ' once.
+            ReDim Preserve lvItem(mi - 1)
             Me.lvList.BeginUpdate()
             lvList.Items.AddRange(lvItem)
             Me.lvList.EndUpdate()

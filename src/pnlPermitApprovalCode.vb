@@ -40,7 +40,7 @@ Public Class pnlPermitApprovalCode
   Private Sub EditToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditToolStripMenuItem.Click
     Me.EditButton_Click(btnEdit, EventArgs.Empty)
   End Sub
-  Protected Overrides Sub DeleteButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelete.Click
+  Protected Overrides Sub DeleteButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
     'Delete Permit Approval Code
     Try
       Dim intRemove As DialogResult

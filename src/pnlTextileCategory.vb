@@ -98,7 +98,7 @@ Public Class pnlTextileCategory
 
                 If dialogresult = Windows.Forms.DialogResult.Yes Then
                     objTextileCategory.Delete()
-                    mobjTextileCategoryMgr.Remove(objTextileCategory.CategoryCode)
+                    mobjTextileCategoryMgr.Remove(objTextileCategory.CategoryCode & objTextileCategory.Country)
                     lvList.SelectedItems(0).Remove()
                 End If
             End If
