@@ -22,7 +22,7 @@ Namespace Global.TradEConnectUC
             mstrTable = strTable
             mstrKeyColumns = strKeyColumns
             For Each objProperty As PropertyInfo In Me.GetType().GetProperties()
-                If objProperty.CanWrite AndAlso objProperty.GetIndexParameters().Length = 0 Then
+                If objProperty.CanWrite AndAlso objProperty.GetIndexParameters().Length = 0 AndAlso objProperty.DeclaringType IsNot GetType(BusinessBase) Then
                     If objProperty.PropertyType Is GetType(String) Then objProperty.SetValue(Me, "", Nothing)
                     If objProperty.PropertyType Is GetType(Date) Then objProperty.SetValue(Me, CalnoRixConstant.MinDate, Nothing)
                 End If

@@ -25,6 +25,7 @@ Namespace Global.CalnoRix.Windows.Control.Base
             PaneCaption1.Dock = DockStyle.Top
             PaneCaption1.Font = New Font(Font, FontStyle.Bold)
             PaneCaption2.Dock = DockStyle.Top
+            lvList.Name = "lvList"
             lvList.View = View.Details
             lvList.FullRowSelect = True
             lvList.HideSelection = False

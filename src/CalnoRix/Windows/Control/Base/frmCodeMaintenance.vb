@@ -40,6 +40,7 @@ Namespace Global.CalnoRix.Windows.Control.Base
             pnlButtons.FlowDirection = FlowDirection.RightToLeft
             pnlButtons.Height = 34
             btnSave.Text = "&Save"
+            btnSave.Name = "btnSave"
             btnCancel.Text = "&Cancel"
             btnCancel.DialogResult = DialogResult.Cancel
             pnlButtons.Controls.AddRange(New System.Windows.Forms.Control() {btnCancel, btnSave})

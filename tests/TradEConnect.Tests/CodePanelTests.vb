@@ -1,0 +1,178 @@
+Imports System.Windows.Forms
+Imports TradEConnectDC
+Imports TradEConnectUC
+
+''' <summary>The code-table panels as frmMain's Navigate runs them (LoadTitle, LoadList), over their records and managers.</summary>
+Public Class CodePanelTests
+
+    Public Sub New()
+        DBHelper.EnsureDatabase()
+    End Sub
+
+    Private Shared Function NewCode() As String
+        Return "T" & Guid.NewGuid().ToString("N").Substring(0, 8).ToUpper()
+    End Function
+
+    Private Shared Function List(ByVal pnlPanel As Control) As ListView
+        Return CType(pnlPanel.Controls.Find("lvList", True)(0), ListView)
+    End Function
+
+    Private Shared Function Row(ByVal pnlPanel As Control, ByVal strTag As String) As ListViewItem
+        For Each lviItem As ListViewItem In List(pnlPanel).Items
+            If Convert.ToString(lviItem.Tag) = strTag Then Return lviItem
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub CountryPanelAddsThroughItsEditFormThenEditsAndDeletes()
+        Dim strCode As String = NewCode()
+        Using pnlPanel As New pnlCountry, tmrForm As New Timer With {.Interval = 200}
+            pnlPanel.LoadTitle()
+            pnlPanel.LoadList()
+            ' The Add button opens Country.frmCountry; fill it in and save, as a user would.
+            AddHandler tmrForm.Tick, Sub()
+                                         For Each frmOpen As Form In Application.OpenForms
+                                             If TypeOf frmOpen Is TradEConnectUC.Country.frmCountry Then
+                                                 tmrForm.Stop()
+                                                 frmOpen.Controls.Find("txtCountryCode", True)(0).Text = strCode
+                                                 frmOpen.Controls.Find("txtCountryName", True)(0).Text = "Testland"
+                                                 CType(frmOpen.Controls.Find("txtPOImportIndicator", True)(0), CheckBox).Checked = True
+                                                 CType(frmOpen.Controls.Find("btnSave", True)(0), Button).PerformClick()
+                                                 Exit For
+                                             End If
+                                         Next
+                                     End Sub
+            tmrForm.Start()
+            CType(pnlPanel.Controls.Find("btnAdd", True)(0), Button).PerformClick()
+            Assert.Equal("Testland", Row(pnlPanel, strCode).SubItems(1).Text)
+            Assert.Equal("Testland", Convert.ToString(DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code WHERE Country_Code = @p0", strCode)))
+
+            Dim objCountry As TradEConnectUC.Country = CountryMgr.GetInstance().Item(strCode)
+            Assert.True(objCountry.POImportIndicator)
+            objCountry.CountryName = "Renamed"
+            objCountry.Update()
+            pnlPanel.ObjectHasChange(objCountry, New ChangedEventArgs(ChangedEventArgs.eChange.ItemEdit))
+            Assert.Equal("Renamed", Row(pnlPanel, strCode).SubItems(1).Text)
+
+            objCountry.Delete()
+            pnlPanel.LoadTitle()
+            pnlPanel.LoadList()
+            Assert.Null(Row(pnlPanel, strCode))
+            Assert.Null(CountryMgr.GetInstance().Item(strCode))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClordPanelListsSortedAndFollowsObjectChanged()
+        Dim strCode As String = NewCode()
+        Dim objCategory As New TradEConnectUC.TextileCategory With {.CategoryCode = strCode, .Country = "SG", .UOM = "KGM", .Desc1 = "Cotton"}
+        objCategory.Save()
+        Call New TradEConnectUC.TextileCategory With {.CategoryCode = strCode, .Country = "AA"}.Save()
+        Using pnlPanel As New pnlTextileCategory
+            pnlPanel.LoadTitle()
+            pnlPanel.LoadList()
+            Dim lvRows As ListView = List(pnlPanel)
+            For intIndex As Integer = 1 To lvRows.Items.Count - 1
+                Assert.True(String.Compare(lvRows.Items(intIndex - 1).Text, lvRows.Items(intIndex).Text, StringComparison.CurrentCultureIgnoreCase) <= 0)
+            Next
+            Assert.Equal("Cotton", Row(pnlPanel, strCode & "SG").SubItems(5).Text)
+            objCategory.Desc1 = "Silk"
+            objCategory.Update()
+            pnlPanel.ObjectHasChange(objCategory, New ChangedEventArgs(ChangedEventArgs.eChange.Modify))
+            Assert.Equal("Silk", Row(pnlPanel, strCode & "SG").SubItems(5).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ManagersKeyRecordsByTheirWholeKeyAndAnswerNothingForUnknownKeys()
+        Dim strCode As String = NewCode()
+        Dim objCASC As New CASCProductLinkHS With {.InhouseShortCode = strCode, .CASCProductCode = "P1", .CASCProductQuantity = 2.5, .ImportIndicator = True}
+        objCASC.Save()
+        Dim objCustoms As New CustomsProcedureCodeLinkHS With {.InhouseShortCode = strCode, .AdditionalProcedureCode = "A1", .CustomsProcedureCode = "C1"}
+        objCustoms.CustomsProcessingCodeLinkHSs.Add(New CustomsProcessingCodeLinkHS With {.ProcessingCodeOne = "P01", .ProcessingCodeTwo = "P02"})
+        objCustoms.Save()
+        Call New SingaporePlace With {.InhouseShortCode = strCode, .PlaceCode = "X1"}.Save()
+
+        CASCProductLinkHSMgr.GetInstanceRefresh()
+        Dim objLoaded As CASCProductLinkHS = CASCProductLinkHSMgr.GetInstance().Item(strCode & "P1")
+        Assert.Equal(2.5, objLoaded.CASCProductQuantity)
+        Assert.True(objLoaded.ImportIndicator)
+        Assert.Null(CASCProductLinkHSMgr.GetInstance().Item(strCode))
+        CASCProductLinkHSMgr.GetInstance().Remove(strCode & "P1")
+        Assert.Null(CASCProductLinkHSMgr.GetInstance().Item(strCode & "P1"))
+
+        CustomsProcedureCodeMgr.GetInstanceRefresh()
+        Dim objCode As CustomsProcedureCodeLinkHS = CustomsProcedureCodeMgr.GetInstance().Item(strCode & "A1C1")
+        Assert.Equal("P02", objCode.CustomsProcessingCodeLinkHSs(0).ProcessingCodeTwo)
+        Assert.Same(objCode, CustomsProcedureCodeMgr.GetInstance().Item(strCode & "A1C1"))
+        SingaporePlaceMgr.GetInstanceRefresh()
+        Dim bolFound As Boolean
+        For Each objEntry As DictionaryEntry In SingaporePlaceMgr.GetInstance()
+            If CStr(objEntry.Key) = strCode & "X1" Then bolFound = TypeOf objEntry.Value Is SingaporePlace
+        Next
+        Assert.True(bolFound)
+    End Sub
+
+    <Fact>
+    Public Sub HarmonisedPanelsSkipBlankCodesAndExportAlignedCsv()
+        Dim strCode As String = NewCode()
+        DBHelper.ExecuteNonQuery("CREATE TABLE IF NOT EXISTS ttec_harmonise_system_code_ahtn2022 AS SELECT * FROM ttec_harmonise_system_code WHERE 0")
+        DBHelper.ExecuteNonQuery("INSERT INTO ttec_harmonise_system_code_ahtn2022 (Inhouse_Short_Code, HS_Code) VALUES ('  ', 'BLANK'), (@p0, '01012100')", strCode)
+        Call New TradEConnectUC.HarmoniseSystemCode With {.InhouseShortCode = strCode, .HSCode = "01012100", .Description1 = "Horses", .Description2 = "pure-bred"}.Save()
+        Using pnlNew As New pnlNewHarmoniseSystemCode, pnlLive As New pnlHarmoniseSystemCode
+            pnlNew.LoadTitle()
+            pnlNew.LoadList()
+            Assert.NotNull(Row(pnlNew, strCode))
+            pnlLive.LoadTitle()
+            pnlLive.LoadList()
+            Dim strFile As String = Path.GetTempFileName()
+            Assert.True(pnlLive.ExportListViewToCSV(strFile, List(pnlLive)))
+            Dim strLines() As String = File.ReadAllLines(strFile)
+            Assert.Equal(strLines(0).Split(","c).Length, strLines(1).Split(","c).Length)
+            Assert.DoesNotContain("pure-bred", File.ReadAllText(strFile))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReportViewerShowsPartyAndCurrencyReportsTheirPanelsWrite()
+        Dim strCode As String = NewCode()
+        Call New TradEConnectUC.PartyTrader With {.InhouseShortCode = strCode, .CompanyCRNumber = "UEN" & strCode, .CompanyName1 = "A & B Pte"}.Save()
+        Using pnlParty As New pnlPartyTrader
+            Dim strTitle As String = ""
+            pnlParty.LoadTitle(strTitle)
+            pnlParty.LoadUENPartyTraderXML()
+            Using frmViewer As New CLord.Windows.Control.Base.frmReportViewer("PartyUEN", False)
+                Assert.Contains(frmViewer.ReportTable.Rows.Cast(Of DataRow)(), Function(drRow) CStr(drRow("CompanyName1")) = "A & B Pte")
+            End Using
+        End Using
+
+        Dim strCurrency As String = strCode.Substring(0, 3)
+        Call New CurrencyExchangeRate With {.CurrencyCode = strCurrency, .ExchangeRate = 1.1}.Save()
+        Call New CurrencyExchangeRate With {.CurrencyCode = strCurrency, .ExchangeRate = 1.2}.Save()
+        Using pnlRates As New pnlCurrencyExchangeRate, pnlOld As New pnlOldCurrencyExchangeRate
+            Dim strTitle As String = ""
+            pnlRates.LoadTitle(strTitle)
+            pnlRates.LoadList(True)
+            Assert.Equal("Current - Currency Exchange Rate", strTitle)
+            pnlRates.LoadXML()
+            Using frmViewer As New CalnoRix.Windows.Control.Base.frmReportViewer("Currency", False)
+                Assert.Contains(frmViewer.ReportTable.Rows.Cast(Of DataRow)(), Function(drRow) CStr(drRow("CurrencyCode")) = strCurrency AndAlso CStr(drRow("ExchangeRate")) = "1.2")
+            End Using
+            pnlOld.LoadTitle(strTitle)
+            pnlOld.LoadList()
+            Assert.Equal("1.1", List(pnlOld).Items.Cast(Of ListViewItem)().First(Function(lviItem) lviItem.Text = strCurrency).SubItems(2).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeleteOldExchangeRatesRemovesOnlyThoseOlderThanThirtyDays()
+        Dim strCurrency As String = NewCode().Substring(1, 3)
+        DBHelper.ExecuteNonQuery("INSERT INTO ttec_currency_exchange_rate_old (Currency_Code, Exchange_Rate, Time_Stamp) VALUES (@p0, 1, @p1), (@p0, 2, @p2)", _
+            strCurrency, Now.AddDays(-31), Now.AddDays(-29))
+        Using pnlOld As New pnlOldCurrencyExchangeRate
+            pnlOld.DeleteOldExchangeRates()
+        End Using
+        Assert.Equal(2.0, CDbl(DBHelper.ExecuteScalar("SELECT SUM(Exchange_Rate) FROM ttec_currency_exchange_rate_old WHERE Currency_Code = @p0", strCurrency)))
+    End Sub
+End Class
