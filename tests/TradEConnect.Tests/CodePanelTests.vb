@@ -175,4 +175,24 @@ Public Class CodePanelTests
         End Using
         Assert.Equal(2.0, CDbl(DBHelper.ExecuteScalar("SELECT SUM(Exchange_Rate) FROM ttec_currency_exchange_rate_old WHERE Currency_Code = @p0", strCurrency)))
     End Sub
+    <Fact>
+    Public Sub AccountPanelListsAnyLoginStatusAndRewritesEachColumnOnUpdate()
+        Dim strUser As String = NewCode()
+        Dim objAccount As New Account(strUser) With {.Name1 = "First", .Role = "ADM"}
+        objAccount.Save()
+        DBHelper.ExecuteNonQuery("UPDATE ttec_account SET User_Login_Status = 2 WHERE User_ID = @p0", strUser)
+        Using pnlPanel As New pnlAccount
+            pnlPanel.LoadTitle()
+            pnlPanel.LoadList()
+            Dim lviRow As ListViewItem = Row(pnlPanel, strUser)
+            Assert.Equal("InActive", lviRow.SubItems(16).Text)
+            objAccount.Name2 = "Second"
+            objAccount.Email = "user@example.com"
+            objAccount.Update()
+            pnlPanel.ObjectHasChange(objAccount, New ChangedEventArgs(ChangedEventArgs.eChange.Update))
+            Assert.Equal("First", lviRow.SubItems(1).Text)
+            Assert.Equal("Second", lviRow.SubItems(2).Text)
+            Assert.Equal("user@example.com", lviRow.SubItems(8).Text)
+        End Using
+    End Sub
 End Class
