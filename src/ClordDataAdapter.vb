@@ -3,7 +3,7 @@ Imports TradEConnectUC
 Imports System.Xml
 Imports TradEPermit.UC
 
-Partial Public Class ClordDataAdapter
+Partial Public Class CalnorixDataAdapter
     Private mobjAccount As TradEConnectUC.Account
 
     Public Property Account() As TradEConnectUC.Account

@@ -170,7 +170,7 @@ Partial Class frmLogin
         '
         'pbxCalnoRixLogo
         '
-        Me.pbxCalnoRixLogo.Image = My.Resources.Resources.CalnoRix_Logo
+        Me.pbxCalnoRixLogo.Image = My.Resources.Resources.CLord_Logo
         Me.pbxCalnoRixLogo.Location = New System.Drawing.Point(8, 72)
         Me.pbxCalnoRixLogo.Name = "pbxCalnoRixLogo"
         Me.pbxCalnoRixLogo.Size = New System.Drawing.Size(300, 56)

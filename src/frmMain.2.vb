@@ -17,9 +17,9 @@ Partial Public Class frmMain
        ''' events from either side reach this window.
        ''' </summary>
        Private WithEvents mobjPartyTrader As TradEConnectUC.PartyTrader
-       Private WithEvents mfrmPartyTrader As PartyTrader.frmPartyTrader
+       Private WithEvents mfrmPartyTrader As TradEConnectUC.PartyTrader.frmPartyTrader
        Private WithEvents mobjHarmoniseSystemCode As TradEConnectUC.HarmoniseSystemCode
-       Private WithEvents mfrmHarmoniseSystemCode As HarmoniseSystemCode.frmHarmoniseSystemCode
+       Private WithEvents mfrmHarmoniseSystemCode As TradEConnectUC.HarmoniseSystemCode.frmHarmoniseSystemCode
        Private WithEvents mobjCustomsProcedureCode As TradEConnectUC.CustomsProcedureCodeLinkHS
        Private WithEvents mfrmCustomsProcedureCode As CustomsProcedureCode.frmCustomsProcedureCode
 

@@ -85,7 +85,7 @@ Partial Public Class frmMain
     ''' changes come before login, and the data updates come after login because they use the
     ''' logged-in company. Every End terminates the process at once without running the rest.
     ''' </summary>
-    Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Hide the application form
         Me.Visible = False
 
@@ -218,7 +218,7 @@ Partial Public Class frmMain
         End If
 
         'Added on 25 May 2020 for upgrade
-        If CalnoRix.Utilities.CalnoRixRegReader.getDatabaseType = "SQLite" And bolTerminalService = True Then
+        If CalnoRix.Utilities.CalnoRixRegReader.getDatabaseType = "SQLite" And pbolIsTS = True Then
             tsmItemUpdateExchangeRate.Enabled = False
             tsmItemPrinterSetup.Enabled = False
             tsmPurgeFiles.Enabled = False
@@ -275,7 +275,7 @@ Partial Public Class frmMain
         frmLogin.ShowDialog()
         ' Cancel flags the backup instance and ends the process, so a cancelled login never
         ' reaches the main window.
-        If frmLogin.DialogResult = Windows.Forms.DialogResult.Cancel Then
+        If frmLogin.DialogResult = System.Windows.Forms.DialogResult.Cancel Then
             'Added on 16 Jan 2019 for Backup TUR
             frmLogin = Nothing
             AppPublicVariables.mbolBackupInstance = True

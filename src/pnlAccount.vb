@@ -125,7 +125,7 @@ Partial Public Class pnlAccount
         Try
             ' The manager is refreshed before the list is rebuilt so each timer tick shows current
             ' data.
-            AccountMgr.GetInstanceRefresh()
+            TradEConnectUC.AccountMgr.GetInstanceRefresh()
             Me.lvList.AllowColumnReorder = True
             ' Sorting is by item text (the account's ToString), so row order differs from the
             ' array order built below.
@@ -159,7 +159,7 @@ Partial Public Class pnlAccount
             ' The list is cleared before refilling so reloads replace rows instead of appending
             ' them.
             lvList.Items.Clear()
-            mobjAccountMgr = AccountMgr.GetInstance
+            mobjAccountMgr = TradEConnectUC.AccountMgr.GetInstance
 
             ' The array is sized to exactly the manager count. With no accounts this gives an
             ' empty array, and AddRange adds nothing.

@@ -128,7 +128,7 @@ Public Class pnlCountry
         btnFilters.Enabled = False
         PaneCaption1.Caption = "Maintenance - Country Code"
         PaneCaption2.Caption = "Country Code"
-        Call CountryMgr.GetInstanceRefresh()
+        Call TradEConnectUC.CountryMgr.GetInstanceRefresh()
 
     End Sub
 
@@ -168,7 +168,7 @@ Public Class pnlCountry
             lvList.Items.Clear()
             ' Replaces any manager assigned through the CountryMgr property with the one from
             ' GetInstance on every load.
-            mobjCountryMgr = CountryMgr.GetInstance
+            mobjCountryMgr = TradEConnectUC.CountryMgr.GetInstance
 
             ' With Step set to 1, one PerformStep per country fills the bar exactly at the last
             ' entry.

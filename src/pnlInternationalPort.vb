@@ -18,7 +18,7 @@ Public Class pnlInternationalPort
     Private WithEvents mobjInternationalPort As TradEConnectUC.InternationalPort
     Dim mobjInternationalPortMgr As InternationalPortMgr
     Dim mobjProgressBar As New ProgressBar
-    Dim WithEvents mfrmInternationalPort As frmInternationalPort
+    Dim WithEvents mfrmInternationalPort As InternationalPort.frmInternationalPort
     Dim mbolItemExisted As Boolean = False
 
     Default Public WriteOnly Property InternationalPort(ByVal mobjInternationalPort As TradEConnectUC.InternationalPort) As TradEConnectUC.InternationalPort
@@ -110,7 +110,7 @@ Public Class pnlInternationalPort
         End If
 
         Dim mobjPoint As Point
-        If e.Button = Windows.Forms.MouseButtons.Right Then
+        If e.Button = System.Windows.Forms.MouseButtons.Right Then
             ' The menu position is the click point offset by DisplayRectangle.Location, relative
             ' to lvList. For example, a location of (0,0) and a click at (40,12) shows the menu at
             ' (40,12).

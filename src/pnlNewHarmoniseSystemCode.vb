@@ -4,7 +4,7 @@ Public Class pnlNewHarmoniseSystemCode
     Private WithEvents mobjHarmoniseSystemCode As TradEConnectUC.HarmoniseSystemCode
     Private mobjHarmoniseSystemCodeMgr As TradEConnectUC.NewHarmoniseSystemCodeMgr
     Private WithEvents mobjCASCProduct As TradEConnectUC.CASCProduct
-    Private WithEvents mfrmHarmoniseSystemCode As Global.HarmoniseSystemCode.frmHarmoniseSystemCode
+    Private WithEvents mfrmHarmoniseSystemCode As TradEConnectUC.HarmoniseSystemCode.frmHarmoniseSystemCode
     Private mbolItemExisted As Boolean = False
     Private mobjProgressBar As New ProgressBar
     Private mbolHarmoniseSystemState As Boolean

@@ -15,7 +15,7 @@ Public Class pnlOldHarmoniseSystemCode
     Private WithEvents mobjHarmoniseSystemCode As TradEConnectUC.HarmoniseSystemCode
     Private mobjHarmoniseSystemCodeMgr As TradEConnectUC.OldHarmoniseSystemCodeMgr
     Private WithEvents mobjCASCProduct As TradEConnectUC.CASCProduct
-    Private WithEvents mfrmHarmoniseSystemCode As HarmoniseSystemCode.frmHarmoniseSystemCode
+    Private WithEvents mfrmHarmoniseSystemCode As TradEConnectUC.HarmoniseSystemCode.frmHarmoniseSystemCode
     Private mbolItemExisted As Boolean = False
 
     Private mobjProgressBar As New ProgressBar

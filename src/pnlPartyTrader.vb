@@ -27,7 +27,7 @@ Public Class pnlPartyTrader
     ''' <summary>
     ''' Held WithEvents so the Closed handler below can release it.
     ''' </summary>
-    Private WithEvents mfrmPartyTrader As frmPartyTrader
+    Private WithEvents mfrmPartyTrader As PartyTrader.frmPartyTrader
     Private mobjAccount As TradEConnectUC.Account
     Private mbolFileCreated As Boolean = False
     ''' <summary>
@@ -203,7 +203,7 @@ Public Class pnlPartyTrader
         PaneCaption2.Caption = "UEN Party/Trader Profile"
         mstrCaption = "UEN Party/Trader Profile"
 
-        PartyTraderMgr.GetInstanceRefresh()
+        TradEConnectUC.PartyTraderMgr.GetInstanceRefresh()
     End Sub
     ''' <summary>
     ''' Rebuilds the whole list from the PartyTraderMgr instance and shows the record count in the
@@ -266,7 +266,7 @@ Public Class pnlPartyTrader
             ' Cleared before rebuilding so repeated loads do not duplicate rows.
             Me.lvList.Items.Clear()
 
-            mobjPartyTraderMgr = PartyTraderMgr.GetInstance()
+            mobjPartyTraderMgr = TradEConnectUC.PartyTraderMgr.GetInstance()
             ' One PerformStep per record with Step 1. With 5 records the bar moves from 0 to 5.
             Me.mobjProgressBar.Maximum = mobjPartyTraderMgr.Count
             Dim iTmp As Integer
@@ -425,7 +425,7 @@ Public Class pnlPartyTrader
             End If
             Me.lvList.Items.Clear()
 
-            mobjPartyTraderMgr = PartyTraderMgr.GetInstance()
+            mobjPartyTraderMgr = TradEConnectUC.PartyTraderMgr.GetInstance()
             Dim iTmp As Integer
             ' Sized the same way as in LoadList: Count entries, and an empty array when there are
             ' no records.
@@ -705,7 +705,7 @@ Public Class pnlPartyTrader
 
             dt = ds.Tables.Add("tblUENPartyTrader")
 
-            mobjPartyTraderMgr = PartyTraderMgr.GetInstance()
+            mobjPartyTraderMgr = TradEConnectUC.PartyTraderMgr.GetInstance()
 
             dt.Columns.Add("ReportHeader", System.Type.GetType("System.String"))
             dt.Columns.Add("CompanyCRNumber", System.Type.GetType("System.String"))

@@ -10,7 +10,7 @@ Public Class pnlProhibitionOrderType
 
     Private WithEvents mobjProhibitionOrderType As TradEConnectUC.ProhibitionOrderType
     Private mobjProhibitionOrderTypeMgr As TradEConnectUC.ProhibitionOrderTypeMgr
-    Private WithEvents mfrmProhibitionOrderType As ProhibitionOrderType.frmProhibitionOrderType
+    Private WithEvents mfrmProhibitionOrderType As TradEConnectUC.ProhibitionOrderType.frmProhibitionOrderType
     Private mbolItemExisted As Boolean = False
     Private mobjProgressBar As New System.Windows.Forms.ProgressBar
 

@@ -7,7 +7,7 @@ Public Class pnlSingaporePlace
     ''' </summary>
     Private WithEvents mobjSingaporePlace As TradEConnectUC.SingaporePlace
     Private mobjSingaporePlaceMgr As TradEConnectUC.SingaporePlaceMgr
-    Private WithEvents mfrmSingaporePlace As SingaporePlace.frmSingaporePlace
+    Private WithEvents mfrmSingaporePlace As TradEConnectUC.SingaporePlace.frmSingaporePlace
     Private mbolItemExisted As Boolean = False
     ''' <summary>
     ''' Until MainProgressBar is set, progress goes to this bar, which this panel never adds to its

@@ -24,7 +24,7 @@ Public Class pnlTextileCategory
     ''' </summary>
     Private WithEvents mobjTextileCategory As TradEConnectUC.TextileCategory
     Private mobjTextileCategoryMgr As TradEConnectUC.TextileCategoryMgr
-    Private WithEvents mfrmTextileCategory As TextileCategory.frmTextileCategory
+    Private WithEvents mfrmTextileCategory As TradEConnectUC.TextileCategory.frmTextileCategory
     ''' <summary>
     ''' Set to True only when ObjectHasChange throws.
     ''' </summary>

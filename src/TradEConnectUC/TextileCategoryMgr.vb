@@ -1,0 +1,28 @@
+' Placeholder (owned by issue 6): TextileCategoryMgr, with only the members its callers use
+Namespace Global.TradEConnectUC
+
+    Public Class TextileCategoryMgr
+        Implements IEnumerable
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Throw New NotImplementedException("Pending")
+        End Function
+        Public Function Add(ParamArray args() As Object) As Object
+            Throw New NotImplementedException("Pending")
+        End Function
+        Public Function Count(ParamArray args() As Object) As Object
+            Throw New NotImplementedException("Pending")
+        End Function
+        Public Shared Function GetInstance(ParamArray args() As Object) As Object
+            Throw New NotImplementedException("Pending")
+        End Function
+        Public Shared Function GetInstanceRefresh(ParamArray args() As Object) As Object
+            Throw New NotImplementedException("Pending")
+        End Function
+        Public Function Item(ParamArray args() As Object) As Object
+            Throw New NotImplementedException("Pending")
+        End Function
+        Public Function Remove(ParamArray args() As Object) As Object
+            Throw New NotImplementedException("Pending")
+        End Function
+    End Class
+End Namespace
