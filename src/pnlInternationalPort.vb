@@ -18,7 +18,7 @@ Public Class pnlInternationalPort
     Private WithEvents mobjInternationalPort As TradEConnectUC.InternationalPort
     Dim mobjInternationalPortMgr As InternationalPortMgr
     Dim mobjProgressBar As New ProgressBar
-    Dim WithEvents mfrmInternationalPort As frmInternationalPort
+    Dim WithEvents mfrmInternationalPort As InternationalPort.frmInternationalPort
     Dim mbolItemExisted As Boolean = False
 
     Default Public WriteOnly Property InternationalPort(ByVal mobjInternationalPort As TradEConnectUC.InternationalPort) As TradEConnectUC.InternationalPort

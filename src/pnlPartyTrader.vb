@@ -27,7 +27,7 @@ Public Class pnlPartyTrader
     ''' <summary>
     ''' Held WithEvents so the Closed handler below can release it.
     ''' </summary>
-    Private WithEvents mfrmPartyTrader As frmPartyTrader
+    Private WithEvents mfrmPartyTrader As PartyTrader.frmPartyTrader
     Private mobjAccount As TradEConnectUC.Account
     Private mbolFileCreated As Boolean = False
     ''' <summary>
@@ -886,7 +886,7 @@ Public Class pnlPartyTrader
     ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
     Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         mobjPartyTrader = New TradEConnectUC.PartyTrader
-        mfrmPartyTrader = New frmPartyTrader(mobjPartyTrader)
+        mfrmPartyTrader = New PartyTrader.frmPartyTrader(mobjPartyTrader)
         mfrmPartyTrader.ShowDialog()
     End Sub
 
@@ -894,7 +894,7 @@ Public Class pnlPartyTrader
     Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If lvList.SelectedItems.Count = 0 Then Exit Sub
         mobjPartyTrader = mobjPartyTraderMgr.Item(lvList.SelectedItems(0).Tag)
-        mfrmPartyTrader = New frmPartyTrader(mobjPartyTrader)
+        mfrmPartyTrader = New PartyTrader.frmPartyTrader(mobjPartyTrader)
         mfrmPartyTrader.ShowDialog()
     End Sub
 #End Region

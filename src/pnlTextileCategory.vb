@@ -24,7 +24,7 @@ Public Class pnlTextileCategory
     ''' </summary>
     Private WithEvents mobjTextileCategory As TradEConnectUC.TextileCategory
     Private mobjTextileCategoryMgr As TradEConnectUC.TextileCategoryMgr
-    Private WithEvents mfrmTextileCategory As TextileCategory.frmTextileCategory
+    Private WithEvents mfrmTextileCategory As TradEConnectUC.TextileCategory.frmTextileCategory
     ''' <summary>
     ''' Set to True only when ObjectHasChange throws.
     ''' </summary>
@@ -358,7 +358,7 @@ Public Class pnlTextileCategory
     ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
     Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         mobjTextileCategory = New TradEConnectUC.TextileCategory
-        mfrmTextileCategory = New TextileCategory.frmTextileCategory(mobjTextileCategory)
+        mfrmTextileCategory = New TradEConnectUC.TextileCategory.frmTextileCategory(mobjTextileCategory)
         mfrmTextileCategory.ShowDialog()
     End Sub
 
@@ -366,7 +366,7 @@ Public Class pnlTextileCategory
     Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If lvList.SelectedItems.Count = 0 Then Exit Sub
         mobjTextileCategory = mobjTextileCategoryMgr.Item(lvList.SelectedItems(0).Tag)
-        mfrmTextileCategory = New TextileCategory.frmTextileCategory(mobjTextileCategory)
+        mfrmTextileCategory = New TradEConnectUC.TextileCategory.frmTextileCategory(mobjTextileCategory)
         mfrmTextileCategory.ShowDialog()
     End Sub
 #End Region

@@ -65,6 +65,14 @@ Namespace Global.TradEConnectUC
             MyBase.Update()
         End Sub
 
+        ''' <summary>Writes this record under its key, which the code updates pass as its three parts.</summary>
+        Public Overloads Sub Update(ByVal strInhouseShortCode As String, ByVal strAdditionalProcedureCode As String, ByVal strCustomsProcedureCode As String)
+            InhouseShortCode = strInhouseShortCode
+            AdditionalProcedureCode = strAdditionalProcedureCode
+            CustomsProcedureCode = strCustomsProcedureCode
+            Update()
+        End Sub
+
         Public Overrides Sub Delete()
             DeleteProcessingCodes()
             MyBase.Delete()

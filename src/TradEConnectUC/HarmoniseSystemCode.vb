@@ -56,5 +56,19 @@ Namespace Global.TradEConnectUC
         Public Property ReferenceID As String
         Public Property EffectiveDate As Date
         Public Property ExpiryDate As Date
+
+        ''' <summary>Writes the HS code's own row (the code updates pass "HSOnly"; no other scope is used).</summary>
+        Public Overloads Sub Update(ByVal strUpdateScope As String)
+            Update()
+        End Sub
+
+        ''' <summary>The edit form of a Harmonise System Code: adds or updates the record it is given.</summary>
+        Public Class frmHarmoniseSystemCode
+            Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
+
+            Public Sub New(ByVal objRecord As HarmoniseSystemCode)
+                MyBase.New("Harmonise System Code", objRecord, New String() {"InhouseShortCode"})
+            End Sub
+        End Class
     End Class
 End Namespace

@@ -47,5 +47,14 @@ Namespace Global.TradEConnectUC
         Public Property ContactPersonMailbox As String
         Public Property ContactPersonEmail As String
         Public Property Remarks As String
+
+        ''' <summary>The edit form of a UEN Party/Trader Profile: adds or updates the record it is given.</summary>
+        Public Class frmPartyTrader
+            Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
+
+            Public Sub New(ByVal objRecord As PartyTrader)
+                MyBase.New("UEN Party/Trader Profile", objRecord, New String() {"InhouseShortCode"})
+            End Sub
+        End Class
     End Class
 End Namespace

@@ -10,5 +10,14 @@ Namespace Global.TradEConnectUC
 
         Public Property CASCPermitCode As String
         Public Property CASCPermitCondition As String
+
+        ''' <summary>The edit form of a Permit Condition Code: adds or updates the record it is given.</summary>
+        Public Class frmPermitApprovalCode
+            Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
+
+            Public Sub New(ByVal objRecord As PermitApprovalCode)
+                MyBase.New("Permit Condition Code", objRecord, New String() {"CASCPermitCode"})
+            End Sub
+        End Class
     End Class
 End Namespace

@@ -25,5 +25,14 @@ Namespace Global.TradEConnectUC
         Public Property Desc11 As String
         Public Property Desc12 As String
         Public Property Desc13 As String
+
+        ''' <summary>The edit form of a Textile Category Code: adds or updates the record it is given.</summary>
+        Public Class frmTextileCategory
+            Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
+
+            Public Sub New(ByVal objRecord As TextileCategory)
+                MyBase.New("Textile Category Code", objRecord, New String() {"CategoryCode", "Country"})
+            End Sub
+        End Class
     End Class
 End Namespace
