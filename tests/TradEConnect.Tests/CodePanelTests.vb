@@ -70,11 +70,12 @@ Public Class CodePanelTests
         objCategory.Save()
         Call New TradEConnectUC.TextileCategory With {.CategoryCode = strCode, .Country = "AA"}.Save()
         Using pnlPanel As New pnlTextileCategory
+            pnlPanel.CreateControl()
             pnlPanel.LoadTitle()
             pnlPanel.LoadList()
             Dim lvRows As ListView = List(pnlPanel)
             For intIndex As Integer = 1 To lvRows.Items.Count - 1
-                Assert.True(String.Compare(lvRows.Items(intIndex - 1).Text, lvRows.Items(intIndex).Text, StringComparison.CurrentCultureIgnoreCase) <= 0)
+                Assert.True(String.Compare(lvRows.Items(intIndex - 1).Text, lvRows.Items(intIndex).Text, StringComparison.CurrentCultureIgnoreCase) <= 0, lvRows.Items(intIndex - 1).Text & "|" & lvRows.Items(intIndex).Text)
             Next
             Assert.Equal("Cotton", Row(pnlPanel, strCode & "SG").SubItems(5).Text)
             objCategory.Desc1 = "Silk"
