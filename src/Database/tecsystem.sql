@@ -8,3 +8,8 @@ CREATE TABLE IF NOT EXISTS ttec_audit_trail (
 CREATE TABLE IF NOT EXISTS ttec_error_log (
   Error_ID INTEGER PRIMARY KEY AUTOINCREMENT, Error_DateTime DATETIME, Error_Type TEXT, Error_Message TEXT,
   Error_Source TEXT, Stack_Trace TEXT);
+
+-- == backup ==
+CREATE TABLE IF NOT EXISTS ttec_ted_database_maintainence (
+  Backup_Time DATETIME, Scan_Indicator INTEGER, BackUp_Location TEXT, ManualBK_Indicator INTEGER);
+INSERT INTO ttec_ted_database_maintainence (Backup_Time, Scan_Indicator, BackUp_Location, ManualBK_Indicator) VALUES (NULL, 0, '', 0);
