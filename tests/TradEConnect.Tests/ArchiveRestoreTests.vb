@@ -15,8 +15,6 @@ Public Class ArchiveRestoreTests
 
     Public Sub New()
         DBHelper.EnsureDatabase()
-        DBHelper.ExecuteNonQuery("CREATE TABLE IF NOT EXISTS ttec_ted_trade_net_message (Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Message_Type TEXT, Date_Created DATETIME)")
-        DBHelper.ExecuteNonQuery("CREATE TABLE IF NOT EXISTS ttec_ted_header (Job_Number TEXT, CR_Number TEXT, User_ID TEXT, Declarant_ID TEXT)")
     End Sub
 
     <Fact>

@@ -1,16 +1,23 @@
-' Placeholder (owned by issue 7): J# java.io.FileInputStream, as ZipUtility calls it.
-Namespace Global.java.io
+' Stands in for J#'s java.io.FileInputStream (vjslib): reads a file into signed-byte buffers.
+Namespace java.io
     Public Class FileInputStream
-        Public Sub New(ByVal name As String)
-            Throw New NotImplementedException("Pending")
+        Private mobjStream As System.IO.FileStream
+
+        Public Sub New(ByVal strName As String)
+            mobjStream = New System.IO.FileStream(strName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
         End Sub
 
-        Public Function read(ByVal b As SByte(), ByVal off As Integer, ByVal len As Integer) As Integer
-            Throw New NotImplementedException("Pending")
+        ''' <summary>Returns the number of bytes read, or -1 at the end of the file (as Java does).</summary>
+        Public Function read(ByVal sBuff As SByte(), ByVal intOffset As Integer, ByVal intLength As Integer) As Integer
+            Dim bytBuff(intLength - 1) As Byte
+            Dim intRead As Integer = mobjStream.Read(bytBuff, 0, intLength)
+            If intRead <= 0 AndAlso intLength > 0 Then Return -1
+            Buffer.BlockCopy(bytBuff, 0, sBuff, intOffset, intRead)
+            Return intRead
         End Function
 
         Public Sub close()
-            Throw New NotImplementedException("Pending")
+            mobjStream.Dispose()
         End Sub
     End Class
 End Namespace

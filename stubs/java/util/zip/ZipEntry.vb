@@ -1,14 +1,18 @@
-' Placeholder (owned by issue 7): J# java.util.zip.ZipEntry, as ZipUtility calls it.
-Namespace Global.java.util.zip
+' Stands in for J#'s java.util.zip.ZipEntry (vjslib): the name and compression method of one zip entry.
+Namespace java.util.zip
     Public Class ZipEntry
-        Public Shared DEFLATED As Integer = 8
+        Public Const STORED As Integer = 0
+        Public Const DEFLATED As Integer = 8
 
-        Public Sub New(ByVal name As String)
-            Throw New NotImplementedException("Pending")
+        Friend ReadOnly Name As String
+        Friend Method As Integer = DEFLATED
+
+        Public Sub New(ByVal strName As String)
+            Name = strName
         End Sub
 
-        Public Sub setMethod(ByVal method As Integer)
-            Throw New NotImplementedException("Pending")
+        Public Sub setMethod(ByVal intMethod As Integer)
+            Method = intMethod
         End Sub
     End Class
 End Namespace
