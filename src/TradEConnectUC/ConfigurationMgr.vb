@@ -1,12 +1,20 @@
-' Placeholder (owned by issue 3): ConfigurationMgr, with only the members its callers use
 Namespace Global.TradEConnectUC
 
+    ''' <summary>Every Configuration, keyed by CompanyCRNumber; one shared instance, loaded on first use.</summary>
     Public Class ConfigurationMgr
-        Implements IEnumerable
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Throw New NotImplementedException("Pending")
+        Inherits DictionaryBase
+
+        Private Shared mobjInstance As ConfigurationMgr
+
+        Public Shared Function GetInstance() As ConfigurationMgr
+            If mobjInstance Is Nothing Then
+                Dim objMgr As New ConfigurationMgr()
+                For Each objConfig As Configuration In New Configurations(True)
+                    objMgr.Dictionary(objConfig.CompanyCRNumber) = objConfig
+                Next
+                mobjInstance = objMgr
+            End If
+            Return mobjInstance
         End Function
-        Public Property Count As Object
-        Public Shared Property GetInstance As Object
     End Class
 End Namespace

@@ -1,20 +1,26 @@
-' Placeholder (owned by issue 3): Configurations, with only the members its callers use
+Imports TradEConnectDC
+
 Namespace Global.TradEConnectUC
 
+    ''' <summary>The configurations of every company, in CR number order.</summary>
     Public Class Configurations
-        Implements IEnumerable
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Throw New NotImplementedException("Pending")
-        End Function
-        Default Public ReadOnly Property Item(ByVal key As Object) As Object
+        Inherits CollectionBase
+
+        ''' <summary>With bolLoadAll, loads every row of ttec_configuration_code at once.</summary>
+        Public Sub New(ByVal bolLoadAll As Boolean)
+            If Not bolLoadAll Then Return
+            For Each drConfig As DataRow In DBHelper.GetDataTable("SELECT Company_CR_Number FROM ttec_configuration_code " &
+                    "ORDER BY Company_CR_Number").Rows
+                Dim objConfig As New Configuration(CStr(drConfig("Company_CR_Number")))
+                objConfig.LoadRecord()
+                List.Add(objConfig)
+            Next
+        End Sub
+
+        Default Public ReadOnly Property Item(ByVal intIndex As Integer) As Configuration
             Get
-                Throw New NotImplementedException("Pending")
+                Return CType(List(intIndex), Configuration)
             End Get
         End Property
-        Public Sub New()
-        End Sub
-        Public Sub New(ParamArray args() As Object)
-            Throw New NotImplementedException("Pending")
-        End Sub
     End Class
 End Namespace

@@ -1,9 +1,14 @@
-' Placeholder (owned by issue 3): CalnoRixForm, with only the members its callers use
 Namespace Global.CalnoRix.Utilities
 
+    ''' <summary>Window placement helpers for the program's forms.</summary>
     Public Class CalnoRixForm
-        Public Function TB_FillDesktop32(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
+        ''' <summary>
+        ''' Fills the working area of the screen the form is on (the desktop less the task bar). The second
+        ''' argument is not used; the callers pass Nothing.
+        ''' </summary>
+        Public Sub TB_FillDesktop32(ByVal frmTarget As System.Windows.Forms.Form, ByVal objReserved As Object)
+            frmTarget.WindowState = FormWindowState.Normal
+            frmTarget.Bounds = Screen.FromControl(frmTarget).WorkingArea
+        End Sub
     End Class
 End Namespace

@@ -1,7 +1,7 @@
-' Placeholder (owned by issue 3): IConfiguration, with only the members its callers use
 Namespace Global.TradEConnectShared.Interfaces
 
+    ''' <summary>Reads the system configuration of a company.</summary>
     Public Interface IConfiguration
-        Function LoadRecord(ByVal strCompanyCRNumber As String) As TradEConnectShared.Structures.structConfiguration
+        Function LoadRecord(ByVal strCRNumber As String) As Structures.structConfiguration
     End Interface
 End Namespace

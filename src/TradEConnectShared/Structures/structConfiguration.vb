@@ -1,8 +1,11 @@
-' Placeholder (owned by issue 3): structConfiguration, with only the members its callers use
 Namespace Global.TradEConnectShared.Structures
 
+    ''' <summary>One row of ttec_configuration_code, as ConfigurationDC.LoadRecord returns it.</summary>
     Public Structure structConfiguration
-        Public Dummy As Object
-        Public Property GSTRate As Object
+        Public CompanyCRNumber As String
+        Public CompanyName1 As String
+        Public CompanyName2 As String
+        Public CommunicationDirectory As String
+        Public GSTRate As String
     End Structure
 End Namespace

@@ -1,11 +1,12 @@
-' Placeholder (owned by issue 7): HeaderRemarks, with only the members its callers use
 Namespace Global.TradEPermit.UC
 
     Public Class HeaderRemarks
-        Public Property CRNumber As Object
-        Public Property JobNumber As Object
-        Public Property Remarks As Object
-        Public Property SequenceNumber As Object
-        Public Property UserID As Object
+        Inherits PermitRecord
+
+        Public Property CRNumber As String
+        Public Property JobNumber As String
+        Public Property Remarks As String
+        Public Property SequenceNumber As Integer
+        Public Property UserID As String
     End Class
 End Namespace

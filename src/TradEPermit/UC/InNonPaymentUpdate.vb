@@ -1,13 +1,27 @@
-' Placeholder (owned by issue 7): InNonPaymentUpdate, with only the members its callers use
 Namespace Global.TradEPermit.UC
 
+    ''' <summary>An update of an InNonPayment declaration: the declaration as amended and the update part, saved under one job number.</summary>
     Public Class InNonPaymentUpdate
-        Public Property InNonPayment As Object
-        Public Property InNonPaymentUpdate As Object
+        Inherits PermitRecord
+
+        Public ReadOnly Property InNonPayment As InNonPayment
+        Public ReadOnly Property InNonPaymentUpdate As New DeclarationUpdate
+
         Public Sub New()
+            InNonPayment = New InNonPayment()
         End Sub
-        Public Sub New(ParamArray args() As Object)
-            Throw New NotImplementedException("Pending")
+
+        Public Sub New(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String)
+            MyBase.New(strJobNumber, strCRNumber, strUserID)
+            InNonPayment = New InNonPayment(strJobNumber, strCRNumber, strUserID)
+        End Sub
+
+        Public Sub Save()
+            SaveRecord()
+        End Sub
+
+        Public Sub LoadRecord(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String, ByVal strMessageType As String)
+            LoadGraph(strJobNumber, strCRNumber, strUserID)
         End Sub
     End Class
 End Namespace

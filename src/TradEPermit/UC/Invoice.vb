@@ -1,31 +1,32 @@
-' Placeholder (owned by issue 7): Invoice, with only the members its callers use
 Namespace Global.TradEPermit.UC
 
     Public Class Invoice
-        Public Property CRNumber As Object
-        Public Property FreightChargeAmount As Object
-        Public Property FreightChargeCurrencyCode As Object
-        Public Property FreightChargeExchangeRate As Object
-        Public Property FreightChargePercent As Object
-        Public Property InsuranceChargeAmount As Object
-        Public Property InsuranceChargeCurrencyCode As Object
-        Public Property InsuranceChargeExchangeRate As Object
-        Public Property InsuranceChargePercent As Object
-        Public Property InvoiceDate As Object
-        Public Property InvoiceNumber As Object
-        Public Property JobNumber As Object
-        Public Property OtherTaxableChargeAmount As Object
-        Public Property OtherTaxableChargeCurrencyCode As Object
-        Public Property OtherTaxableChargeExchangeRate As Object
-        Public Property OtherTaxableChargePercent As Object
-        Public Property SequenceNumber As Object
-        Public Property SupplierManufacturerCode As Object
-        Public Property SupplierManufacturerName1 As Object
-        Public Property SupplierManufacturerName2 As Object
-        Public Property TotalInvoiceAmount As Object
-        Public Property TotalInvoiceCurrencyCode As Object
-        Public Property TotalInvoiceExchangeRate As Object
-        Public Property UnitPriceTermType As Object
-        Public Property UserID As Object
+        Inherits PermitRecord
+
+        Public Property CRNumber As String
+        Public Property FreightChargeAmount As Double
+        Public Property FreightChargeCurrencyCode As String
+        Public Property FreightChargeExchangeRate As Double
+        Public Property FreightChargePercent As Double
+        Public Property InsuranceChargeAmount As Double
+        Public Property InsuranceChargeCurrencyCode As String
+        Public Property InsuranceChargeExchangeRate As Double
+        Public Property InsuranceChargePercent As Double
+        Public Property InvoiceDate As Date
+        Public Property InvoiceNumber As String
+        Public Property JobNumber As String
+        Public Property OtherTaxableChargeAmount As Double
+        Public Property OtherTaxableChargeCurrencyCode As String
+        Public Property OtherTaxableChargeExchangeRate As Double
+        Public Property OtherTaxableChargePercent As Double
+        Public Property SequenceNumber As Integer
+        Public Property SupplierManufacturerCode As String
+        Public Property SupplierManufacturerName1 As String
+        Public Property SupplierManufacturerName2 As String
+        Public Property TotalInvoiceAmount As Double
+        Public Property TotalInvoiceCurrencyCode As String
+        Public Property TotalInvoiceExchangeRate As Double
+        Public Property UnitPriceTermType As String
+        Public Property UserID As String
     End Class
 End Namespace

@@ -1,17 +1,16 @@
-' Placeholder (owned by issue 7): ItemCASCProduct, with only the members its callers use
 Namespace Global.TradEPermit.UC
 
     Public Class ItemCASCProduct
-        Public Property CASCProductCode As Object
-        Public Property CASCProductQuantity As Object
-        Public Property CASCProductUOM As Object
-        Public Property CRNumber As Object
-        Public Function ItemCASCProductAdditionals(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property ItemNumber As Object
-        Public Property JobNumber As Object
-        Public Property SequenceNumber As Object
-        Public Property UserID As Object
+        Inherits PermitRecord
+
+        Public ReadOnly Property ItemCASCProductAdditionals As New List(Of ItemCASCProductAdditional)
+        Public Property CASCProductCode As String
+        Public Property CASCProductQuantity As Double
+        Public Property CASCProductUOM As String
+        Public Property CRNumber As String
+        Public Property ItemNumber As Integer
+        Public Property JobNumber As String
+        Public Property SequenceNumber As Integer
+        Public Property UserID As String
     End Class
 End Namespace

@@ -1,30 +1,33 @@
-' Placeholder (owned by issue 7): Party, with only the members its callers use
 Namespace Global.TradEPermit.UC
 
     Public Class Party
-        Public Property CRNumber As Object
-        Public Property CityName As Object
-        Public Property CountryCode As Object
-        Public Property CountrySubentity As Object
-        Public Property CountrySubentityCode As Object
-        Public Property ICNumber As Object
-        Public Property JobNumber As Object
-        Public Property Name1 As Object
-        Public Property PartyAddress1 As Object
-        Public Property PartyAddress2 As Object
-        Public Property PartyAddress3 As Object
-        Public Property PartyCRNumber As Object
-        Public Property PartyName1 As Object
-        Public Property PartyName2 As Object
-        Public Property PartyName3 As Object
-        Public Property PostalZone As Object
-        Public Property TelephoneNumber As Object
-        Public Property Type As Object
-        Public Property UserID As Object
+        Inherits PermitRecord
+
+        Public Property CRNumber As String
+        Public Property CityName As String
+        Public Property CountryCode As String
+        Public Property CountrySubentity As String
+        Public Property CountrySubentityCode As String
+        Public Property ICNumber As String
+        Public Property JobNumber As String
+        Public Property Name1 As String
+        Public Property PartyAddress1 As String
+        Public Property PartyAddress2 As String
+        Public Property PartyAddress3 As String
+        Public Property PartyCRNumber As String
+        Public Property PartyName1 As String
+        Public Property PartyName2 As String
+        Public Property PartyName3 As String
+        Public Property PostalZone As String
+        Public Property TelephoneNumber As String
+        Public Property Type As String
+        Public Property UserID As String
+
         Public Sub New()
         End Sub
-        Public Sub New(ParamArray args() As Object)
-            Throw New NotImplementedException("Pending")
+
+        ''' <summary>strKey (job number, CR number, user ID and party type run together) names the party; the callers set each field.</summary>
+        Public Sub New(ByVal strKey As String)
         End Sub
     End Class
 End Namespace

@@ -1,12 +1,13 @@
-' Placeholder (owned by issue 7): SupportingDocRef, with only the members its callers use
 Namespace Global.TradEPermit.UC
 
     Public Class SupportingDocRef
-        Public Property CRNumber As Object
-        Public Property DocumentID As Object
-        Public Property FileName As Object
-        Public Property JobNumber As Object
-        Public Property SequenceNumber As Object
-        Public Property UserID As Object
+        Inherits PermitRecord
+
+        Public Property CRNumber As String
+        Public Property DocumentID As String
+        Public Property FileName As String
+        Public Property JobNumber As String
+        Public Property SequenceNumber As Integer
+        Public Property UserID As String
     End Class
 End Namespace

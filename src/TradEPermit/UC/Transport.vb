@@ -1,29 +1,30 @@
-' Placeholder (owned by issue 7): Transport, with only the members its callers use
 Namespace Global.TradEPermit.UC
 
     Public Class Transport
-        Public Property ArrivalDate As Object
-        Public Property CRNumber As Object
-        Public Property DepartureDate As Object
-        Public Property Direction As Object
-        Public Property DischargePort As Object
-        Public Property FinalDestinationCountry As Object
-        Public Property JobNumber As Object
-        Public Property LoadingFinalPort As Object
-        Public Property LoadingNextPort As Object
-        Public Property LoadingPort As Object
-        Public Property MAWBOUCROBLNumber As Object
-        Public Property NetRegisterTonnage As Object
-        Public Property SequenceNumber As Object
-        Public Property TowingVesselID As Object
-        Public Property TowingVesselName As Object
-        Public Property TransportID As Object
-        Public Property TransportModeCode As Object
-        Public Property UserID As Object
-        Public Property VesselLocationCode As Object
-        Public Property VesselLocationName As Object
-        Public Property VesselName As Object
-        Public Property VesselNationality As Object
-        Public Property VesselType As Object
+        Inherits PermitRecord
+
+        Public Property ArrivalDate As Date
+        Public Property CRNumber As String
+        Public Property DepartureDate As Date
+        Public Property Direction As String
+        Public Property DischargePort As String
+        Public Property FinalDestinationCountry As String
+        Public Property JobNumber As String
+        Public Property LoadingFinalPort As String
+        Public Property LoadingNextPort As String
+        Public Property LoadingPort As String
+        Public Property MAWBOUCROBLNumber As String
+        Public Property NetRegisterTonnage As Double
+        Public Property SequenceNumber As Integer
+        Public Property TowingVesselID As String
+        Public Property TowingVesselName As String
+        Public Property TransportID As String
+        Public Property TransportModeCode As String
+        Public Property UserID As String
+        Public Property VesselLocationCode As String
+        Public Property VesselLocationName As String
+        Public Property VesselName As String
+        Public Property VesselNationality As String
+        Public Property VesselType As String
     End Class
 End Namespace

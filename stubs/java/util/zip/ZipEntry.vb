@@ -1,15 +1,18 @@
-' Placeholder (owned by issue 6): ZipEntry, with only the members its callers use
-Namespace Global.java.util.zip
-
+' Stands in for J#'s java.util.zip.ZipEntry (vjslib): the name and compression method of one zip entry.
+Namespace java.util.zip
     Public Class ZipEntry
-        Public Shared Property DEFLATED As Object
-        Public Sub New()
+        Public Const STORED As Integer = 0
+        Public Const DEFLATED As Integer = 8
+
+        Friend ReadOnly Name As String
+        Friend Method As Integer = DEFLATED
+
+        Public Sub New(ByVal strName As String)
+            Name = strName
         End Sub
-        Public Sub New(ParamArray args() As Object)
-            Throw New NotImplementedException("Pending")
+
+        Public Sub setMethod(ByVal intMethod As Integer)
+            Method = intMethod
         End Sub
-        Public Function setMethod(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
     End Class
 End Namespace

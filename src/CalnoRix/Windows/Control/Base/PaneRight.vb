@@ -13,6 +13,10 @@ Namespace Global.CalnoRix.Windows.Control.Base
         Friend WithEvents btnFilters As New Button
         Friend WithEvents btnPrint As New Button
 
+        Public Sub New()
+            Controls.AddRange(New System.Windows.Forms.Control() {btnAdd, btnEdit, btnPrint, btnFilters, btnDelete, btnDuplicate, lvList, PaneCaption1, PaneCaption2})
+        End Sub
+
         Protected Overridable Sub btnAdd_Click(ByVal sender As Object, ByVal e As EventArgs)
             Throw New NotImplementedException("Pending")
         End Sub
