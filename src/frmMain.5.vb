@@ -282,6 +282,8 @@ Partial Public Class frmMain
             'Modified on 28 Dec 2018 for Max. 5 minutes user unable to access. Force terminate program
             End
         Else
+            ' frmLogin replaces the account it was handed with the one it logged in.
+            mobjAccount = frmLogin.LoginAccount
             Return True
         End If
     End Function

@@ -1,4 +1,65 @@
-' Placeholder (owned by issue 4): frmReportErrors, with only the members its callers use
+Imports System.IO
+Imports CalnoRix.Utilities
+
+''' <summary>
+''' Report errors / technical support: lists the errors the program logged and saves them, with the user's description
+''' of the problem, as a report file in the system directory for the support team.
+''' </summary>
 Public Class frmReportErrors
     Inherits System.Windows.Forms.Form
+
+    Private dgvErrors As New DataGridView With {.ReadOnly = True, .AllowUserToAddRows = False, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells}
+    Private txtDescription As New TextBox With {.Multiline = True, .ScrollBars = ScrollBars.Vertical}
+    Private WithEvents btnSave As New Button
+    Private WithEvents btnClose As New Button
+
+    Public Sub New()
+        Text = "iTradeConnect - Report Errors"
+        StartPosition = FormStartPosition.CenterParent
+        ClientSize = New Size(640, 420)
+        Controls.Add(New Label With {.Text = "Errors logged by the program:", .Location = New Point(12, 8), .AutoSize = True})
+        dgvErrors.SetBounds(12, 28, 616, 220)
+        Controls.Add(New Label With {.Text = "Please describe what you were doing when the problem occurred:", .Location = New Point(12, 256), .AutoSize = True})
+        txtDescription.SetBounds(12, 276, 616, 96)
+        btnSave.Text = "Save Report"
+        btnSave.SetBounds(452, 382, 95, 26)
+        btnClose.Text = "Close"
+        btnClose.SetBounds(553, 382, 75, 26)
+        btnClose.DialogResult = Windows.Forms.DialogResult.Cancel
+        Controls.AddRange(New Control() {dgvErrors, txtDescription, btnSave, btnClose})
+        CancelButton = btnClose
+        Try
+            dgvErrors.DataSource = TradEConnectDC.DBHelper.GetDataTable("SELECT Error_DateTime, Error_Type, Error_Message, Error_Source, Stack_Trace " & _
+                "FROM ttec_error_log ORDER BY Error_ID DESC LIMIT 100")
+        Catch ex As Exception
+            CalnoRixExceptionEvent.LogNoPrompt(ex)
+        End Try
+    End Sub
+
+    ''' <summary>Writes the report file and answers its path.</summary>
+    Public Function SaveReport() As String
+        Dim strFile As String = CalnoRixRegReader.getSystemDirectory & "ErrorReport_" & Now.ToString("yyyyMMddHHmmss") & ".txt"
+        Using objWriter As New StreamWriter(strFile)
+            objWriter.WriteLine("iTradeConnect " & My.Application.Info.Version.ToString & " - error report of " & Now.ToString("yyyy-MM-dd HH:mm:ss"))
+            objWriter.WriteLine("User: " & pstrUserID & "  CR Number: " & pstrCRNumber & "  Host: " & pstrUserLastLoginHostName)
+            objWriter.WriteLine("Description: " & txtDescription.Text)
+            Dim dtErrors As DataTable = TryCast(dgvErrors.DataSource, DataTable)
+            If dtErrors IsNot Nothing Then
+                For Each drError As DataRow In dtErrors.Rows
+                    objWriter.WriteLine(String.Join(" | ", Array.ConvertAll(drError.ItemArray, Function(o As Object) Convert.ToString(o))))
+                Next
+            End If
+        End Using
+        Return strFile
+    End Function
+
+    Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
+        Try
+            MessageBox.Show("The report was saved as " & SaveReport() & "." & vbCrLf & "Please send it to " & pstrAppCompanyEmail & ".", _
+                Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            DialogResult = Windows.Forms.DialogResult.OK
+        Catch ex As Exception
+            MessageBox.Show("TradeConnect Error: " & ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
 End Class
