@@ -1,18 +1,18 @@
-' Placeholder (owned by issue 8): TradEPermit.Outward.frmOutwardDeclaration with the members pnlDataAdapterExplorer, frmMain and pnlMain call.
+' Placeholder (owned by issue 8): frmOutwardDeclaration, with only the members its callers use
 Namespace Global.TradEPermit.Outward
+
     Public Class frmOutwardDeclaration
         Inherits System.Windows.Forms.Form
-
-        Public Property RecordType As String
-        Public Property CRNumber As String
-        Public Property UserID As String
-        Public Property MailboxID As String
-
-        Public Sub New(ByVal objOutward As Global.TradEPermit.UC.Outward)
+        Public Shared Function Bind_Controls(ParamArray args() As Object) As Object
             Throw New NotImplementedException("Pending")
+        End Function
+        Public Shared Property CRNumber As Object
+        Public Shared Property MailboxID As Object
+        Public Shared Property RecordType As Object
+        Public Shared Property UserID As Object
+        Public Sub New()
         End Sub
-
-        Public Sub Bind_Controls()
+        Public Sub New(ParamArray args() As Object)
             Throw New NotImplementedException("Pending")
         End Sub
     End Class

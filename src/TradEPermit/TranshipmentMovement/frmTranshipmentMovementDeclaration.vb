@@ -1,18 +1,18 @@
-' Placeholder (owned by issue 8): TradEPermit.TranshipmentMovement.frmTranshipmentMovementDeclaration with the members pnlDataAdapterExplorer, frmMain and pnlMain call.
+' Placeholder (owned by issue 8): frmTranshipmentMovementDeclaration, with only the members its callers use
 Namespace Global.TradEPermit.TranshipmentMovement
+
     Public Class frmTranshipmentMovementDeclaration
         Inherits System.Windows.Forms.Form
-
-        Public Property RecordType As String
-        Public Property CRNumber As String
-        Public Property UserID As String
-        Public Property MailboxID As String
-
-        Public Sub New(ByVal objTranshipmentMovement As Global.TradEPermit.UC.TranshipmentMovement)
+        Public Function Bind_Controls(ParamArray args() As Object) As Object
             Throw New NotImplementedException("Pending")
+        End Function
+        Public Property CRNumber As Object
+        Public Property MailboxID As Object
+        Public Property RecordType As Object
+        Public Property UserID As Object
+        Public Sub New()
         End Sub
-
-        Public Sub Bind_Controls()
+        Public Sub New(ParamArray args() As Object)
             Throw New NotImplementedException("Pending")
         End Sub
     End Class
