@@ -220,3 +220,7 @@ CREATE TABLE IF NOT EXISTS [ttec_uen_party_trader] ([Inhouse_Short_Code] CHAR(17
 -- Exchange rates: the current list, and the rates it replaced (Time_Stamp = when they moved to the old list).
 CREATE TABLE IF NOT EXISTS [ttec_currency_exchange_rate] ([Currency_Code] CHAR(3) NOT NULL PRIMARY KEY, [Currency_Name] CHAR(50), [Exchange_Rate] FLOAT, [EffectiveDate] DATETIME, [Time_Stamp] DATETIME);
 CREATE TABLE IF NOT EXISTS [ttec_currency_exchange_rate_old] ([Currency_Code] CHAR(3) NOT NULL, [Currency_Name] CHAR(50), [Exchange_Rate] FLOAT, [EffectiveDate] DATETIME, [Time_Stamp] DATETIME);
+-- == backup ==
+CREATE TABLE IF NOT EXISTS ttec_ted_database_maintainence (
+  Backup_Time DATETIME, Scan_Indicator INTEGER, BackUp_Location TEXT, ManualBK_Indicator INTEGER);
+INSERT INTO ttec_ted_database_maintainence (Backup_Time, Scan_Indicator, BackUp_Location, ManualBK_Indicator) VALUES (NULL, 0, '', 0);
