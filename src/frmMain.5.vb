@@ -405,8 +405,8 @@ Partial Public Class frmMain
                         mtvMenu.TopNode.NextVisibleNode.NextVisibleNode.NextVisibleNode.NextNode.NextVisibleNode.NextNode.ForeColor = Color.Gray
                         mtvMenu.TopNode.NextVisibleNode.NextVisibleNode.NextVisibleNode.NextNode.NextVisibleNode.NextNode.NextNode.NextNode.ForeColor = Color.Gray
                     Case "&OUTDEC/OUTUPD - Outward Declaration/ Update Permit"
-                        mtvMenu.TopNode.NextVisibleNode.NextNode.NextVisibleNode.NextNode.NextNode.NextVisibleNode.NextNode.ForeColor = Color.Gray
-                        mtvMenu.TopNode.NextVisibleNode.NextNode.NextVisibleNode.NextNode.NextNode.NextVisibleNode.NextNode.NextNode.NextNode.ForeColor = Color.Gray
+                        mtvMenu.TopNode.NextVisibleNode.NextVisibleNode.NextVisibleNode.NextNode.NextNode.NextVisibleNode.NextNode.ForeColor = Color.Gray
+                        mtvMenu.TopNode.NextVisibleNode.NextVisibleNode.NextVisibleNode.NextNode.NextNode.NextVisibleNode.NextNode.NextNode.NextNode.ForeColor = Color.Gray
                     Case "&TNPDEC/TNPUPD - Transhipment Declaration/ Update Permit"
                         mtvMenu.TopNode.NextVisibleNode.NextVisibleNode.NextVisibleNode.NextNode.NextNode.NextNode.NextVisibleNode.NextNode.ForeColor = Color.Gray
                         mtvMenu.TopNode.NextVisibleNode.NextVisibleNode.NextVisibleNode.NextNode.NextNode.NextNode.NextVisibleNode.NextNode.NextVisibleNode.NextNode.ForeColor = Color.Gray

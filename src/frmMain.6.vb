@@ -404,8 +404,8 @@ Partial Public Class frmMain
           End If
 
           If mnuNew.Text = "&IPTUPD - In Payment Permit Amendment and Refund" And mnuNew.Enabled = False Then
-            Me.PnlMain1.CancellationIPTUPDToolStripMenuItem.Text = mnuNew.Text
-            Me.PnlMain1.CancellationIPTUPDToolStripMenuItem.Enabled = False
+            Me.PnlMain1.InPaymentAmendmentAndRefundToolStripMenuItem.Text = mnuNew.Text
+            Me.PnlMain1.InPaymentAmendmentAndRefundToolStripMenuItem.Enabled = False
           End If
 
           If mnuNew.Text = "&IPTUPD - In Payment Permit Cancellation" And mnuNew.Enabled = False Then

@@ -714,7 +714,7 @@ Public Class pnlMain
     ''' Opens the In Payment reference list for a refund. Its audit entry uses the IPTUPD code, the
     ''' same code as the amendment entry, and only the description tells the two apart.
     ''' </summary>
-    Private Sub RefundIPTUPDToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefundIPTUPDToolStripMenuItem.Click
+    Private Sub RefundIPTUPDToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefundIPTUPDToolStripMenuItem.Click, InPaymentAmendmentAndRefundToolStripMenuItem.Click
         Dim frm As New TradEPermit.Refund.frmRefundReference
         Try
             frm.DisplayCRNumber = AppPublicVariables.pstrCRNumber
