@@ -73,7 +73,7 @@ Public Class pnlCASCProduct
                     ' The record is deleted before it leaves the manager and the list, so if
                     ' Delete throws, the row stays visible and the error is shown and logged.
                     objCASCProduct.Delete()
-                    mobjCASCProductMgr.Remove(objCASCProduct.InhouseShortCode)
+                    mobjCASCProductMgr.Remove(objCASCProduct.InhouseShortCode & objCASCProduct.CASCProductCode)
                     lvList.SelectedItems(0).Remove()
                     PaneCaption2.Caption = "CASC Product Code |                                                                                                   Total Record Found : " & lvList.Items.Count.ToString
                 End If
@@ -85,7 +85,7 @@ Public Class pnlCASCProduct
                 For Each objItem In lvList.SelectedItems
                     objCASCProduct = mobjCASCProductMgr.Item(objItem.Tag)
                     objCASCProduct.Delete()
-                    mobjCASCProductMgr.Remove(objCASCProduct.InhouseShortCode)
+                    mobjCASCProductMgr.Remove(objCASCProduct.InhouseShortCode & objCASCProduct.CASCProductCode)
                     objItem.Remove()
                 Next
             End If
@@ -364,4 +364,20 @@ Public Class pnlCASCProduct
         ObjectHasChange(sender, e)
     End Sub
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        mobjCASCProduct = New TradEConnectUC.CASCProductLinkHS
+        mfrmCASCProduct = New frmCASCProductCode(mobjCASCProduct)
+        mfrmCASCProduct.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjCASCProduct = mobjCASCProductMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmCASCProduct = New frmCASCProductCode(mobjCASCProduct)
+        mfrmCASCProduct.ShowDialog()
+    End Sub
+#End Region
 End Class

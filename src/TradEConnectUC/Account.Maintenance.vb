@@ -1,11 +1,47 @@
-' Placeholder (owned by issue 6): Account's maintenance members, with only the members their callers use
+Imports CalnoRix.Utilities
+
 Namespace Global.TradEConnectUC
 
+    ''' <summary>
+    ''' The maintenance members of Account (User Profile panel): the ObjectChanged event the panel follows, the row
+    ''' text (the user ID) and the edit form frmAccount.
+    ''' </summary>
     Partial Public Class Account
-        Public Event ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs)
 
+        Public Event ObjectChanged(ByVal sender As Object, ByVal e As ChangedEventArgs)
+
+        Private Sub OnObjectChanged(ByVal enmChange As ChangedEventArgs.eChange)
+            RaiseEvent ObjectChanged(Me, New ChangedEventArgs(enmChange))
+        End Sub
+
+        Public Overrides Function ToString() As String
+            Return UserID
+        End Function
+
+        ''' <summary>
+        ''' The edit form of a user profile. A new account takes a password (stored in its encrypted form) and is
+        ''' saved; an edited one is updated. Either way the account reports the change through ObjectChanged.
+        ''' </summary>
         Public Class frmAccount
-            Inherits System.Windows.Forms.Form
+            Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
+
+            Public Sub New(ByVal objRecord As Account)
+                MyBase.New("User Profile", objRecord, New String() {"UserID"}, New String() {"UserID", "Password", "Name1", "Name2", "Name3", _
+                    "Address1", "Address2", "TelephoneNumber", "FaxNumber", "Email", "Role", "AccountTypeForMenu", "Department", "Nationality", _
+                    "ICNumber", "MailboxID", "CRNumber"}.Where(Function(strField) strField <> "Password" OrElse Len(Trim(objRecord.UserID)) = 0).ToArray())
+            End Sub
+
+            Protected Overrides Sub SaveRecord()
+                Dim objAccount As Account = CType(mobjRecord, Account)
+                If mbolNewRecord Then
+                    Dim objPassword As New CalnoRixPassword With {.PasswordToEncrypt = objAccount.Password}
+                    objAccount.Password = objPassword.EncryptPassword()
+                    objAccount.PasswordChangeDate = Now
+                    objAccount.RegistrationDate = Now
+                End If
+                MyBase.SaveRecord()
+                objAccount.OnObjectChanged(If(mbolNewRecord, ChangedEventArgs.eChange.Add, ChangedEventArgs.eChange.Update))
+            End Sub
         End Class
     End Class
 End Namespace

@@ -1,7 +1,6 @@
-' Placeholder (owned by issue 6): CASCProduct, with only the members its callers use
 Namespace Global.TradEConnectUC
 
+    ''' <summary>A CASC product; the HS panels only declare a field of this type.</summary>
     Public Class CASCProduct
-        Public Event ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs)
     End Class
 End Namespace

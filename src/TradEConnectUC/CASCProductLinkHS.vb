@@ -1,40 +1,33 @@
-' Placeholder (owned by issue 6): CASCProductLinkHS, with only the members its callers use
 Namespace Global.TradEConnectUC
 
+    ''' <summary>A CASC product code of an HS short code (ttec_casc_product_code_link_hs), keyed by InhouseShortCode &amp; CASCProductCode.</summary>
     Public Class CASCProductLinkHS
-        Public Event ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs)
-        Public Property CASCProductCode As Object
-        Public Property CASCProductQuantity As Object
-        Public Property CASCProductUOM As Object
-        Public Function Delete(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property Description1 As Object
-        Public Property EXCDDescription As Object
-        Public Property EXControlDepartement As Object
-        Public Property EffectiveDate As Object
-        Public Property ExpiryDate As Object
-        Public Property ExportIndicator As Object
-        Public Property IMCDDescription As Object
-        Public Property IMControlDepartement As Object
-        Public Property ImportIndicator As Object
-        Public Property InhouseShortCode As Object
-        Public Function LoadRecord(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property PreviousReleaseDate As Object
-        Public Property PreviousReleaseNumber As Object
-        Public Property ReferenceID As Object
-        Public Property ReleaseDate As Object
-        Public Property ReleaseNumber As Object
-        Public Function Save(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property TPCDDescription As Object
-        Public Property TPControlDepartement As Object
-        Public Property TranshipmentIndicator As Object
-        Public Function Update(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
+        Inherits BusinessBase
+
+        Public Sub New()
+            MyBase.New("ttec_casc_product_code_link_hs", "Inhouse_Short_Code", "CASC_Product_Code")
+        End Sub
+
+        Public Property InhouseShortCode As String
+        Public Property CASCProductCode As String
+        Public Property CASCProductQuantity As Double
+        Public Property CASCProductUOM As String
+        Public Property Description1 As String
+        Public Property ImportIndicator As Boolean
+        Public Property IMControlDepartement As String
+        Public Property IMCDDescription As String
+        Public Property ExportIndicator As Boolean
+        Public Property EXControlDepartement As String
+        Public Property EXCDDescription As String
+        Public Property TranshipmentIndicator As Boolean
+        Public Property TPControlDepartement As String
+        Public Property TPCDDescription As String
+        Public Property ReleaseNumber As String
+        Public Property ReleaseDate As Date
+        Public Property PreviousReleaseNumber As String
+        Public Property PreviousReleaseDate As Date
+        Public Property ReferenceID As String
+        Public Property EffectiveDate As Date
+        Public Property ExpiryDate As Date
     End Class
 End Namespace

@@ -1,28 +1,7 @@
-' Placeholder (owned by issue 6): InternationalPortMgr, with only the members its callers use
 Namespace Global.TradEConnectUC
 
+    ''' <summary>The cached port codes, keyed by PortCode.</summary>
     Public Class InternationalPortMgr
-        Implements IEnumerable
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Add(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Count(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Shared Function GetInstance(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Shared Function GetInstanceRefresh(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Item(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Remove(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
+        Inherits BusinessMgr(Of InternationalPortMgr, InternationalPort)
     End Class
 End Namespace

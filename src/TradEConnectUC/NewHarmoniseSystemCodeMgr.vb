@@ -1,20 +1,13 @@
-' Placeholder (owned by issue 6): NewHarmoniseSystemCodeMgr, with only the members its callers use
 Namespace Global.TradEConnectUC
 
+    ''' <summary>The cached AHTN2022 HS codes staged before the cut-over (ttec_harmonise_system_code_ahtn2022).</summary>
     Public Class NewHarmoniseSystemCodeMgr
-        Implements IEnumerable
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Add(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property Count As Object
-        Public Shared Function GetInstance(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Shared Function GetInstanceRefresh(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
+        Inherits BusinessMgr(Of NewHarmoniseSystemCodeMgr, HarmoniseSystemCode)
+
+        Protected Overrides ReadOnly Property TableName() As String
+            Get
+                Return "ttec_harmonise_system_code_ahtn2022"
+            End Get
+        End Property
     End Class
 End Namespace

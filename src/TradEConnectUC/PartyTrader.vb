@@ -1,44 +1,60 @@
-' Placeholder (owned by issue 6): PartyTrader, with only the members its callers use
 Namespace Global.TradEConnectUC
 
-    Public Partial Class PartyTrader
-        Public Event ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs)
-        Public Property AirCarrierIndicator As Object
-        Public Property BGIndicator As Object
-        Public Property ClaimantIndicator As Object
-        Public Property CompanyAddress1 As Object
-        Public Property CompanyAddress2 As Object
-        Public Property CompanyAddress3 As Object
-        Public Property CompanyCRNumber As Object
-        Public Property CompanyName1 As Object
-        Public Property CompanyName2 As Object
-        Public Property CompanyName3 As Object
-        Public Property ConsigneeIndicator As Object
-        Public Property ContactPersonEmail As Object
-        Public Property ContactPersonFaxNumber As Object
-        Public Property ContactPersonHandphoneNumber As Object
-        Public Property ContactPersonICNumber As Object
-        Public Property ContactPersonMailbox As Object
-        Public Property ContactPersonName1 As Object
-        Public Property ContactPersonName2 As Object
-        Public Property ContactPersonName3 As Object
-        Public Property ContactPersonNationality As Object
-        Public Property ContactPersonTelephoneNumber As Object
-        Public Property ContactPersonTitle As Object
-        Public Function Delete(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property EndUserIndicator As Object
-        Public Property ExporterIndicator As Object
-        Public Property FreightForwarderIndicator As Object
-        Public Property ImporterIndicator As Object
-        Public Property InhouseShortCode As Object
-        Public Property InterBankGiroIndicator As Object
-        Public Property MeIndicator As Object
-        Public Property Remarks As Object
-        Public Property SeaCarrierIndicator As Object
-        Public Property SupplierImporterRelationship As Object
-        Public Property SupplierManufacturerCode As Object
-        Public Property SupplierManufacturerIndicator As Object
+    ''' <summary>A party or trader (ttec_party_trader, the profile the panels caption "UEN"), keyed by InhouseShortCode.</summary>
+    Public Class PartyTrader
+        Inherits BusinessBase
+
+        Public Sub New()
+            Me.New("ttec_party_trader")
+        End Sub
+
+        Protected Sub New(ByVal strTable As String)
+            MyBase.New(strTable, "Inhouse_Short_Code")
+            Rename("IBG_Indicator", "InterBankGiroIndicator")
+        End Sub
+
+        Public Property InhouseShortCode As String
+        Public Property CompanyCRNumber As String
+        Public Property CompanyName1 As String
+        Public Property CompanyName2 As String
+        Public Property CompanyName3 As String
+        Public Property CompanyAddress1 As String
+        Public Property CompanyAddress2 As String
+        Public Property CompanyAddress3 As String
+        Public Property MeIndicator As Boolean
+        Public Property BGIndicator As String
+        Public Property InterBankGiroIndicator As Boolean
+        Public Property SeaCarrierIndicator As Boolean
+        Public Property AirCarrierIndicator As Boolean
+        Public Property ConsigneeIndicator As Boolean
+        Public Property ImporterIndicator As Boolean
+        Public Property ExporterIndicator As Boolean
+        Public Property SupplierManufacturerIndicator As Boolean
+        Public Property ClaimantIndicator As Boolean
+        Public Property EndUserIndicator As Boolean
+        Public Property FreightForwarderIndicator As Boolean
+        Public Property SupplierImporterRelationship As String
+        Public Property SupplierManufacturerCode As String
+        Public Property ContactPersonTitle As String
+        Public Property ContactPersonName1 As String
+        Public Property ContactPersonName2 As String
+        Public Property ContactPersonName3 As String
+        Public Property ContactPersonNationality As String
+        Public Property ContactPersonICNumber As String
+        Public Property ContactPersonTelephoneNumber As String
+        Public Property ContactPersonHandphoneNumber As String
+        Public Property ContactPersonFaxNumber As String
+        Public Property ContactPersonMailbox As String
+        Public Property ContactPersonEmail As String
+        Public Property Remarks As String
+
+        ''' <summary>The edit form of a UEN Party/Trader Profile: adds or updates the record it is given.</summary>
+        Public Class frmPartyTrader
+            Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
+
+            Public Sub New(ByVal objRecord As PartyTrader)
+                MyBase.New("UEN Party/Trader Profile", objRecord, New String() {"InhouseShortCode"})
+            End Sub
+        End Class
     End Class
 End Namespace

@@ -1,6 +1,6 @@
-' Placeholder (owned by issue 6): the CLord name of CalnoRix.Windows.Control.Base.PaneRight
 Namespace Global.CLord.Windows.Control.Base
 
+    ''' <summary>The CLord name of CalnoRix.Windows.Control.Base.PaneRight.</summary>
     Public Class PaneRight
         Inherits CalnoRix.Windows.Control.Base.PaneRight
     End Class

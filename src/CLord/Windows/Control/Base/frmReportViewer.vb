@@ -1,13 +1,11 @@
-' Placeholder (owned by issue 6): the CLord name of CalnoRix.Windows.Control.Base.frmReportViewer
 Namespace Global.CLord.Windows.Control.Base
 
+    ''' <summary>The CLord name of CalnoRix.Windows.Control.Base.frmReportViewer.</summary>
     Public Class frmReportViewer
         Inherits CalnoRix.Windows.Control.Base.frmReportViewer
-        Public Sub New()
-            MyBase.New()
-        End Sub
-        Public Sub New(ParamArray args() As Object)
-            MyBase.New(args)
+
+        Public Sub New(ByVal strReportName As String, ByVal bolShowGroupTree As Boolean)
+            MyBase.New(strReportName, bolShowGroupTree)
         End Sub
     End Class
 End Namespace
