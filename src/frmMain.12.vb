@@ -491,7 +491,7 @@ Partial Public Class frmMain
 
                     End With
 
-                    Dim objMail As New System.Net.Mail.SmtpClient("mail.vendor.example", 25)
+                    Dim objMail As New System.Net.Mail.SmtpClient(CalnoRix.Utilities.CalnoRixRegReader.getUsefulLink("TradEConnect_SMTP_Server"), CInt(CalnoRix.Utilities.CalnoRixRegReader.getUsefulLink("TradEConnect_SMTP_Port")))
 
                     objMail.DeliveryMethod = System.Net.Mail.SmtpDeliveryMethod.Network
                     Try
@@ -565,7 +565,7 @@ Partial Public Class frmMain
 
                     End With
 
-                    Dim objMail As New System.Net.Mail.SmtpClient("mail.vendor.example", 25)
+                    Dim objMail As New System.Net.Mail.SmtpClient(CalnoRix.Utilities.CalnoRixRegReader.getUsefulLink("TradEConnect_SMTP_Server"), CInt(CalnoRix.Utilities.CalnoRixRegReader.getUsefulLink("TradEConnect_SMTP_Port")))
 
                     objMail.DeliveryMethod = System.Net.Mail.SmtpDeliveryMethod.Network
                     Try
@@ -688,21 +688,20 @@ Partial Public Class frmMain
                 AppPublicVariables.pstrNewCustomUpdateVersion = NewestCustomVersion
                 AppPublicVariables.pstrNewAppUpdateVersion = NewestAppVersion
 
-                ' The versions are held as Strings, so these comparisons are text comparisons,
-                ' character by character, not numeric ones. The combined branch must stay
+                ' The versions are compared part by part as numbers. The combined branch must stay
                 ' first, or the two single-update branches below would hide it.
-                If CurrentAppVersion < NewestAppVersion And CurrentCustomVersion < NewestCustomVersion Then
+                If IsNewerVersion(CurrentAppVersion, NewestAppVersion) And IsNewerVersion(CurrentCustomVersion, NewestCustomVersion) Then
                     strUpdateInformation = "# New Updates is available now." _
                          & ControlChars.NewLine & " - " & "with New improvements..." & ControlChars.NewLine & ControlChars.NewLine _
                          & " # Updates from Customs Circular " & Date.Now.Year & "." _
                          & ControlChars.NewLine & " - " & "Recommended Updates"
 
-                ElseIf CurrentAppVersion < NewestAppVersion Then
+                ElseIf IsNewerVersion(CurrentAppVersion, NewestAppVersion) Then
                     strUpdateInformation = "# New Updates is available now." _
                      & ControlChars.NewLine & " - " & "with New improvements..." & ControlChars.NewLine & ControlChars.NewLine _
                      & "To know more visit http://www.vendor.example"
 
-                ElseIf CurrentCustomVersion < NewestCustomVersion Then
+                ElseIf IsNewerVersion(CurrentCustomVersion, NewestCustomVersion) Then
                     strUpdateInformation = "# New Updates from Customs Circular " & Date.Now.Year & "." _
                    & ControlChars.NewLine & " - " & "Recommended Updates" & ControlChars.NewLine & ControlChars.NewLine _
                   & "To know more visit http://www.vendor.example"

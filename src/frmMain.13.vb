@@ -76,11 +76,11 @@ Partial Public Class frmMain
             '' 4.1.3.1
             pstrNewCustomUpdateVersion = strVerWebCustoms
             pstrNewAppUpdateVersion = strVerWebTradeNet
-            If strVerTradeNet < strVerWebTradeNet And strVerCustoms < strVerWebCustoms Then
+            If IsNewerVersion(strVerTradeNet, strVerWebTradeNet) And IsNewerVersion(strVerCustoms, strVerWebCustoms) Then
                 strNewUpdate = "# New Updates is available now." & vbCrLf & " - with New improvements..." & vbCrLf & vbCrLf & " # Updates from Customs Circular " & System.DateTime.Now.Year & "." & vbCrLf & " - Recommended Updates"
-            ElseIf strVerTradeNet < strVerWebTradeNet Then
+            ElseIf IsNewerVersion(strVerTradeNet, strVerWebTradeNet) Then
                 strNewUpdate = "# New Updates is available now." & vbCrLf & " - with New improvements..." & vbCrLf & vbCrLf & "To know more visit http://www.vendor.example"
-            ElseIf strVerCustoms < strVerWebCustoms Then
+            ElseIf IsNewerVersion(strVerCustoms, strVerWebCustoms) Then
                 strNewUpdate = "# New Updates from Customs Circular " & System.DateTime.Now.Year & "." & vbCrLf & " - Recommended Updates" & vbCrLf & vbCrLf & "To know more visit http://www.vendor.example"
             Else
                 Return False
@@ -114,6 +114,7 @@ Partial Public Class frmMain
     Private Sub tmr_TradEConnectMaintenance_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmr_TradEConnectMaintenance.Tick
         If (Now - TradEConnectAnnouncementStartTime).TotalMinutes >= 60 Then
             tmr_TradEConnectMaintenance.Stop()
+            TradEConnectAnnouncementStartTime = Now
             PerformLiveUpdates()
             tmr_TradEConnectMaintenance.Start()
         End If
@@ -174,11 +175,11 @@ Partial Public Class frmMain
             '' 4.1.3.1
             pstrNewCustomUpdateVersion = strVerWebCustoms
             pstrNewAppUpdateVersion = strVerWebTradeNet
-            If strVerTradeNet < strVerWebTradeNet And strVerCustoms < strVerWebCustoms Then
+            If IsNewerVersion(strVerTradeNet, strVerWebTradeNet) And IsNewerVersion(strVerCustoms, strVerWebCustoms) Then
                 strNewUpdate = "# New Updates is available now." & vbCrLf & " - with New improvements..." & vbCrLf & vbCrLf & " # Updates from Customs Circular " & System.DateTime.Now.Year & "." & vbCrLf & " - Recommended Updates"
-            ElseIf strVerTradeNet < strVerWebTradeNet Then
+            ElseIf IsNewerVersion(strVerTradeNet, strVerWebTradeNet) Then
                 strNewUpdate = "# New Updates is available now." & vbCrLf & " - with New improvements..." & vbCrLf & vbCrLf & "To know more visit http://www.vendor.example"
-            ElseIf strVerCustoms < strVerWebCustoms Then
+            ElseIf IsNewerVersion(strVerCustoms, strVerWebCustoms) Then
                 strNewUpdate = "# New Updates from Customs Circular " & System.DateTime.Now.Year & "." & vbCrLf & " - Recommended Updates" & vbCrLf & vbCrLf & "To know more visit http://www.vendor.example"
             Else
                 Return False
@@ -348,9 +349,7 @@ Partial Public Class frmMain
             If File.Exists(CalnoRixRegReader.getDatabaseDirectory & pstrUserID & "-ann.dat") Then
                 Dim myreader As StreamReader
                 myreader = New StreamReader(CalnoRixRegReader.getDatabaseDirectory & pstrUserID & "-ann.dat")
-                While myreader.Peek <> -1
-                    strAnnouncementCheck = myreader.ReadLine
-                End While
+                strAnnouncementCheck = myreader.ReadToEnd.TrimEnd(ControlChars.Cr, ControlChars.Lf)
                 myreader.Close()
                 myreader = Nothing
             End If
