@@ -1,14 +1,14 @@
-' Placeholder (owned by issue 11): MHXSend, with only the members its callers use
+' Stands in for the TradeNet mailbox-exchange client's send dialog: shows what it was given; no hub is connected.
 Namespace Global.CalnoRixCommunication
 
     Public Class MHXSend
-        Public Function ShowDialog(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Sub New()
+        Inherits Form
+
+        Public Sub New(ByVal strCRNumber As String, ByVal strUserID As String, ByVal strRecipientMailbox As String, ByVal strMailboxID As String, ByVal strMessageStatus As String)
+            MHXStandIn.Build(Me, "TradeNet Send", New String(,) {{"CR Number", strCRNumber}, {"User ID", strUserID},
+                {"Recipient Mailbox", strRecipientMailbox}, {"Mailbox ID", strMailboxID}, {"Message Status", strMessageStatus}})
         End Sub
-        Public Sub New(ParamArray args() As Object)
-            Throw New NotImplementedException("Pending")
-        End Sub
+
     End Class
+
 End Namespace
