@@ -21,7 +21,7 @@ Imports Newtonsoft.Json
 
 Imports CustomsProcedureCodeLinkHS = TradEConnectUC.CustomsProcedureCodeLinkHS
 Imports CustomsProcedureCodeMgr = TradEConnectUC.CustomsProcedureCodeMgr
-Imports CustomsProcedureCodeLinkHSMgr = TradEConnectUC.CustomsProcedureCodeLinkHSMgr
+Imports CustomsProcedureCodeLinkHSMgr = TradEConnectUC.CustomsProcedureCodeMgr
 
 Imports TTPartyTraderTemp = TradEConnectUC.PartyTraderTemp
 Imports TTPartyTraderTempMgr = TradEConnectUC.PartyTraderTempMgr

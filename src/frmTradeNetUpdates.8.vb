@@ -2,6 +2,7 @@ Imports System.Data
 Imports System.Data.OleDb
 Imports System.Data.SqlClient
 Imports CLord.Utilities
+Imports CalnoRix.Utilities.CalnoRixConstant
 Imports System.Data.SQLite
 Imports TradEConnectUC
 Imports cLordCommunication

@@ -1,0 +1,30 @@
+' Placeholder (owned by issue 6): the code-table record, only the members the update forms call.
+Namespace Global.TradEConnectUC
+    Public Class InternationalPort
+        Public Property ReleaseNumber As Object
+        Public Property ReleaseDate As Object
+        Public Property ReferenceID As Object
+        Public Property PreviousReleaseNumber As Object
+        Public Property PreviousReleaseDate As Object
+        Public Property PortName As Object
+        Public Property PortCode As Object
+        Public Property POImportIndicator As Object
+        Public Property POExportIndicator As Object
+        Public Property PODescription As Object
+        Public Property POBothIndicator As Object
+        Public Property ExpiryDate As Object
+        Public Property EffectiveDate As Object
+        Public Sub LoadRecord()
+            Throw New NotImplementedException("Pending")
+        End Sub
+        Public Function Save() As Boolean
+            Throw New NotImplementedException("Pending")
+        End Function
+        Public Function Update() As Boolean
+            Throw New NotImplementedException("Pending")
+        End Function
+        Public Function Delete() As Boolean
+            Throw New NotImplementedException("Pending")
+        End Function
+    End Class
+End Namespace
