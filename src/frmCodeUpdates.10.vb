@@ -39,9 +39,8 @@ Partial Public Class frmCodeUpdates
                             If Len(Convert.ToString(ds.Tables(0).Rows(Cnt)("Place_Code")).Trim) <> 0 Then
                                 objSingaporePlace = New SingaporePlace()
 
-                                ' The lookup uses the short code alone. The place code is compared
-                                ' only later, for ADD.
-                                objSingaporePlace = objSingaporePlaceMgr.Item(Convert.ToString(ds.Tables(0).Rows(Cnt)("Inhouse_Short_Code")).Trim)
+                                ' The lookup uses the short code and the place code, the manager's key.
+                                objSingaporePlace = objSingaporePlaceMgr.Item(Convert.ToString(ds.Tables(0).Rows(Cnt)("Inhouse_Short_Code")).Trim & Convert.ToString(ds.Tables(0).Rows(Cnt)("Place_Code")).Trim)
                                 ' A Nothing result means nothing is stored under this short code.
                                 ' Only a found record is loaded, so the fields compared and copied
                                 ' below hold stored values.
@@ -222,9 +221,8 @@ Partial Public Class frmCodeUpdates
                             If Len(Convert.ToString(ds.Tables(0).Rows(Cnt)("AdditionalProcedureCode")).Trim) <> 0 Then
                                 If Len(Convert.ToString(ds.Tables(0).Rows(Cnt)("CustomsProcedureCode")).Trim) <> 0 Then
 
-                                    ' The lookup uses the short code alone. The two procedure
-                                    ' codes are compared only for ADD.
-                                    objCustomsProcedureCodeLinkHS = objCustomsProcedureCodeMgr.Item(Convert.ToString(ds.Tables(0).Rows(Cnt)("Inhouse_Short_Code")).Trim)
+                                    ' The lookup uses the three codes, the manager's key.
+                                    objCustomsProcedureCodeLinkHS = objCustomsProcedureCodeMgr.Item(Convert.ToString(ds.Tables(0).Rows(Cnt)("Inhouse_Short_Code")).Trim & Convert.ToString(ds.Tables(0).Rows(Cnt)("AdditionalProcedureCode")).Trim & Convert.ToString(ds.Tables(0).Rows(Cnt)("CustomsProcedureCode")).Trim)
                                     If Not objCustomsProcedureCodeLinkHS Is Nothing Then
                                         objCustomsProcedureCodeLinkHS.LoadRecord()
                                     End If

@@ -14,7 +14,7 @@ Partial Public Class frmCodeUpdates
             lblStatusinfo.Text = "Connecting to internet..."
             lblStatusinfo.Update()
             Me.Invalidate()
-            If My.Computer.Network.Ping("www.google.com.sg") = False Then
+            If IsConnectionAvailable("http://www.codeupdates.example/tradenet/codes/AllProductCode.xls") = False Then
                 Me.Cursor = Cursors.Default
                 lblStatusinfo.Text = "You are not connected to the internet." _
                 & vbCrLf & "Please have an internet connection before you can updates the Codes."
@@ -138,7 +138,7 @@ StartLoop:
         Select Case injLoop
             Case 1
                 URL = "http://www.codeupdates.example/tradenet/codes/AllProductCode.xls"
-                whereToSave = mstrDatabasePath & "CASCProductCode.xls"
+                whereToSave = mstrDatabasePath & "AllProductCode.xls"
                 mstrDownloadingFileNameInfo = "CASCProductCode..."
             Case 2
                 URL = "http://www.codeupdates.example/tradenet/codes/CountryPortCode.xls"
@@ -150,7 +150,7 @@ StartLoop:
                 mstrDownloadingFileNameInfo = "CustomsProcedureCode..."
             Case 4
                 URL = "http://www.codeupdates.example/tradenet/codes/HSCode.xls"
-                whereToSave = mstrDatabasePath & "HSCode.xls"
+                whereToSave = mstrDatabasePath & "AllHSCode.xls"
                 mstrDownloadingFileNameInfo = "HSCode..."
             Case 5
                 URL = "http://www.codeupdates.example/tradenet/codes/CountryPortCode.xls"
@@ -254,7 +254,8 @@ StartLoop:
             End If
 
             'Set button state to Download completed!
-            If injLoop <> 1 Then
+            If injLoop = 6 Then
+                mstrImportCASCCode = "CASCProductCode" : mstrImportCountryCode = "CountryCode" : mstrImportCPCCode = "CustomsProcedureCode" : mstrImportHSCode = "HSCode" : mstrImportPortCode = "PortCode" : mstrImportSGPlaceCode = "SGPlaceCode"
                 Dim dlde As New DownloadCompleteSafe(AddressOf DownloadComplete)
                 Invoke(dlde, False)
                 Exit Sub
@@ -280,6 +281,12 @@ StartLoop:
         Dim dat As New DataTable
         Dim fi As FileInfo
         Dim conversion As String
+
+        If Len(mstrImportFilePath) > 0 Then ' Manual: the picked file goes in under the name its table's block below reads
+            conversion = If(Len(mstrImportHSCode) > 0, "AllHSCode.xls", If(Len(mstrImportCASCCode) > 0, "AllProductCode.xls", If(Len(mstrImportCPCCode) > 0, "CustomsProcedureCode.xls", If(Len(mstrImportSGPlaceCode) > 0, "SGPlaceCode.xls", "CountryPortCode.xls"))))
+            If Path.GetFullPath(mstrImportFilePath) <> Path.GetFullPath(mstrDatabasePath & conversion) Then File.Copy(mstrImportFilePath, mstrDatabasePath & conversion, True)
+            mstrImportFilePath = ""
+        End If
 
         If (System.IO.File.Exists(mstrDatabasePath & "AllHSCode.xls") = True And Len(mstrImportHSCode) > 0) Then
             If Len(mstrImportFilePath) > 0 Then
@@ -335,7 +342,7 @@ StartLoop:
             End If
         End If
 
-        If (System.IO.File.Exists(mstrDatabasePath & " ") = True Or Len(mstrImportCPCCode) <> 0) Then
+        If (System.IO.File.Exists(mstrDatabasePath & "CustomsProcedureCode.xls") = True And Len(mstrImportCPCCode) <> 0) Then
             If Len(mstrImportFilePath) > 0 Then
                 mstrDatabasePath = Path.GetDirectoryName(mstrImportFilePath) & "\"
             End If
@@ -378,10 +385,11 @@ StartLoop:
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "SGPlaceCode.xls")
             conversion = FormatFileSize(fi.Length)
             If Not conversion.ToString = "0" Then
-                fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=Nothing)
+                fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
                     Exit Sub
                 End If
+                fn_PerformExecuteOperation("SGPlaceCode", dat)
                 If UpdateWorker.CancellationPending = True Then
                     Exit Sub
                 End If
@@ -428,14 +436,7 @@ StartLoop:
         lblStatusinfo.Text = "Verifying Excel Data file..."
 
         Try
-            ConectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & vstrFileName & ";Extended Properties=Excel 8.0;"
-            MasterConnect = New OleDbConnection(ConectionString) ' establish connection between application and database
-            MasterAdapter = New OleDbDataAdapter("Select top 1 * FROM [Sheet 1$]", MasterConnect) 'Open Connection
-
-            MasterAdapter.Fill(LocalTable)
-            MasterConnect.Close() ' Close Connection
-            MasterAdapter.Dispose() 'Release Resource of adapeater
-            MasterConnect.Dispose() 'Release Resource
+            CalnoRixExcelUtilities.fn_DirectFetchExcelFile(vstrFileName, "Sheet 1", LocalTable) ' ExcelDataReader in place of Jet OLE DB
 
             If LocalTable.Rows.Count = 0 Then
                 Return False
@@ -529,14 +530,7 @@ StartLoop:
         lblStatusinfo.Text = "Verifying data file..."
 
         Try
-            ConectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & vstrFileName & ";Extended Properties=Excel 8.0;"
-            MasterConnect = New OleDbConnection(ConectionString) ' establish connection between application and database
-            MasterAdapter = New OleDbDataAdapter("Select top 1 * FROM [Sheet 1$]", MasterConnect) 'Open Connection
-
-            MasterAdapter.Fill(LocalTable)
-            MasterConnect.Close() ' Close Connection
-            MasterAdapter.Dispose() 'Release Resource of adapeater
-            MasterConnect.Dispose() 'Release Resource
+            CalnoRixExcelUtilities.fn_DirectFetchExcelFile(vstrFileName, "Sheet 1", LocalTable) ' ExcelDataReader in place of Jet OLE DB
 
             If LocalTable.Rows.Count = 0 Then
                 Return False
@@ -638,19 +632,8 @@ StartLoop:
     Private Function fn_DirectFetchExcelFile(ByVal vstrFileName As String, Optional ByRef LDT_Table As DataTable = Nothing) As Boolean
         Dim connCheck As OleDb.OleDbConnection = Nothing
         Try
-            Dim ConectionString As String
-            ConectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & vstrFileName & ";Extended Properties=Excel 8.0;"
-            connCheck = New OleDb.OleDbConnection(ConectionString) ' establish connection between application and database
-            Dim AdapterCheck As New OleDb.OleDbDataAdapter("Select * FROM [Sheet 1$]", connCheck) 'Open Connection
-
-            LDT_Table = New DataTable
-            LDT_Table.Clear()
-            AdapterCheck.Fill(LDT_Table)
-
-            connCheck.Close() ' Close Connection
-            AdapterCheck.Dispose() 'Release Resource of adapeater
+            CalnoRixExcelUtilities.fn_DirectFetchExcelFile(vstrFileName, "Sheet 1", LDT_Table) ' ExcelDataReader in place of Jet OLE DB
         Catch ex As Exception
-            connCheck.Close() ' Close Connection
             TradeEProgressBar.Visible = False
             lblDownload.Text = ""
             lblDownload.Update()

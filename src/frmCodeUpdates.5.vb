@@ -190,7 +190,7 @@ Partial Public Class frmCodeUpdates
 
     ''' <summary>
     ''' Replaces every row in TTEC_HARMONISE_SYSTEM_CODE with the spreadsheet rows, mapped by column
-    ''' position 0 through 43. Any error is reported in a message box and not rethrown.
+    ''' position 0 through 45. Any error is reported in a message box and not rethrown.
     ''' </summary>
     Private Sub UpdateHSCodes(ByVal DtExcelTable As DataTable, ByVal destConnection As SqlConnection, ByVal trans As SqlTransaction)
         ' Holds the first cell of the row being processed, so the error message names the row that
@@ -316,7 +316,7 @@ Partial Public Class frmCodeUpdates
                     End Select
 
                     columnIndex += 1
-                Loop Until columnIndex > 43
+                Loop Until columnIndex > 45
 
                 ' Same cancellation rule: roll back, close, and leave the caller to skip its
                 ' commit.
@@ -450,7 +450,7 @@ Partial Public Class frmCodeUpdates
 
 
                 columnIndex += 1
-            Loop Until columnIndex > 43
+            Loop Until columnIndex > 45
             ' Same cancellation rule: roll back, close, and leave the caller to skip its commit.
             If UpdateWorker.CancellationPending = True Then
                 trans.Rollback()

@@ -91,10 +91,10 @@ Partial Public Class frmCodeUpdates
                         objCASCProductLinkHSMgr = TradEConnectUC.CASCProductLinkHSMgr.GetInstance
                         If Len(Convert.ToString(ds.Tables(0).Rows(intCounter).Item("Inhouse_Short_Code")).Trim) <> 0 Then
                             If Len(Convert.ToString(ds.Tables(0).Rows(intCounter).Item("CASC_Product_Code")).Trim) <> 0 Then
-                                ' The stored record is looked up by Inhouse_Short_Code alone, so
-                                ' it may carry a different CASC_Product_Code than the row. Nothing
-                                ' means no stored record was found.
-                                objCASCProductLinkHS = objCASCProductLinkHSMgr.Item(Convert.ToString(ds.Tables(0).Rows(intCounter).Item("Inhouse_Short_Code")).Trim)
+                                ' The stored record is looked up by Inhouse_Short_Code and
+                                ' CASC_Product_Code, the manager's key. Nothing means no stored
+                                ' record was found.
+                                objCASCProductLinkHS = objCASCProductLinkHSMgr.Item(Convert.ToString(ds.Tables(0).Rows(intCounter).Item("Inhouse_Short_Code")).Trim & Convert.ToString(ds.Tables(0).Rows(intCounter).Item("CASC_Product_Code")).Trim)
                                 If Not objCASCProductLinkHS Is Nothing Then
                                     objCASCProductLinkHS.LoadRecord()
                                 End If
@@ -254,10 +254,7 @@ Partial Public Class frmCodeUpdates
                                                 objCASCProductLinkHS.Update()
                                             End If
                                         End If
-                                    ' DEL removes the record matched by Inhouse_Short_Code
-                                    ' whatever CASC_Product_Code the row carries. The row's
-                                    ' CASC_Product_Code only has to be non-blank for the row to be
-                                    ' processed.
+                                    ' DEL removes the record matched by both codes.
                                     Case "DEL"
                                         If Not objCASCProductLinkHS Is Nothing Then
                                             If objCASCProductLinkHS.InhouseShortCode Is Nothing Then

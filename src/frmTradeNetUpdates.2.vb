@@ -236,8 +236,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
         Dim ExceptionEvent As System.Exception = New System.Exception
 
         Dim ExcelDataSet As New DataTable
-        ' Jet 4.0 with Excel 8.0 reads .xls workbooks and only loads in a 32-bit process. By
-        ' default the first sheet row supplies the column names checked below.
+        ' The first sheet row supplies the column names checked below.
         Dim OleDBConnectionString As String = "Provider=Microsoft.Jet.OLEDB.4.0;" & _
         "Data Source=" & strFileName & ";" & _
         "Extended Properties=Excel 8.0;"
@@ -248,14 +247,9 @@ Partial Public NotInheritable Class frmTradeNetUpdates
         Thread.Sleep(1000)
 
         Try
-            OleDBConnectionObject = New OleDbConnection(OleDBConnectionString)
             ' Only the header names are checked, but the sheet still needs at least one data row,
             ' otherwise the function returns False below.
-            Dim OleDBAdapter As New OleDbDataAdapter("Select top 1 * FROM [Sheet1$]", OleDBConnectionObject)
-            OleDBAdapter.Fill(ExcelDataSet)
-            OleDBConnectionObject.Close()
-            OleDBAdapter.Dispose()
-            OleDBConnectionObject.Dispose()
+            CalnoRixExcelUtilities.fn_DirectFetchExcelFile(strFileName, "Sheet1", ExcelDataSet) ' ExcelDataReader in place of Jet OLE DB
 
             If ExcelDataSet.Rows.Count = 0 Then
                 Exit Function
@@ -421,29 +415,11 @@ Partial Public NotInheritable Class frmTradeNetUpdates
         "Data Source=" & strFileName & ";" & _
         "Extended Properties=Excel 8.0;"
 
-        Dim OleDBConnectionObject As OleDbConnection = New OleDbConnection(OleDBConnectionString)
-        Dim OleDBCmd As OleDbCommand
-
-        OleDBCmd = New OleDbCommand("Select * FROM [Sheet1$]", OleDBConnectionObject)
-
-        Dim OleDBAdapter As New OleDbDataAdapter(OleDBCmd)
-
         Try
-            OleDBConnectionObject.Open()
-            OleDBAdapter.Fill(dtExcelDatas)
+            CalnoRixExcelUtilities.fn_DirectFetchExcelFile(strFileName, "Sheet1", dtExcelDatas) ' ExcelDataReader in place of Jet OLE DB
             dtExcelDatas.TableName = SQLTableName
-        Catch ex As OleDbException
+        Catch ex As Exception
             Me.PaneCaption1.Text = "Code Updates at ImportExcelData,Details : Excel data import error " & ex.Message
-        Finally
-            OleDBConnectionObject.Close()
-            OleDBConnectionObject.Dispose()
-            OleDBConnectionObject = Nothing
-
-            OleDBCmd.Dispose()
-            OleDBCmd = Nothing
-
-            OleDBAdapter.Dispose()
-            OleDBAdapter = Nothing
         End Try
 
 
@@ -552,33 +528,16 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             "Data Source=" & strFileName & ";" & _
             "Extended Properties=Excel 8.0;"
 
-            Dim OleDBConnectionObject As OleDbConnection = New OleDbConnection(OleDBConnectionString)
-            Dim OleDBCmd As OleDbCommand
-
-            OleDBCmd = New OleDbCommand("Select * FROM [" & arr(0) & "$]", OleDBConnectionObject)
-
-            Dim OleDBAdapter As New OleDbDataAdapter(OleDBCmd)
 
             ' A fresh table for every sheet is required. The previous iteration sets dtExcelDatas
             ' to Nothing after a commit, and rows from one sheet must not reach the next table.
             dtExcelDatas = New DataTable
 
             Try
-                OleDBConnectionObject.Open()
-                OleDBAdapter.Fill(dtExcelDatas)
+                CalnoRixExcelUtilities.fn_DirectFetchExcelFile(strFileName, arr(0), dtExcelDatas) ' ExcelDataReader in place of Jet OLE DB
                 dtExcelDatas.TableName = arr(1)
-            Catch ex As OleDbException
+            Catch ex As Exception
                 Me.PaneCaption1.Text = "Code Updates at ImportExcelData,Details : Excel data import error " & ex.Message
-            Finally
-                OleDBConnectionObject.Close()
-                OleDBConnectionObject.Dispose()
-                OleDBConnectionObject = Nothing
-
-                OleDBCmd.Dispose()
-                OleDBCmd = Nothing
-
-                OleDBAdapter.Dispose()
-                OleDBAdapter = Nothing
             End Try
 
             If dtExcelDatas.Rows.Count = 0 Then

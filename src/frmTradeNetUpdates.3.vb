@@ -349,8 +349,8 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     ' cell holding an empty string as the end of the data.
                     If Not dr.Item(0).ToString = DBNull.Value.ToString Then
                         intColoumn = 0
-                        ' Indexes 0 to 43 cover all 44 parameters.
-                        Do While intColoumn <= 43
+                        ' Indexes 0 to 45 cover all 46 parameters.
+                        Do While intColoumn <= 45
                             Select Case intColoumn
                                 ' These indicator columns go through CBool. A null cell here
                                 ' throws InvalidCastException, which leaves the method with the

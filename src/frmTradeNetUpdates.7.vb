@@ -118,7 +118,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     With ds.Tables(0).Rows(li)
                                         objHS.InhouseShortCode = Trim(strRefId)
                                         If Len(Trim(Convert.ToString(.Item("HS_Code")))) Then
-                                            objHS.HSCode = Trim(strRefId)
+                                            objHS.HSCode = Trim(Convert.ToString(.Item("HS_Code")))
                                         Else
                                         End If
                                         ' For text columns, a trimmed value that is empty,
@@ -323,7 +323,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 objHS = New HarmoniseSystemCode
                                 With ds.Tables(0).Rows(li)
                                     objHS.InhouseShortCode = Trim(strRefId)
-                                    objHS.HSCode = Trim(strRefId)
+                                    objHS.HSCode = Trim(Convert.ToString(.Item("HS_Code")))
                                     objHS.SITCCode = Convert.ToString(.Item("SITC_Code"))
                                     objHS.Description1 = Convert.ToString(.Item("Description_1"))
                                     objHS.Description2 = Convert.ToString(.Item("Description_2"))
@@ -437,7 +437,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 With ds.Tables(0).Rows(li)
                                     objHS.InhouseShortCode = Trim(strRefId)
                                     If Len(Trim(Convert.ToString(.Item("HS_Code")))) Then
-                                        objHS.HSCode = Trim(strRefId)
+                                        objHS.HSCode = Trim(Convert.ToString(.Item("HS_Code")))
                                     Else
                                     End If
                                     If Len(Convert.ToString(.Item("SITC_Code")).Trim()) Then
