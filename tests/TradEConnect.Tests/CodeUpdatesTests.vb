@@ -2,6 +2,7 @@ Imports System.Data
 Imports System.Reflection
 
 ''' <summary>Code updates from spreadsheets (frmCodeUpdates and the sheet reader frmMain calls).</summary>
+<Collection("Forms")>
 Public Class CodeUpdatesTests
     Friend Shared Function DataFile(ByVal strName As String) As String
         Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", strName)

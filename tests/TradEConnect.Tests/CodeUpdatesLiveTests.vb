@@ -1,0 +1,58 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports CalnoRix.Utilities
+
+''' <summary>Live code updates: the files come from stubs/WebHost, reached as the program's proxy (what http_proxy does).</summary>
+<Collection("Forms")>
+Public Class CodeUpdatesLiveTests
+    ''' <summary>Starts stubs/WebHost on a free port serving the test Data folder and makes it the web proxy.</summary>
+    Friend Shared Function StartWebHost() As Process
+        Dim objPort As New TcpListener(IPAddress.Loopback, 0)
+        objPort.Start()
+        Dim intPort As Integer = CType(objPort.LocalEndpoint, IPEndPoint).Port
+        objPort.Stop()
+        Dim strExe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "WebHost", "bin", "Debug", "net48", "WebHost.exe"))
+        Dim objHost As Process = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ """ & CodeUpdatesTests.DataFile("") & """ " & intPort) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & intPort)
+        For intTry As Integer = 1 To 50
+            Try
+                Using objClient As New TcpClient("127.0.0.1", intPort)
+                End Using
+                Exit For
+            Catch ex As SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        Return objHost
+    End Function
+
+    <Fact>
+    Public Sub LiveUpdateFetchesEveryFileUnderTheNamesTheImportReads()
+        Dim strDir As String = CalnoRixRegReader.getDatabaseDirectory()
+        For Each strName As String In {"AllProductCode.xls", "CountryPortCode.xls", "CustomsProcedureCode.xls", "AllHSCode.xls", "SGPlaceCode.xls"}
+            If File.Exists(strDir & strName) Then File.Delete(strDir & strName)
+        Next
+        Dim objHost As Process = StartWebHost()
+        Try
+            Using frm As New frmCodeUpdates
+                frm.Show()
+                GetType(frmCodeUpdates).GetMethod("btnUpdate_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Nothing, EventArgs.Empty})
+                Dim lblStatus As Label = CType(CodeUpdatesTests.Member(frm, "_lblStatusinfo"), Label)
+                Dim dtEnd As Date = Now.AddSeconds(60)
+                Do Until lblStatus.Text.Contains("completed successfully") OrElse Now > dtEnd
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                Loop
+                Assert.Contains("completed successfully", lblStatus.Text)
+            End Using
+            Assert.Equal(File.ReadAllBytes(CodeUpdatesTests.CodesFile("HSCode.xls")), File.ReadAllBytes(strDir & "AllHSCode.xls"))
+            Assert.Equal(File.ReadAllBytes(CodeUpdatesTests.CodesFile("AllProductCode.xls")), File.ReadAllBytes(strDir & "AllProductCode.xls"))
+            Assert.True(File.Exists(strDir & "SGPlaceCode.xls"))
+            Assert.True(File.Exists(strDir & "CustomsProcedureCode.xls"))
+        Finally
+            objHost.Kill()
+        End Try
+    End Sub
+End Class
