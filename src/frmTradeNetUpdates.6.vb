@@ -21,7 +21,7 @@ Imports Newtonsoft.Json
 
 Imports CustomsProcedureCodeLinkHS = TradEConnectUC.CustomsProcedureCodeLinkHS
 Imports CustomsProcedureCodeMgr = TradEConnectUC.CustomsProcedureCodeMgr
-Imports CustomsProcedureCodeLinkHSMgr = TradEConnectUC.CustomsProcedureCodeMgr
+Imports CustomsProcedureCodeLinkHSMgr = TradEConnectUC.CustomsProcedureCodeLinkHSMgr
 
 Imports TTPartyTraderTemp = TradEConnectUC.PartyTraderTemp
 Imports TTPartyTraderTempMgr = TradEConnectUC.PartyTraderTempMgr

@@ -78,7 +78,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             Dim li As Integer = 0
             For li = 0 To ds.Tables(0).Rows.Count - 1
 
-                Dim objHS As New HarmoniseSystemCode
+                Dim objHS As New TradEConnectUC.HarmoniseSystemCode
                 Dim iHSMgr As HarmoniseSystemCodeMgr = HarmoniseSystemCodeMgr.GetInstance()
 
                 ' Convert.ToString turns DBNull into an empty string, so a null code is looked up
@@ -97,7 +97,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
 
                     ' A Nothing result is treated as "not stored yet". DirectCast throws if Item
                     ' returns an object of another type.
-                    objHS = DirectCast(iHSMgr.Item(strRefId), HarmoniseSystemCode)
+                    objHS = DirectCast(iHSMgr.Item(strRefId), TradEConnectUC.HarmoniseSystemCode)
 
                     ' LoadRecord runs before the merge because the merge paths keep whatever objHS
                     ' already holds for every blank text column and null rate. A record found here
@@ -320,7 +320,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 ' No record exists for this key, so every column is copied
                                 ' unconditionally. Nulls become empty strings, and the
                                 ' blank-keeps-stored-value rule of the merge paths does not apply.
-                                objHS = New HarmoniseSystemCode
+                                objHS = New TradEConnectUC.HarmoniseSystemCode
                                 With ds.Tables(0).Rows(li)
                                     objHS.InhouseShortCode = Trim(strRefId)
                                     objHS.HSCode = Trim(Convert.ToString(.Item("HS_Code")))

@@ -1,8 +1,13 @@
-' Placeholder (owned by issue 6): the Singapore place data class, only the member the update forms call.
 Namespace Global.TradEConnectDC
+
+    ''' <summary>Data access of the Singapore place codes.</summary>
     Public Class SingaporePlaceDC
+
+        ''' <summary>Every row of ttec_singapore_place_code.</summary>
         Public Function LoadProxy() As DataSet
-            Throw New NotImplementedException("Pending")
+            Dim dsPlaces As New DataSet
+            dsPlaces.Tables.Add(DBHelper.GetDataTable("SELECT * FROM ttec_singapore_place_code"))
+            Return dsPlaces
         End Function
     End Class
 End Namespace

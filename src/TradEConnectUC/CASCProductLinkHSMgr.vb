@@ -1,13 +1,7 @@
-' Placeholder (owned by issue 6): the code-table manager, only the members the update forms call.
 Namespace Global.TradEConnectUC
+
+    ''' <summary>The cached CASC product codes, keyed by InhouseShortCode &amp; CASCProductCode.</summary>
     Public Class CASCProductLinkHSMgr
-        Public Shared Function GetInstance() As CASCProductLinkHSMgr
-            Throw New NotImplementedException("Pending")
-        End Function
-        Default Public ReadOnly Property Item(ByVal strKey As String) As CASCProductLinkHS
-            Get
-                Throw New NotImplementedException("Pending")
-            End Get
-        End Property
+        Inherits BusinessMgr(Of CASCProductLinkHSMgr, CASCProductLinkHS)
     End Class
 End Namespace

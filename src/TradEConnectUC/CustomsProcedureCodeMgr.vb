@@ -1,13 +1,7 @@
-' Placeholder (owned by issue 6): the code-table manager, only the members the update forms call.
 Namespace Global.TradEConnectUC
+
+    ''' <summary>The cached customs procedure codes, keyed by InhouseShortCode &amp; AdditionalProcedureCode &amp; CustomsProcedureCode.</summary>
     Public Class CustomsProcedureCodeMgr
-        Public Shared Function GetInstance() As CustomsProcedureCodeMgr
-            Throw New NotImplementedException("Pending")
-        End Function
-        Default Public ReadOnly Property Item(ByVal strKey As String) As CustomsProcedureCodeLinkHS
-            Get
-                Throw New NotImplementedException("Pending")
-            End Get
-        End Property
+        Inherits BusinessMgr(Of CustomsProcedureCodeMgr, CustomsProcedureCodeLinkHS)
     End Class
 End Namespace

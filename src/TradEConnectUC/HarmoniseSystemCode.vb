@@ -1,62 +1,65 @@
-' Placeholder (owned by issue 6): the code-table record, only the members the update forms call.
 Namespace Global.TradEConnectUC
+
+    ''' <summary>A harmonised system code (ttec_harmonise_system_code), keyed by InhouseShortCode.</summary>
     Public Class HarmoniseSystemCode
-        Public Property TranshipmentIndicator As Object
-        Public Property TranshipmentCADescription As Object
-        Public Property SixDigitAHTNIndicator As Object
-        Public Property SITCCode As Object
-        Public Property ReleaseNumber As Object
-        Public Property ReleaseDate As Object
-        Public Property ReferenceID As Object
-        Public Property PreviousReleaseNumber As Object
-        Public Property PreviousReleaseDate As Object
-        Public Property PreferentialRate As Object
-        Public Property POImportIndicator As Object
-        Public Property POExportIndicator As Object
-        Public Property PODescription As Object
-        Public Property POBothIndicator As Object
-        Public Property OtherTaxRate As Object
-        Public Property Model As Object
-        Public Property InhouseShortCode As Object
-        Public Property ImportIndicator As Object
-        Public Property ImportCADescription As Object
-        Public Property HSUOM As Object
-        Public Property HSType As Object
-        Public Property HSCode As Object
-        Public Property ExportIndicator As Object
-        Public Property ExportCADescription As Object
-        Public Property ExpiryDate As Object
-        Public Property EffectiveDate As Object
-        Public Property DutyRateUOM As Object
-        Public Property DutyRateType As Object
-        Public Property DutyRateDescription As Object
-        Public Property DutyRate3 As Object
-        Public Property DutyRate2Excise As Object
-        Public Property DutyRate1Full As Object
-        Public Property Description9 As Object
-        Public Property Description8 As Object
-        Public Property Description7 As Object
-        Public Property Description6 As Object
-        Public Property Description5 As Object
-        Public Property Description4 As Object
-        Public Property Description3 As Object
-        Public Property Description2 As Object
-        Public Property Description11 As Object
-        Public Property Description10 As Object
-        Public Property Description1 As Object
-        Public Property ControlledIndicator As Object
-        Public Property Brand As Object
-        Public Sub LoadRecord()
-            Throw New NotImplementedException("Pending")
+        Inherits BusinessBase
+
+        Public Sub New()
+            MyBase.New("ttec_harmonise_system_code", "Inhouse_Short_Code")
+            Rename("IM_CA_Description", "ImportCADescription")
+            Rename("EX_CA_Description", "ExportCADescription")
+            Rename("TP_CA_Description", "TranshipmentCADescription")
         End Sub
-        Public Function Save() As Boolean
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Update(Optional ByVal strMode As String = "") As Boolean
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Delete() As Boolean
-            Throw New NotImplementedException("Pending")
-        End Function
+
+        Public Property InhouseShortCode As String
+        Public Property HSCode As String
+        Public Property SITCCode As String
+        Public Property Description1 As String
+        Public Property Description2 As String
+        Public Property Description3 As String
+        Public Property Description4 As String
+        Public Property Description5 As String
+        Public Property Description6 As String
+        Public Property Description7 As String
+        Public Property Description8 As String
+        Public Property Description9 As String
+        Public Property Description10 As String
+        Public Property Description11 As String
+        Public Property HSUOM As String
+        Public Property HSType As String
+        Public Property SixDigitAHTNIndicator As Boolean
+        Public Property Brand As String
+        Public Property Model As String
+        Public Property ControlledIndicator As Boolean
+        Public Property ImportIndicator As Boolean
+        Public Property ExportIndicator As Boolean
+        Public Property TranshipmentIndicator As Boolean
+        Public Property DutyRateDescription As String
+        Public Property DutyRateUOM As String
+        Public Property DutyRateType As String
+        Public Property DutyRate1Full As Double
+        Public Property DutyRate2Excise As Double
+        Public Property DutyRate3 As Double
+        Public Property PreferentialRate As Double
+        Public Property OtherTaxRate As Double
+        Public Property POImportIndicator As Boolean
+        Public Property POExportIndicator As Boolean
+        Public Property POBothIndicator As Boolean
+        Public Property PODescription As String
+        Public Property ImportCADescription As String
+        Public Property ExportCADescription As String
+        Public Property TranshipmentCADescription As String
+        Public Property ReleaseNumber As String
+        Public Property ReleaseDate As Date
+        Public Property PreviousReleaseNumber As String
+        Public Property PreviousReleaseDate As Date
+        Public Property ReferenceID As String
+        Public Property EffectiveDate As Date
+        Public Property ExpiryDate As Date
+
+        ''' <summary>The update as the code-update forms call it ("HSOnly": this record's row).</summary>
+        Public Overloads Sub Update(ByVal strMode As String)
+            Update()
+        End Sub
     End Class
 End Namespace

@@ -1,13 +1,7 @@
-' Placeholder (owned by issue 6): the code-table manager, only the members the update forms call.
 Namespace Global.TradEConnectUC
+
+    ''' <summary>The cached port codes, keyed by PortCode.</summary>
     Public Class InternationalPortMgr
-        Public Shared Function GetInstance() As InternationalPortMgr
-            Throw New NotImplementedException("Pending")
-        End Function
-        Default Public ReadOnly Property Item(ByVal strKey As String) As InternationalPort
-            Get
-                Throw New NotImplementedException("Pending")
-            End Get
-        End Property
+        Inherits BusinessMgr(Of InternationalPortMgr, InternationalPort)
     End Class
 End Namespace

@@ -1,13 +1,7 @@
-' Placeholder (owned by issue 6): the code-table manager, only the members the update forms call.
 Namespace Global.TradEConnectUC
+
+    ''' <summary>The cached Singapore place codes, keyed by InhouseShortCode &amp; PlaceCode.</summary>
     Public Class SingaporePlaceMgr
-        Public Shared Function GetInstance() As SingaporePlaceMgr
-            Throw New NotImplementedException("Pending")
-        End Function
-        Default Public ReadOnly Property Item(ByVal strKey As String) As SingaporePlace
-            Get
-                Throw New NotImplementedException("Pending")
-            End Get
-        End Property
+        Inherits BusinessMgr(Of SingaporePlaceMgr, SingaporePlace)
     End Class
 End Namespace
