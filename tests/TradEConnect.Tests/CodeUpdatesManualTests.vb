@@ -1,0 +1,65 @@
+Imports System.ComponentModel
+Imports System.Reflection
+Imports TradEConnectDC
+
+''' <summary>Manual code updates: one sheet per code table, with an ADD, an UPD and a DEL row (keys numbered 1, 2, 3).</summary>
+<Collection("Forms")>
+Public Class CodeUpdatesManualTests
+    Private Shared Function KeyWhere(ByVal strKeyColumns As String) As String
+        Dim strParts As New List(Of String)
+        For Each strColumn As String In strKeyColumns.Split(","c)
+            strParts.Add(strColumn & " = @p" & strParts.Count)
+        Next
+        Return " WHERE " & String.Join(" AND ", strParts)
+    End Function
+
+    Private Shared Function Keys(ByVal strKeyFormat As String, ByVal intRow As Integer) As Object()
+        Return String.Format(strKeyFormat, intRow).Split(","c)
+    End Function
+
+    ''' <summary>Picks the sheet as the Manual mode does (verify, then the update worker's run).</summary>
+    Friend Shared Sub RunManualUpdate(ByVal strFile As String)
+        Using frm As New frmCodeUpdates
+            Dim objType As Type = GetType(frmCodeUpdates)
+            Assert.True(CBool(objType.GetMethod("fn_VerifyExcelDataFile", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {strFile})))
+            objType.GetField("mstrImportFilePath", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, strFile)
+            objType.GetMethod("UpdateWorker_DoWork", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Nothing, New DoWorkEventArgs(Nothing)})
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData("codes/CountryPortCode.xls", "ttec_country_code", "Country_Code", "Q{0}", "Country_Name", "Qland")>
+    <InlineData("PortCode.xls", "ttec_international_port_code", "Port_Code", "QQP0{0}", "Port_Name", "Q port")>
+    <InlineData("codes/AllProductCode.xls", "ttec_casc_product_code_link_hs", "Inhouse_Short_Code,CASC_Product_Code", "T900000{0},QCASC0{0}", "Description_1", "CASC item")>
+    <InlineData("codes/CustomsProcedureCode.xls", "ttec_customs_procedure_code_link_hs", "Inhouse_Short_Code,AdditionalProcedureCode,CustomsProcedureCode", "T900000{0},QQ{0},Q00{0}", "Description", "Procedure")>
+    <InlineData("codes/HSCode.xls", "ttec_harmonise_system_code", "Inhouse_Short_Code", "T900000{0}", "Description_1", "HS item")>
+    <InlineData("codes/SGPlaceCode.xls", "ttec_singapore_place_code", "Inhouse_Short_Code,Place_Code", "T900000{0},QP00{0}", "Place_Description", "Place")>
+    Public Sub ManualUpdateAddsChangesAndDeletesRows(ByVal strFile As String, ByVal strTable As String, ByVal strKeyColumns As String, ByVal strKeyFormat As String, ByVal strTextColumn As String, ByVal strText As String)
+        DBHelper.EnsureDatabase()
+        Dim strWhere As String = KeyWhere(strKeyColumns)
+        For intRow As Integer = 1 To 3
+            DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & strWhere, Keys(strKeyFormat, intRow))
+        Next
+        For intRow As Integer = 2 To 3
+            Dim objValues As New List(Of Object)(Keys(strKeyFormat, intRow))
+            Dim strParams As New List(Of String)
+            For intIndex As Integer = 0 To objValues.Count
+                strParams.Add("@p" & intIndex)
+            Next
+            objValues.Add("old")
+            DBHelper.ExecuteNonQuery("INSERT INTO " & strTable & " (" & strKeyColumns & "," & strTextColumn & ") VALUES (" & String.Join(",", strParams) & ")", objValues.ToArray())
+        Next
+        TradEConnectUC.CountryMgr.GetInstanceRefresh()
+        TradEConnectUC.InternationalPortMgr.GetInstanceRefresh()
+        TradEConnectUC.CASCProductLinkHSMgr.GetInstanceRefresh()
+        TradEConnectUC.CustomsProcedureCodeMgr.GetInstanceRefresh()
+        TradEConnectUC.HarmoniseSystemCodeMgr.GetInstanceRefresh()
+        TradEConnectUC.SingaporePlaceMgr.GetInstanceRefresh()
+
+        RunManualUpdate(CodeUpdatesTests.DataFile(strFile.Replace("codes/", "www.codeupdates.example/tradenet/codes/")))
+
+        Assert.Equal(strText & " ADD 1", Convert.ToString(DBHelper.ExecuteScalar("SELECT " & strTextColumn & " FROM " & strTable & strWhere, Keys(strKeyFormat, 1))).Trim)
+        Assert.Equal(strText & " UPD 2", Convert.ToString(DBHelper.ExecuteScalar("SELECT " & strTextColumn & " FROM " & strTable & strWhere, Keys(strKeyFormat, 2))).Trim)
+        Assert.Equal(0, CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM " & strTable & strWhere, Keys(strKeyFormat, 3))))
+    End Sub
+End Class
