@@ -40,6 +40,7 @@ Namespace Global.CalnoRix.Windows.Control.Base
             pnlButtons.FlowDirection = FlowDirection.RightToLeft
             pnlButtons.Height = 34
             btnSave.Text = "&Save"
+            btnSave.Name = "btnSave"
             btnCancel.Text = "&Cancel"
             btnCancel.DialogResult = DialogResult.Cancel
             pnlButtons.Controls.AddRange(New System.Windows.Forms.Control() {btnCancel, btnSave})
@@ -96,12 +97,17 @@ Namespace Global.CalnoRix.Windows.Control.Base
                     End If
                     objProperty.SetValue(objField.Value.Key, objValue, Nothing)
                 Next
-                CallByName(mobjRecord, If(mbolNewRecord, "Save", "Update"), CallType.Method)
+                SaveRecord()
                 DialogResult = DialogResult.OK
                 Close()
             Catch objException As Exception
                 MessageBox.Show("TradEConnect Error: " & objException.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
+        End Sub
+
+        ''' <summary>Saves a new record, updates an edited one.</summary>
+        Protected Overridable Sub SaveRecord()
+            CallByName(mobjRecord, If(mbolNewRecord, "Save", "Update"), CallType.Method)
         End Sub
     End Class
 End Namespace
