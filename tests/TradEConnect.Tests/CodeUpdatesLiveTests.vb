@@ -3,6 +3,7 @@ Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports CalnoRix.Utilities
+Imports TradEConnectDC
 
 ''' <summary>Live code updates: the files come from stubs/WebHost, reached as the program's proxy (what http_proxy does).</summary>
 <Collection("Forms")>
@@ -14,7 +15,7 @@ Public Class CodeUpdatesLiveTests
         Dim intPort As Integer = CType(objPort.LocalEndpoint, IPEndPoint).Port
         objPort.Stop()
         Dim strExe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "WebHost", "bin", "Debug", "net48", "WebHost.exe"))
-        Dim objHost As Process = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ """ & CodeUpdatesTests.DataFile("") & """ " & intPort) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim objHost As Process = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ """ & CodeUpdatesTests.DataFile("") & """ " & intPort) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & intPort)
         For intTry As Integer = 1 To 50
             Try
@@ -34,6 +35,8 @@ Public Class CodeUpdatesLiveTests
         For Each strName As String In {"AllProductCode.xls", "CountryPortCode.xls", "CustomsProcedureCode.xls", "AllHSCode.xls", "SGPlaceCode.xls"}
             If File.Exists(strDir & strName) Then File.Delete(strDir & strName)
         Next
+        DBHelper.EnsureDatabase()
+        DBHelper.ExecuteNonQuery("DELETE FROM ttec_singapore_place_code WHERE Inhouse_Short_Code = @p0 AND Place_Code = @p1", "T9000001", "QP001")
         Dim objHost As Process = StartWebHost()
         Try
             Using frm As New frmCodeUpdates
@@ -51,6 +54,7 @@ Public Class CodeUpdatesLiveTests
             Assert.Equal(File.ReadAllBytes(CodeUpdatesTests.CodesFile("AllProductCode.xls")), File.ReadAllBytes(strDir & "AllProductCode.xls"))
             Assert.True(File.Exists(strDir & "SGPlaceCode.xls"))
             Assert.True(File.Exists(strDir & "CustomsProcedureCode.xls"))
+            Assert.Equal("Place ADD 1", Convert.ToString(DBHelper.ExecuteScalar("SELECT Place_Description FROM ttec_singapore_place_code WHERE Inhouse_Short_Code = @p0 AND Place_Code = @p1", "T9000001", "QP001")).Trim)
         Finally
             objHost.Kill()
         End Try

@@ -32,7 +32,7 @@ Public Class CodeUpdatesManualTests
     <InlineData("PortCode.xls", "ttec_international_port_code", "Port_Code", "QQP0{0}", "Port_Name", "Q port")>
     <InlineData("codes/AllProductCode.xls", "ttec_casc_product_code_link_hs", "Inhouse_Short_Code,CASC_Product_Code", "T900000{0},QCASC0{0}", "Description_1", "CASC item")>
     <InlineData("codes/CustomsProcedureCode.xls", "ttec_customs_procedure_code_link_hs", "Inhouse_Short_Code,AdditionalProcedureCode,CustomsProcedureCode", "T900000{0},QQ{0},Q00{0}", "Description", "Procedure")>
-    <InlineData("codes/HSCode.xls", "ttec_harmonise_system_code", "Inhouse_Short_Code", "T900000{0}", "Description_1", "HS item")>
+    <InlineData("codes/HSCode.xls", "ttec_harmonise_system_code", "Inhouse_Short_Code", "T900000{0}", "Description_1,HS_Code", "HS item")>
     <InlineData("codes/SGPlaceCode.xls", "ttec_singapore_place_code", "Inhouse_Short_Code,Place_Code", "T900000{0},QP00{0}", "Place_Description", "Place")>
     Public Sub ManualUpdateAddsChangesAndDeletesRows(ByVal strFile As String, ByVal strTable As String, ByVal strKeyColumns As String, ByVal strKeyFormat As String, ByVal strTextColumn As String, ByVal strText As String)
         DBHelper.EnsureDatabase()
@@ -47,8 +47,10 @@ Public Class CodeUpdatesManualTests
                 strParams.Add("@p" & intIndex)
             Next
             objValues.Add("old")
+            If strTextColumn.Contains(",") Then strParams.Add("@p" & objValues.Count) : objValues.Add("old")
             DBHelper.ExecuteNonQuery("INSERT INTO " & strTable & " (" & strKeyColumns & "," & strTextColumn & ") VALUES (" & String.Join(",", strParams) & ")", objValues.ToArray())
         Next
+        strTextColumn = strTextColumn.Split(","c)(0)
         TradEConnectUC.CountryMgr.GetInstanceRefresh()
         TradEConnectUC.InternationalPortMgr.GetInstanceRefresh()
         TradEConnectUC.CASCProductLinkHSMgr.GetInstanceRefresh()

@@ -1,6 +1,9 @@
 Imports System.Data
 Imports System.Reflection
 
+' Forms of several test classes must not run at once (Mono's WinForms keeps one message loop), so the classes run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>Code updates from spreadsheets (frmCodeUpdates and the sheet reader frmMain calls).</summary>
 <Collection("Forms")>
 Public Class CodeUpdatesTests
