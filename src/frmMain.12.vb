@@ -70,7 +70,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub tsmImportMessageDeclaration_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmImportMessageDeclaration.Click
+    Private Sub tsmImportMessageDeclaration_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmImportMessageDeclaration.Click, tsmItemImportExportFunction.Click
 
         Dim MyfrmCalnoRixDataIntegration As New frmCalnoRixDataIntegration
 

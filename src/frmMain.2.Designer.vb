@@ -70,6 +70,32 @@ Partial Public Class frmMain
         Me.tsmItemInstantLiveSupport = New System.Windows.Forms.ToolStripMenuItem
         Me.tsmOnlineCodeMaintenanceUpdates = New System.Windows.Forms.ToolStripMenuItem
         Me.tsmItemSingaporeCustomsExchangeRate = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsbCodeMaintenance = New System.Windows.Forms.ToolStripSplitButton
+        Me.tsmPartyTraderProfile = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmCurrencyExchangeRate = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmCurrencyExchangeRateCurrent = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmCurrencyExchangeRateOld = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmCountryCode = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmPortCode = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmHarmonizeSystemCode = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmSingaporePlaceRelRecVessel = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmTextileCategoryCode = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmUnitofMeasurement = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmPermitConditionCode = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmCASCProductCode = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmUserProfile = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmSystemConfiguration = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsbReports = New System.Windows.Forms.ToolStripSplitButton
+        Me.tsmItemDeclarationPendingAlertReport = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmItemMessageSent = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmItemMessageReceived = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmItemSubmittedDeclaration = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmItemGSTDutyPayment = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmItemAuditTrail = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmItemUpdate = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmItemUserStatistics = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmItemConditionaNonConditionalPermitMessageReports = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsmItemChangeProgramPassword = New System.Windows.Forms.ToolStripMenuItem
         Me.tsTradEConnect = New System.Windows.Forms.ToolStrip
         Me.tsbtnEmail = New System.Windows.Forms.ToolStripButton
         Me.tsbtnSend = New System.Windows.Forms.ToolStripButton
@@ -462,7 +488,7 @@ Partial Public Class frmMain
         'toolstripTradEConnect
         '
         Me.toolstripTradEConnect.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.toolstripTradEConnect.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbCommunication, Me.tsbToolsUtilities, Me.tsbUserfulLinks, Me.tsbHelp})
+        Me.toolstripTradEConnect.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbCommunication, Me.tsbCodeMaintenance, Me.tsbReports, Me.tsbToolsUtilities, Me.tsbUserfulLinks, Me.tsbHelp})
         Me.toolstripTradEConnect.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.VerticalStackWithOverflow
         Me.toolstripTradEConnect.Location = New System.Drawing.Point(0, 0)
         Me.toolstripTradEConnect.Name = "toolstripTradEConnect"
@@ -490,7 +516,7 @@ Partial Public Class frmMain
         '
         'tsbToolsUtilities
         '
-        Me.tsbToolsUtilities.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsmItemUpdateExchangeRate, DataIntegrationToolStripMenuItem, Me.tsmItemArchiveRestorePermit, Me.tsmItemImportExportFunction, Me.tsmItemDatabaseBackup, Me.tsmItemPermitDeletion, Me.tsmItemPrinterSetup, Me.tsmPurgeFiles})
+        Me.tsbToolsUtilities.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsmItemUpdateExchangeRate, DataIntegrationToolStripMenuItem, Me.tsmItemArchiveRestorePermit, Me.tsmItemImportExportFunction, Me.tsmItemChangeProgramPassword, Me.tsmItemDatabaseBackup, Me.tsmItemPermitDeletion, Me.tsmItemPrinterSetup, Me.tsmPurgeFiles})
         Me.tsbToolsUtilities.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.World)
         Me.tsbToolsUtilities.Image = CType(resources.GetObject("tsbToolsUtilities.Image"), System.Drawing.Image)
         Me.tsbToolsUtilities.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
@@ -582,7 +608,7 @@ Partial Public Class frmMain
         '
         'tsbUserfulLinks
         '
-        Me.tsbUserfulLinks.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsmItemSelmeNexITC, Me.tsmItemCAProductCountryPortCodeSearch, Me.tsmItemSingaporeCustoms, Me.tsmItemStrategicGoodsControl, Me.tsmItemVesselArrivalDepartureFromSingapore, Me.tsmItemFlightsArrivalDeparture, Me.tsmItemSearchYourUEN, Me.tsmItemTradeExchange, Me.tsmItemCertificateofOrigin})
+        Me.tsbUserfulLinks.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsmItemSelmeNexITC, Me.tsmItemCAProductCountryPortCodeSearch, Me.tsmItemSingaporeCustoms, Me.tsmItemStrategicGoodsControl, Me.tsmItemVesselArrivalDepartureFromSingapore, Me.tsmItemFlightsArrivalDeparture, Me.tsmItemSearchYourUEN, Me.tsmItemTradeExchange, Me.tsmItemCertificateofOrigin, Me.tsmItemSingaporeCustomsExchangeRate})
         Me.tsbUserfulLinks.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.World)
         Me.tsbUserfulLinks.Image = CType(resources.GetObject("tsbUserfulLinks.Image"), System.Drawing.Image)
         Me.tsbUserfulLinks.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
@@ -685,6 +711,77 @@ Partial Public Class frmMain
         Me.tsmItemSingaporeCustomsExchangeRate.Name = "tsmItemSingaporeCustomsExchangeRate"
         Me.tsmItemSingaporeCustomsExchangeRate.Size = New System.Drawing.Size(313, 22)
         Me.tsmItemSingaporeCustomsExchangeRate.Text = "Singapore Customs Exchange Rate..."
+        Dim POTypeToolStripMenuItem As New System.Windows.Forms.ToolStripMenuItem("PO Type Code", Nothing, AddressOf POCountry_Click)
+        '
+        'tsbCodeMaintenance
+        '
+        Me.tsbCodeMaintenance.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsmPartyTraderProfile, Me.tsmCurrencyExchangeRate, Me.tsmCountryCode, Me.tsmPortCode, Me.tsmHarmonizeSystemCode, Me.tsmSingaporePlaceRelRecVessel, Me.tsmTextileCategoryCode, Me.tsmUnitofMeasurement, Me.tsmPermitConditionCode, POTypeToolStripMenuItem, Me.tsmCASCProductCode, Me.tsmUserProfile, Me.tsmSystemConfiguration})
+        Me.tsbCodeMaintenance.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.World)
+        Me.tsbCodeMaintenance.Image = CType(resources.GetObject("tsbToolsUtilities.Image"), System.Drawing.Image)
+        Me.tsbCodeMaintenance.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.tsbCodeMaintenance.Name = "tsbCodeMaintenance"
+        Me.tsbCodeMaintenance.Text = "Code Maintenance"
+        Me.tsmCurrencyExchangeRate.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsmCurrencyExchangeRateCurrent, Me.tsmCurrencyExchangeRateOld})
+        '
+        'tsbReports
+        '
+        Me.tsbReports.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsmItemDeclarationPendingAlertReport, Me.tsmItemMessageSent, Me.tsmItemMessageReceived, Me.tsmItemSubmittedDeclaration, Me.tsmItemGSTDutyPayment, Me.tsmItemAuditTrail, Me.tsmItemUpdate, Me.tsmItemUserStatistics, Me.tsmItemConditionaNonConditionalPermitMessageReports})
+        Me.tsbReports.Font = New System.Drawing.Font("Tahoma", 11.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.World)
+        Me.tsbReports.Image = CType(resources.GetObject("tsbToolsUtilities.Image"), System.Drawing.Image)
+        Me.tsbReports.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.tsbReports.Name = "tsbReports"
+        Me.tsbReports.Text = "Reports"
+        '
+        'Code Maintenance, Reports and Change Program Password items
+        '
+        Me.tsmPartyTraderProfile.Name = "tsmPartyTraderProfile"
+        Me.tsmPartyTraderProfile.Text = "Party/Trader Profile"
+        Me.tsmCurrencyExchangeRate.Name = "tsmCurrencyExchangeRate"
+        Me.tsmCurrencyExchangeRate.Text = "Currency Exchange Rate"
+        Me.tsmCurrencyExchangeRateCurrent.Name = "tsmCurrencyExchangeRateCurrent"
+        Me.tsmCurrencyExchangeRateCurrent.Text = "Current"
+        Me.tsmCurrencyExchangeRateOld.Name = "tsmCurrencyExchangeRateOld"
+        Me.tsmCurrencyExchangeRateOld.Text = "Old"
+        Me.tsmCountryCode.Name = "tsmCountryCode"
+        Me.tsmCountryCode.Text = "Country Code"
+        Me.tsmPortCode.Name = "tsmPortCode"
+        Me.tsmPortCode.Text = "Port Code"
+        Me.tsmHarmonizeSystemCode.Name = "tsmHarmonizeSystemCode"
+        Me.tsmHarmonizeSystemCode.Text = "Harmonise System Code"
+        Me.tsmSingaporePlaceRelRecVessel.Name = "tsmSingaporePlaceRelRecVessel"
+        Me.tsmSingaporePlaceRelRecVessel.Text = "Singapore Place Code (Release/Receipt/Vessel)"
+        Me.tsmTextileCategoryCode.Name = "tsmTextileCategoryCode"
+        Me.tsmTextileCategoryCode.Text = "Textile Category Code"
+        Me.tsmUnitofMeasurement.Name = "tsmUnitofMeasurement"
+        Me.tsmUnitofMeasurement.Text = "Unit of Measurement"
+        Me.tsmPermitConditionCode.Name = "tsmPermitConditionCode"
+        Me.tsmPermitConditionCode.Text = "Permit Condition Code"
+        Me.tsmCASCProductCode.Name = "tsmCASCProductCode"
+        Me.tsmCASCProductCode.Text = "CASC Product Code"
+        Me.tsmUserProfile.Name = "tsmUserProfile"
+        Me.tsmUserProfile.Text = "User Profile"
+        Me.tsmSystemConfiguration.Name = "tsmSystemConfiguration"
+        Me.tsmSystemConfiguration.Text = "System Configuration..."
+        Me.tsmItemDeclarationPendingAlertReport.Name = "tsmItemDeclarationPendingAlertReport"
+        Me.tsmItemDeclarationPendingAlertReport.Text = "Declaration Pending Alert Report..."
+        Me.tsmItemMessageSent.Name = "tsmItemMessageSent"
+        Me.tsmItemMessageSent.Text = "Message Sent Report..."
+        Me.tsmItemMessageReceived.Name = "tsmItemMessageReceived"
+        Me.tsmItemMessageReceived.Text = "Message Received Report..."
+        Me.tsmItemSubmittedDeclaration.Name = "tsmItemSubmittedDeclaration"
+        Me.tsmItemSubmittedDeclaration.Text = "Submitted Declaration Report..."
+        Me.tsmItemGSTDutyPayment.Name = "tsmItemGSTDutyPayment"
+        Me.tsmItemGSTDutyPayment.Text = "GST/Duty Payment Report..."
+        Me.tsmItemAuditTrail.Name = "tsmItemAuditTrail"
+        Me.tsmItemAuditTrail.Text = "Audit Trail Report..."
+        Me.tsmItemUpdate.Name = "tsmItemUpdate"
+        Me.tsmItemUpdate.Text = "Update Report..."
+        Me.tsmItemUserStatistics.Name = "tsmItemUserStatistics"
+        Me.tsmItemUserStatistics.Text = "User Statistics Report..."
+        Me.tsmItemConditionaNonConditionalPermitMessageReports.Name = "tsmItemConditionaNonConditionalPermitMessageReports"
+        Me.tsmItemConditionaNonConditionalPermitMessageReports.Text = "Conditional/Non-Conditional Permit Message Report..."
+        Me.tsmItemChangeProgramPassword.Name = "tsmItemChangeProgramPassword"
+        Me.tsmItemChangeProgramPassword.Text = "Change Program Password..."
         '
         'tsTradEConnect
         '

@@ -14,7 +14,7 @@ Public Class MenuTests
         DBHelper.ExecuteNonQuery(strSQL, strType, 1, "&File", Nothing, 1, "", 1)
         DBHelper.ExecuteNonQuery(strSQL, strType, 3, "E&xit", 1, 2, "CtrlQ", 1)
         DBHelper.ExecuteNonQuery(strSQL, strType, 2, "&IPTDEC - In Payment Declaration", 1, 1, "", 0)
-        DBHelper.ExecuteNonQuery(strSQL, "Other", 1, "&Other", Nothing, 1, "", 1)
+        DBHelper.ExecuteNonQuery(strSQL, strType & "X", 1, "&Other", Nothing, 1, "", 1)
 
         Dim dsMenu As DataSet = UIMenu.getInstance.GetMenuStructure(strType)
         Dim dvList As New DataView(dsMenu.Tables(0))
