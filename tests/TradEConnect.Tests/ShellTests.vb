@@ -1,0 +1,155 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports CalnoRix.Utilities
+Imports TradEConnectDC
+
+''' <summary>
+''' frmLogin's rules and frmMain's main menu, purges and deletion by date. Dialogs the code opens are answered by a timer:
+''' a message box is closed, the activation-key dialog gets a key and OK.
+''' </summary>
+Public Class ShellTests
+    Private Const FLAGS As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+
+    Public Sub New()
+        DBHelper.EnsureDatabase()
+    End Sub
+
+    Private Shared Function CallPrivate(ByVal obj As Object, ByVal strMethod As String, ByVal ParamArray args() As Object) As Object
+        Return obj.GetType().GetMethod(strMethod, FLAGS).Invoke(obj, args)
+    End Function
+
+    Private Shared Function Member(ByVal obj As Object, ByVal strName As String) As Object
+        Dim objProperty As PropertyInfo = obj.GetType().GetProperty(strName, FLAGS)
+        If objProperty IsNot Nothing Then Return objProperty.GetValue(obj)
+        Return obj.GetType().GetField(strName, FLAGS).GetValue(obj)
+    End Function
+
+    ''' <summary>Runs job while a timer answers every dialog it opens; returns how many activation-key dialogs it met.</summary>
+    Private Shared Function AnsweringDialogs(ByVal job As Action) As Integer
+        Dim intKeyDialogs As Integer = 0
+        Using tmrAnswer As New Timer With {.Interval = 100}
+            AddHandler tmrAnswer.Tick, Sub()
+                                           For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                               If TypeOf frmOpen Is frmSerialKey Then
+                                                   intKeyDialogs += 1
+                                                   CType(frmOpen, frmSerialKey).SerialKey = "ABCDE-FGHIJ-KLMNO-PQRST-UVWXY"
+                                                   CType(frmOpen.AcceptButton, Button).PerformClick()
+                                               ElseIf frmOpen.Modal Then
+                                                   frmOpen.Close()
+                                               End If
+                                           Next
+                                       End Sub
+            tmrAnswer.Start()
+            job()
+        End Using
+        Return intKeyDialogs
+    End Function
+
+    Private Shared Function AuditCount(ByVal strColumn As String, ByVal strValue As String, ByVal strModule As String) As Integer
+        Return CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM ttec_audit_trail WHERE " & strColumn & " = @p0 AND Module_Name = @p1", strValue, strModule))
+    End Function
+
+    Private Shared Sub TypeLogin(ByVal frm As frmLogin, ByVal strUserID As String, ByVal strPassword As String)
+        CType(Member(frm, "txtLoginID"), TextBox).Text = strUserID
+        CType(Member(frm, "txtPassword"), TextBox).Text = strPassword
+        CallPrivate(frm, "txtPassword_Validated", Member(frm, "txtPassword"), EventArgs.Empty)
+    End Sub
+
+    <Fact>
+    Public Sub LoginRefusesAWrongPasswordThenLetsTheAdministratorIn()
+        Using frm As New frmLogin
+            Dim intBefore As Integer = AuditCount("UserID", "ADMIN", "TradeConnect Login")
+            TypeLogin(frm, "ADMIN", "wrong")
+            AnsweringDialogs(Sub() CallPrivate(frm, "Authenticate"))
+            Assert.Equal(DialogResult.None, frm.DialogResult)
+            Assert.Equal(1, Member(frm, "intIncorrectPasswordCount"))
+            Assert.Equal(intBefore + 1, AuditCount("UserID", "ADMIN", "TradeConnect Login"))
+
+            TypeLogin(frm, "ADMIN", "ADMIN")
+            Assert.Equal(0, AnsweringDialogs(Sub() CallPrivate(frm, "Authenticate")))
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+            Assert.Equal("ADMIN", frm.LoginAccount.UserID)
+            Assert.Equal("Admin", AppPublicVariables.pstrAccountType)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnotherUserWithNoKeyIsStoppedAtTheActivationKeyDialog()
+        Dim strUserID As String = "K" & Guid.NewGuid().ToString("N").Substring(0, 12).ToUpper()
+        DBHelper.ExecuteNonQuery("INSERT INTO ttec_account (User_ID, Password, Role, Account_Type_For_Menu, Mailbox_ID, CR_Number, Serial_Key) " & _
+                                 "VALUES (@p0, '', 'USR', 'GEN1', @p1, 'CR1', '')", strUserID, "TN" & strUserID)
+        Using frm As New frmLogin
+            frm.LoginAccount.UserID = strUserID
+            frm.LoginAccount.LoadRecord()
+            Assert.Equal(1, AnsweringDialogs(Sub() CallPrivate(frm, "Check_Serial_Key")))
+            Assert.False(Member(frm, "bolIsSerialKeyOK"))
+        End Using
+        Assert.Equal("", DBHelper.ExecuteScalar("SELECT Serial_Key FROM ttec_account WHERE User_ID = @p0", strUserID).ToString)
+    End Sub
+
+    <Fact>
+    Public Sub EverySeededMenuItemIsRoutedAndACodeTableItemOpensItsPanel()
+        Dim objMethod As MethodInfo = GetType(frmMain).GetMethod("mnuTradEConnect_Click", FLAGS)
+        Dim bytIL() As Byte = objMethod.GetMethodBody().GetILAsByteArray()
+        Dim lstRouted As New List(Of String)
+        For intIndex As Integer = 0 To bytIL.Length - 5
+            If bytIL(intIndex) = &H72 AndAlso bytIL(intIndex + 4) = &H70 Then lstRouted.Add(objMethod.Module.ResolveString(BitConverter.ToInt32(bytIL, intIndex + 1)))
+        Next
+        Dim dtLeaves As DataTable = DBHelper.GetDataTable("SELECT menu_caption FROM ttec_menu m WHERE Account_Type = 'Admin' AND NOT EXISTS " & _
+                                                          "(SELECT 1 FROM ttec_menu c WHERE c.Account_Type = m.Account_Type AND c.menu_under_id = m.menu_id)")
+        Assert.True(dtLeaves.Rows.Count > 80)
+        For Each drLeaf As DataRow In dtLeaves.Rows
+            Assert.Contains(drLeaf("menu_caption").ToString, lstRouted)
+        Next
+
+        Dim strUserID As String = "M" & Guid.NewGuid().ToString("N").Substring(0, 12)
+        Using frm As New frmMain
+            CType(Member(frm, "sbarPanUserID"), ToolStripLabel).Text = strUserID
+            objMethod.Invoke(frm, New Object() {New MenuItem("Country Code"), EventArgs.Empty})
+            Assert.Equal(DockStyle.Fill, CType(Member(frm, "PnlCountry1"), Control).Dock)
+        End Using
+        Assert.Equal(1, AuditCount("UserID", strUserID, "Country"))
+    End Sub
+
+    <Fact>
+    Public Sub PurgesDeleteTheLogFilesAndTheAuditTrailAndLeaveTheirRows()
+        Dim strUserID As String = "P" & Guid.NewGuid().ToString("N").Substring(0, 12)
+        Dim strErrorFile As String = CalnoRixRegReader.getSystemDirectory() & "TradEConnectErrors.xml"
+        CalnoRixExceptionEvent.LogNoPrompt(New CalnoRixException("logged"))
+        File.WriteAllText(strErrorFile, "<Errors/>")
+        Dim bolCleared As Boolean = False
+        Using frm As New frmMain
+            CType(Member(frm, "sbarPanUserID"), ToolStripLabel).Text = strUserID
+            AddHandler frm.EventLogCleared, Sub() bolCleared = True
+            CallPrivate(frm, "PurgeEventLogFiles")
+            Assert.True(bolCleared)
+            Assert.False(File.Exists(CalnoRixRegReader.getSystemDirectory() & CalnoRixExceptionEvent.EVENTLOGFILENAME))
+            Assert.False(File.Exists(strErrorFile))
+            Assert.Equal(1, AuditCount("UserID", strUserID, "Purge EventLog File"))
+
+            Assert.True(CallPrivate(frm, "PurgeAuditTrail") >= 1)
+        End Using
+        Dim dtTrail As DataTable = DBHelper.GetDataTable("SELECT UserID, Module_Name FROM ttec_audit_trail")
+        Assert.Equal(1, dtTrail.Rows.Count)
+        Assert.Equal(strUserID, dtTrail.Rows(0)("UserID"))
+        Assert.Equal("Purge AuditTrailLog File", dtTrail.Rows(0)("Module_Name"))
+    End Sub
+
+    <Fact>
+    Public Sub DeletionByDateDeletesOnlyTheCompanysOlderDeclarations()
+        Dim strCR As String = "D" & Guid.NewGuid().ToString("N").Substring(0, 12)
+        For Each objRow As Object() In New Object() {New Object() {"OLD", strCR, #1/5/2019#}, New Object() {"NEW", strCR, #1/5/2021#}, New Object() {"OLD", strCR & "X", #1/5/2019#}}
+            DBHelper.ExecuteNonQuery("INSERT INTO ttec_ted_trade_net_message (Job_Number, CR_Number, User_ID, Date_Created) VALUES (@p0, @p1, 'U1', @p2)", objRow)
+            DBHelper.ExecuteNonQuery("INSERT INTO ttec_ted_header (Job_Number, CR_Number, User_ID) VALUES (@p0, @p1, 'U1')", objRow(0), objRow(1))
+        Next
+        Using frm As New frmMain
+            CType(Member(frm, "sbarPanCRNumber"), ToolStripLabel).Text = strCR
+            Assert.Equal(1, CallPrivate(frm, "DeleteDeclarationsByDate", #1/1/2020#))
+        End Using
+        For Each strTable As String In New String() {"ttec_ted_trade_net_message", "ttec_ted_header"}
+            Dim dtLeft As DataTable = DBHelper.GetDataTable("SELECT Job_Number || CR_Number AS k FROM " & strTable & " WHERE CR_Number LIKE @p0 ORDER BY k", strCR & "%")
+            Assert.Equal(New String() {"NEW" & strCR, "OLD" & strCR & "X"}, dtLeft.Rows.Cast(Of DataRow).Select(Function(dr) dr("k").ToString).ToArray())
+        Next
+        Assert.Equal(1, AuditCount("CRNumber", strCR, "Deletion By Date"))
+    End Sub
+End Class
