@@ -1,0 +1,77 @@
+Namespace Global.TradEPermit
+
+    ''' <summary>
+    ''' Shared base of the explorers, in-trays, references and reports: a grid of the rows its query gives for the CR
+    ''' number (and the user or mailbox where the form asks for them), with the buttons its kind adds.
+    ''' By default it lists the TradeNet messages of its message types.
+    ''' </summary>
+    Public Class frmPermitList
+        Inherits Form
+
+        Public Property DisplayCRNumber As String = ""
+        Public Property DisplayUserID As String = ""
+        Public Property DisplayMailboxID As String = ""
+        Public Property DisplayAccountType As String = ""
+        Public Property TaskName As String = ""
+        Public Property ViewType As Integer
+        Protected mstrMessageTypes() As String
+        Protected mblnByUser As Boolean = True
+        Protected mblnByMailbox As Boolean = False
+        Protected dgvList As New DataGridView
+        Protected pnlButtons As New FlowLayoutPanel
+
+        Public Sub New(ByVal strTitle As String, ByVal ParamArray strMessageTypes() As String)
+            Text = strTitle
+            mstrMessageTypes = strMessageTypes
+            Size = New Size(900, 500)
+            StartPosition = FormStartPosition.CenterParent
+            dgvList.Dock = DockStyle.Fill
+            dgvList.ReadOnly = True
+            dgvList.AllowUserToAddRows = False
+            dgvList.SelectionMode = DataGridViewSelectionMode.FullRowSelect
+            dgvList.MultiSelect = False
+            pnlButtons.Dock = DockStyle.Bottom
+            pnlButtons.Height = 36
+            pnlButtons.FlowDirection = FlowDirection.RightToLeft
+            Controls.AddRange(New Control() {dgvList, pnlButtons})
+            AddButton("&Close", Sub(s, e) Close())
+        End Sub
+
+        Public Sub Bind_Controls()
+            dgvList.DataSource = GetRows()
+        End Sub
+
+        ''' <summary>The rows listed: the TradeNet messages of this form's message types.</summary>
+        Protected Overridable Function GetRows() As DataTable
+            Dim strSQL As String = "SELECT Job_Number, Message_Type, Message_Status, User_ID, Mailbox_ID, Date_Created " & _
+                "FROM ttec_ted_tradenet_message WHERE CR_Number = @p0 AND Message_Type IN ('" & Join(mstrMessageTypes, "','") & "')"
+            If mblnByUser Then strSQL &= " AND User_ID = @p1"
+            If mblnByMailbox Then strSQL &= " AND Mailbox_ID = @p2"
+            Return TradEConnectDC.DBHelper.GetDataTable(strSQL & " ORDER BY Job_Number DESC", DisplayCRNumber, DisplayUserID, DisplayMailboxID)
+        End Function
+
+        Protected Function AddButton(ByVal strText As String, ByVal objHandler As EventHandler) As Button
+            Dim btnNew As New Button
+            btnNew.Text = strText
+            btnNew.AutoSize = True
+            AddHandler btnNew.Click, objHandler
+            pnlButtons.Controls.Add(btnNew)
+            Return btnNew
+        End Function
+
+        ''' <summary>The chosen row, or Nothing.</summary>
+        Public ReadOnly Property SelectedRow() As DataRow
+            Get
+                If dgvList.CurrentRow Is Nothing Then Return Nothing
+                Return CType(dgvList.CurrentRow.DataBoundItem, DataRowView).Row
+            End Get
+        End Property
+
+        ''' <summary>Chooses the row of a job number (as a click on it does).</summary>
+        Public Sub SelectJob(ByVal strJobNumber As String)
+            For Each objRow As DataGridViewRow In dgvList.Rows
+                If CStr(objRow.Cells("Job_Number").Value) = strJobNumber Then dgvList.CurrentCell = objRow.Cells(0)
+            Next
+        End Sub
+    End Class
+End Namespace
