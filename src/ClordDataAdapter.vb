@@ -65,7 +65,7 @@ Partial Public Class CalnorixDataAdapter
     End Property
 
 #Region "Create New Job Number"
-    Private Function CreateNewJobNumber() As String
+    Friend Function CreateNewJobNumber() As String
         Dim objSeqNumber As TradEConnectUC.SequenceNumber
         Dim strJobNumber As String = ""
         Dim lngPermitSequence As Integer = 0

@@ -9,14 +9,13 @@ Namespace Global.TradEPermit
     Public Class frmPermitExplorer
         Inherits frmPermitList
 
-        Private btnEdit As Button
         Private btnDuplicate As Button
 
         Public Sub New(ByVal strTitle As String, ByVal ParamArray strMessageTypes() As String)
             MyBase.New(strTitle, strMessageTypes)
             btnDuplicate = AddButton("&Duplicate", Sub(s, e) DuplicateSelected())
-            btnEdit = AddButton("&Edit", Sub(s, e) EditSelected())
-            AddHandler dgvList.CellDoubleClick, Sub(s, e) If TaskName = "Duplicate" Then DuplicateSelected() Else EditSelected()
+            AddButton("&Edit", Sub(s, e) EditSelected())
+            AddHandler dgvList.CellDoubleClick, Sub(s, e) EditSelected()
         End Sub
 
         Protected Overrides Function GetRows() As DataTable
@@ -28,7 +27,7 @@ Namespace Global.TradEPermit
         Public Sub EditSelected()
             If SelectedRow Is Nothing Then Exit Sub
             Dim strMessageType As String = CStr(SelectedRow("Message_Type"))
-            Dim objDeclaration As Object = LoadDeclaration(CStr(SelectedRow("Job_Number")), DisplayCRNumber, DisplayUserID, strMessageType)
+            Dim objDeclaration As Object = LoadDeclaration(CStr(SelectedRow("Job_Number")), DisplayCRNumber, CStr(SelectedRow("User_ID")), strMessageType)
             Using frmDeclaration As frmPermitDeclaration = NewDeclarationForm(objDeclaration)
                 frmDeclaration.RecordType = "Edit"
                 frmDeclaration.CRNumber = DisplayCRNumber
@@ -44,23 +43,26 @@ Namespace Global.TradEPermit
         ''' <summary>Saves a copy of the chosen message under a new job number and returns that number.</summary>
         Public Function DuplicateSelected() As String
             If SelectedRow Is Nothing Then Return ""
-            Dim objDeclaration As Object = LoadDeclaration(CStr(SelectedRow("Job_Number")), DisplayCRNumber, DisplayUserID, CStr(SelectedRow("Message_Type")))
+            Dim strMessageType As String = CStr(SelectedRow("Message_Type"))
+            Dim objDeclaration As Object = LoadDeclaration(CStr(SelectedRow("Job_Number")), DisplayCRNumber, CStr(SelectedRow("User_ID")), strMessageType)
             Dim strJobNumber As String = NewJobNumber(DisplayCRNumber, DisplayUserID)
-            SetJobNumber(objDeclaration, strJobNumber, 0)
-            objDeclaration.Save()
+            Dim objCopy As Object = Activator.CreateInstance(objDeclaration.GetType(), strJobNumber, DisplayCRNumber, DisplayUserID)
+            CopyParts(objDeclaration, objCopy)
+            objCopy.TradeNetMessage.JobNumber = strJobNumber
+            objCopy.Save()
             Dim objReports As New CalnoRix.Reports.Reports
-            objReports.Write_Audit_Trail(DisplayCRNumber, DisplayUserID, CStr(SelectedRow("Message_Type")), "Duplicated " & CStr(SelectedRow("Job_Number")) & " as " & strJobNumber)
+            objReports.Write_Audit_Trail(DisplayCRNumber, DisplayUserID, strMessageType, "Duplicated " & CStr(SelectedRow("Job_Number")) & " as " & strJobNumber)
             Bind_Controls()
             Return strJobNumber
         End Function
 
-        ''' <summary>Shows a declaration form modally; tests replace this to stand in for the user.</summary>
+        ''' <summary>Shows a declaration form modally (tests put a stand-in for the user here).</summary>
         Public Shared ShowDeclaration As Action(Of frmPermitDeclaration) = Sub(f) f.ShowDialog()
 
-        ''' <summary>The UC object of a message type (XXXDEC/PMT/DCI: the declaration; XXXUPD/UPT: the update), read from the database.</summary>
+        ''' <summary>The UC object of a message, read from the database: XXXDEC/PMT/DCI the declaration, XXXUPD/UPT the update.</summary>
         Public Shared Function LoadDeclaration(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String, ByVal strMessageType As String) As Object
             Dim objDeclaration As Object
-            Select Case Left(strMessageType, 4)
+            Select Case Mid(strMessageType, 1, 4)
                 Case "IPTD", "IPTP" : objDeclaration = New TradEPermit.UC.InPayment
                 Case "INPD", "INPP" : objDeclaration = New TradEPermit.UC.InNonPayment
                 Case "OUTD", "OUTP" : objDeclaration = New TradEPermit.UC.Outward
@@ -75,7 +77,7 @@ Namespace Global.TradEPermit
             Return objDeclaration
         End Function
 
-        ''' <summary>The declaration form of a UC object; updates open in the update form.</summary>
+        ''' <summary>The declaration form of a UC object; updates open in the plain base form.</summary>
         Public Shared Function NewDeclarationForm(ByVal objDeclaration As Object) As frmPermitDeclaration
             If TypeOf objDeclaration Is TradEPermit.UC.InPayment Then Return New TradEPermit.InPayment.frmInPaymentDeclaration(objDeclaration)
             If TypeOf objDeclaration Is TradEPermit.UC.InNonPayment Then Return New TradEPermit.InNonPayment.frmInNonPaymentDeclaration(objDeclaration)
@@ -85,36 +87,30 @@ Namespace Global.TradEPermit
             Return New frmPermitDeclaration(objDeclaration)
         End Function
 
-        ''' <summary>A new job number drawn as a new declaration draws it (ClordDataAdapter.CreateNewJobNumber).</summary>
+        ''' <summary>A new job number, drawn as an imported declaration draws it (CalnorixDataAdapter.CreateNewJobNumber).</summary>
         Public Shared Function NewJobNumber(ByVal strCRNumber As String, ByVal strUserID As String) As String
-            Dim objAccount As New TradEConnectUC.Account
-            objAccount.CRNumber = strCRNumber
-            objAccount.UserID = strUserID
+            Dim objAccount As New TradEConnectUC.Account(strUserID)
             objAccount.LoadRecord()
             If Len(objAccount.MailboxTypeForSequence.Trim) = 0 Then
                 Throw New CalnoRix.Utilities.CalnoRixException("No sequence number range assigned to this account.  Please check Account Configuration.")
             End If
-            Dim objAdapter As New ClordDataAdapter
+            Dim objAdapter As New TradEConnect.CalnorixDataAdapter
             objAdapter.Account = objAccount
             Return objAdapter.CreateNewJobNumber()
         End Function
 
-        ''' <summary>Puts a job number on the object and every part of it that carries one.</summary>
-        Public Shared Sub SetJobNumber(ByVal objPart As Object, ByVal strJobNumber As String, ByVal intDepth As Integer)
-            If objPart Is Nothing OrElse intDepth > 4 Then Exit Sub
-            For Each objProperty As PropertyInfo In objPart.GetType().GetProperties()
-                If objProperty.GetIndexParameters().Length > 0 Then Continue For
-                If objProperty.Name = "JobNumber" AndAlso objProperty.CanWrite Then
-                    objProperty.SetValue(objPart, strJobNumber, Nothing)
-                ElseIf objProperty.PropertyType.IsClass AndAlso objProperty.PropertyType IsNot GetType(String) Then
-                    Dim objValue As Object = objProperty.GetValue(objPart, Nothing)
-                    If TypeOf objValue Is IList Then
-                        For Each objItem As Object In CType(objValue, IList)
-                            SetJobNumber(objItem, strJobNumber, intDepth + 1)
-                        Next
-                    ElseIf objValue IsNot Nothing AndAlso objValue.GetType().Namespace = "TradEPermit.UC" Then
-                        SetJobNumber(objValue, strJobNumber, intDepth + 1)
-                    End If
+        ''' <summary>Copies the fields and list entries of a declaration into another one (saved under its own keys).</summary>
+        Public Shared Sub CopyParts(ByVal objFrom As Object, ByVal objTo As Object)
+            For Each objProperty As PropertyInfo In objFrom.GetType().GetProperties()
+                Dim objValue As Object = objProperty.GetValue(objFrom, Nothing)
+                If TradEPermit.UC.PermitRecord.IsSimple(objProperty.PropertyType) AndAlso objProperty.CanWrite Then
+                    objProperty.SetValue(objTo, objValue, Nothing)
+                ElseIf TypeOf objValue Is TradEPermit.UC.PermitRecord Then
+                    CopyParts(objValue, objProperty.GetValue(objTo, Nothing))
+                ElseIf TypeOf objValue Is IList Then
+                    For Each objItem As Object In CType(objValue, IList)
+                        CType(objProperty.GetValue(objTo, Nothing), IList).Add(objItem)
+                    Next
                 End If
             Next
         End Sub

@@ -17,6 +17,8 @@ Namespace Global.TradEPermit
         Protected mstrMessageTypes() As String
         Protected mblnByUser As Boolean = True
         Protected mblnByMailbox As Boolean = False
+        ''' <summary>A report's own query (@p0 the CR number, @p1 the user ID), in place of the message list.</summary>
+        Protected mstrSQL As String = ""
         Protected dgvList As New DataGridView
         Protected pnlButtons As New FlowLayoutPanel
 
@@ -41,13 +43,15 @@ Namespace Global.TradEPermit
             dgvList.DataSource = GetRows()
         End Sub
 
-        ''' <summary>The rows listed: the TradeNet messages of this form's message types.</summary>
+        ''' <summary>The rows listed: the report's query, or the TradeNet messages of this form's message types.</summary>
         Protected Overridable Function GetRows() As DataTable
-            Dim strSQL As String = "SELECT Job_Number, Message_Type, Message_Status, User_ID, Mailbox_ID, Date_Created " & _
-                "FROM ttec_ted_tradenet_message WHERE CR_Number = @p0 AND Message_Type IN ('" & Join(mstrMessageTypes, "','") & "')"
-            If mblnByUser Then strSQL &= " AND User_ID = @p1"
-            If mblnByMailbox Then strSQL &= " AND Mailbox_ID = @p2"
-            Return TradEConnectDC.DBHelper.GetDataTable(strSQL & " ORDER BY Job_Number DESC", DisplayCRNumber, DisplayUserID, DisplayMailboxID)
+            If mstrSQL <> "" Then Return TradEConnectDC.DBHelper.GetDataTable(mstrSQL, DisplayCRNumber, DisplayUserID)
+            Dim strSQL As String = "SELECT m.Job_Number, m.Message_Type, m.Message_Status, m.User_ID, a.Mailbox_ID, m.Date_Created " & _
+                "FROM ttec_ted_trade_net_message m LEFT JOIN ttec_account a ON a.User_ID = m.User_ID " & _
+                "WHERE m.CR_Number = @p0 AND m.Message_Type IN ('" & Join(mstrMessageTypes, "','") & "')"
+            If mblnByUser Then strSQL &= " AND m.User_ID = @p1"
+            If mblnByMailbox Then strSQL &= " AND a.Mailbox_ID = @p2"
+            Return TradEConnectDC.DBHelper.GetDataTable(strSQL & " ORDER BY m.Job_Number DESC", DisplayCRNumber, DisplayUserID, DisplayMailboxID)
         End Function
 
         Protected Function AddButton(ByVal strText As String, ByVal objHandler As EventHandler) As Button

@@ -20,7 +20,7 @@ Namespace Global.TradEPermit.InNonPaymentUpdate
         Inherits frmPermitReference
 
         Public Sub New()
-            MyBase.New("INPUPD - In Non Payment Permit Amendment", "Amendment", "INPPMT", "INPUPT")
+            MyBase.New("INPUPD - In Non Payment Permit Amendment", "Amendment", "INPPMT")
         End Sub
     End Class
 End Namespace

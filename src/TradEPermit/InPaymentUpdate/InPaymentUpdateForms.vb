@@ -20,7 +20,7 @@ Namespace Global.TradEPermit.InPaymentUpdate
         Inherits frmPermitReference
 
         Public Sub New()
-            MyBase.New("IPTUPD - In Payment Permit Amendment", "Amendment", "IPTPMT", "IPTUPT")
+            MyBase.New("IPTUPD - In Payment Permit Amendment", "Amendment", "IPTPMT")
         End Sub
     End Class
 End Namespace

@@ -20,7 +20,7 @@ Namespace Global.TradEPermit.OutwardUpdate
         Inherits frmPermitReference
 
         Public Sub New()
-            MyBase.New("OUTUPD - Outward Permit Amendment", "Amendment", "OUTPMT", "OUTUPT")
+            MyBase.New("OUTUPD - Outward Permit Amendment", "Amendment", "OUTPMT")
         End Sub
     End Class
 End Namespace

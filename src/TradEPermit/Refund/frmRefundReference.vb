@@ -4,7 +4,7 @@ Namespace Global.TradEPermit.Refund
         Inherits frmPermitReference
 
         Public Sub New()
-            MyBase.New("IPTUPD - In Payment Permit Refund", "Refund", "IPTPMT", "IPTUPT")
+            MyBase.New("IPTUPD - In Payment Permit Refund", "Refund", "IPTPMT")
         End Sub
     End Class
 End Namespace

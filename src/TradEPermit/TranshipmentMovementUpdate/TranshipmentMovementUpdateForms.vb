@@ -20,7 +20,7 @@ Namespace Global.TradEPermit.TranshipmentMovementUpdate
         Inherits frmPermitReference
 
         Public Sub New()
-            MyBase.New("TNPUPD - Transhipment/Movement Permit Amendment", "Amendment", "TNPPMT", "TNPUPT")
+            MyBase.New("TNPUPD - Transhipment/Movement Permit Amendment", "Amendment", "TNPPMT")
         End Sub
     End Class
 End Namespace
