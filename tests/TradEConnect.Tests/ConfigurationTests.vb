@@ -18,18 +18,18 @@ Public Class ConfigurationTests
     <Fact>
     Public Sub SavedConfigurationLoadsByCRNumber()
         Dim strCRNumber As String = Guid.NewGuid().ToString("N")
-        Dim objNew As New Configuration(strCRNumber)
+        Dim objNew As New TradEConnectUC.Configuration(strCRNumber)
         objNew.CompanyName1 = "Company"
         objNew.GSTRate = "8"
         objNew.Save()
         objNew.CommunicationDirectory = "/opt/mhaccess/"
         objNew.Update()
 
-        Dim objConfig As New Configuration(strCRNumber)
+        Dim objConfig As New TradEConnectUC.Configuration(strCRNumber)
         objConfig.LoadRecord()
         Assert.Equal("Company", objConfig.CompanyName1)
         Assert.Equal("/opt/mhaccess/", objConfig.CommunicationDirectory)
         Assert.Equal("8", New ConfigurationDC().LoadRecord(strCRNumber).GSTRate)
-        Assert.Contains(New Configurations(True).Cast(Of Configuration)(), Function(c) c.CompanyCRNumber = strCRNumber)
+        Assert.Contains(New Configurations(True).Cast(Of TradEConnectUC.Configuration)(), Function(c) c.CompanyCRNumber = strCRNumber)
     End Sub
 End Class

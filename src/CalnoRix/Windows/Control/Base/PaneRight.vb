@@ -1,20 +1,32 @@
-' Placeholder (owned by issue 6): CalnoRix.Windows.Control.Base.PaneRight with the members pnlDataAdapterExplorer uses.
+' Placeholder (owned by issue 6): PaneRight, the code panels' base, with only the members its callers use
 Namespace Global.CalnoRix.Windows.Control.Base
-    Public Class PaneRight
-        Inherits System.Windows.Forms.UserControl
 
+    Public Class PaneRight
+        Inherits UserControl
+        Friend WithEvents PaneCaption1 As New PaneCaption
+        Friend WithEvents PaneCaption2 As New PaneCaption
+        Friend WithEvents lvList As New ListView
         Friend WithEvents btnAdd As New Button
         Friend WithEvents btnEdit As New Button
-        Friend WithEvents btnPrint As New Button
-        Friend WithEvents btnFilters As New Button
         Friend WithEvents btnDelete As New Button
         Friend WithEvents btnDuplicate As New Button
-        Friend WithEvents lvList As New ListView
-        Friend PaneCaption1 As New PaneCaption
-        Friend PaneCaption2 As New PaneCaption
+        Friend WithEvents btnFilters As New Button
+        Friend WithEvents btnPrint As New Button
 
         Public Sub New()
             Controls.AddRange(New System.Windows.Forms.Control() {btnAdd, btnEdit, btnPrint, btnFilters, btnDelete, btnDuplicate, lvList, PaneCaption1, PaneCaption2})
+        End Sub
+
+        Protected Overridable Sub btnAdd_Click(ByVal sender As Object, ByVal e As EventArgs)
+            Throw New NotImplementedException("Pending")
+        End Sub
+
+        Protected Overridable Sub btnDuplicate_Click(ByVal sender As Object, ByVal e As EventArgs)
+            Throw New NotImplementedException("Pending")
+        End Sub
+
+        Protected Overridable Sub DeleteButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+            Throw New NotImplementedException("Pending")
         End Sub
 
         Protected Overridable Sub EditButton_Click(ByVal sender As Object, ByVal e As EventArgs)
