@@ -44,8 +44,12 @@ Public Class PermitScreenTests
     ''' <summary>What the user does in a declaration form: press Save.</summary>
     Private Shared Sub PressSave(ByVal frm As Form)
         frm.Show()
-        frm.Controls.OfType(Of FlowLayoutPanel)().First().Controls.OfType(Of Button)().First(Function(b) b.Text = "&Save").PerformClick()
+        ClickSave(frm)
         frm.Close()
+    End Sub
+
+    Private Shared Sub ClickSave(ByVal frm As Form)
+        frm.Controls.OfType(Of FlowLayoutPanel)().First().Controls.OfType(Of Button)().First(Function(b) b.Text = "&Save").PerformClick()
     End Sub
 
     Private Shared Function Listed(ByVal frm As frmPermitList) As List(Of String)
@@ -99,6 +103,37 @@ Public Class PermitScreenTests
 
         Dim objReloaded As UC.Declaration = frmPermitExplorer.LoadDeclaration("J1", strCR, strCR, strCode)
         Assert.Equal({"EDITED", strCode, "85171200"}, {objReloaded.Header.DeclarantID, objReloaded.TradeNetMessage.MessageType, objReloaded.Items(0).HSCode})
+    End Sub
+
+    <Theory>
+    <InlineData("IPTDEC_Click", "IPTDEC")>
+    <InlineData("InnonpaymentToolStripMenuItem1_Click", "INPDEC")>
+    <InlineData("OutwardToolStripMenuItem1_Click", "OUTDEC")>
+    <InlineData("TranshipmentMovementToolStripMenuItem1_Click", "TNPDEC")>
+    <InlineData("StandaloneCertificateOfOriginToolStripMenuItem_Click", "COODEC")>
+    <InlineData("CancellationIPTUPDToolStripMenuItem_Click", "IPTUPD")>
+    <InlineData("CancellationINPUPDToolStripMenuItem1_Click", "INPUPD")>
+    <InlineData("CancellationOUTUPDToolStripMenuItem2_Click", "OUTUPD")>
+    <InlineData("CancellationTNPUPDToolStripMenuItem_Click", "TNPUPD")>
+    Public Sub TheHomePanelOpensANewDeclarationOrCancellationUnderItsJobNumberAndSaveStoresIt(ByVal strHandler As String, ByVal strCode As String)
+        Dim strCR As String = NewAccount()
+        AppPublicVariables.pstrUserID = strCR
+        AppPublicVariables.pstrMailboxID = "MB" & strCR
+        Using pnlHome As New pnlMain, tmrUser As New Timer
+            tmrUser.Interval = 200
+            AddHandler tmrUser.Tick, Sub()
+                                         For Each frm As frmPermitDeclaration In Application.OpenForms.OfType(Of frmPermitDeclaration)().ToList()
+                                             tmrUser.Stop()
+                                             ClickSave(frm)
+                                         Next
+                                     End Sub
+            tmrUser.Start()
+            GetType(pnlMain).GetMethod(strHandler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pnlHome, {Nothing, EventArgs.Empty})
+        End Using
+
+        Dim strJob As String = Date.Today.ToString("yyyyMMdd") & "0001"
+        Assert.Equal(strCode, DBHelper.ExecuteScalar("SELECT Message_Type FROM ttec_ted_trade_net_message WHERE Job_Number = @p0 AND CR_Number = @p1", strJob, strCR))
+        Assert.Equal(If(strCode.EndsWith("UPD"), "CNL", Nothing), DBHelper.ExecuteScalar("SELECT Update_Indicator_Code FROM ttec_ted_declaration_update WHERE Job_Number = @p0 AND CR_Number = @p1", strJob, strCR))
     End Sub
 
     <Fact>
