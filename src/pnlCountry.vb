@@ -321,4 +321,20 @@ Public Class pnlCountry
         ObjectHasChange(sender, e)
     End Sub
 #End Region
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdd.Click
+        mobjCountry = New Country
+        mfrmCountry = New Country.frmCountry(mobjCountry)
+        mfrmCountry.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjCountry = mobjCountryMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmCountry = New Country.frmCountry(mobjCountry)
+        mfrmCountry.ShowDialog()
+    End Sub
+#End Region
 End Class

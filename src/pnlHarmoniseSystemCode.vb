@@ -128,9 +128,9 @@ Public Class pnlHarmoniseSystemCode
                     ' matching SubItems entry.
                     If lv.Columns.Item(iCntCol).Text = "Description_2" Or lv.Columns.Item(iCntCol).Text = "Description_3" Or lv.Columns.Item(iCntCol).Text = "Description_4" Then
                         strDesc1 = ""
+                    Else
                         objWriter.Write(Chr(34) & lv.Items(iCntRow).SubItems(iCntCol).Text.Replace(Chr(34), Chr(34) & Chr(34)) & Chr(34) & ",")
                     End If
-                    objWriter.Write(Chr(34) & lv.Items(iCntRow).SubItems(iCntCol).Text.Replace(Chr(34), Chr(34) & Chr(34)) & Chr(34) & ",")
                 Next
                 objWriter.WriteLine()
             Next
@@ -516,4 +516,20 @@ Public Class pnlHarmoniseSystemCode
         End Set
     End Property
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        mobjHarmoniseSystemCode = New TradEConnectUC.HarmoniseSystemCode
+        mfrmHarmoniseSystemCode = New HarmoniseSystemCode.frmHarmoniseSystemCode(mobjHarmoniseSystemCode)
+        mfrmHarmoniseSystemCode.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjHarmoniseSystemCode = mobjHarmoniseSystemCodeMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmHarmoniseSystemCode = New HarmoniseSystemCode.frmHarmoniseSystemCode(mobjHarmoniseSystemCode)
+        mfrmHarmoniseSystemCode.ShowDialog()
+    End Sub
+#End Region
 End Class

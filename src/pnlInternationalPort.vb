@@ -3,7 +3,7 @@ Imports TradEConnectUC
 Imports System.Windows.Forms
 Imports CalnoRix.Utilities
 Imports TradEConnectDC
-Imports InternationalPort
+Imports TradEConnectUC.InternationalPort
 Public Class pnlInternationalPort
     Inherits CalnoRix.Windows.Control.Base.PaneRight
 
@@ -304,4 +304,20 @@ Public Class pnlInternationalPort
 
 #End Region
 
+#Region "Add and Edit"
+    ''' <summary>Opens the edit form on a new record; its Save reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        mobjInternationalPort = New TradEConnectUC.InternationalPort
+        mfrmInternationalPort = New frmInternationalPort(mobjInternationalPort)
+        mfrmInternationalPort.ShowDialog()
+    End Sub
+
+    ''' <summary>Opens the edit form on the selected record; its Update reaches ObjectHasChange through ObjectChanged.</summary>
+    Protected Overrides Sub EditButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjInternationalPort = mobjInternationalPortMgr.Item(lvList.SelectedItems(0).Tag)
+        mfrmInternationalPort = New frmInternationalPort(mobjInternationalPort)
+        mfrmInternationalPort.ShowDialog()
+    End Sub
+#End Region
 End Class

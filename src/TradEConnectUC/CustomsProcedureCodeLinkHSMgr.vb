@@ -1,14 +1,7 @@
-' Placeholder (owned by issue 6): CustomsProcedureCodeLinkHSMgr, with only the members its callers use
 Namespace Global.TradEConnectUC
 
+    ''' <summary>The cached customs procedure codes under the name the TradeNet update uses (same key as CustomsProcedureCodeMgr).</summary>
     Public Class CustomsProcedureCodeLinkHSMgr
-        Implements IEnumerable
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Shared Property GetInstance As Object
-        Public Function Item(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
+        Inherits BusinessMgr(Of CustomsProcedureCodeLinkHSMgr, CustomsProcedureCodeLinkHS)
     End Class
 End Namespace

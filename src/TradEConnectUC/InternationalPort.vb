@@ -1,32 +1,34 @@
-' Placeholder (owned by issue 6): InternationalPort, with only the members its callers use
 Namespace Global.TradEConnectUC
 
-    Public Partial Class InternationalPort
-        Public Event ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs)
-        Public Function Delete(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property EffectiveDate As Object
-        Public Property ExpiryDate As Object
-        Public Function LoadRecord(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property POBothIndicator As Object
-        Public Property PODescription As Object
-        Public Property POExportIndicator As Object
-        Public Property POImportIndicator As Object
-        Public Property PortCode As Object
-        Public Property PortName As Object
-        Public Property PreviousReleaseDate As Object
-        Public Property PreviousReleaseNumber As Object
-        Public Property ReferenceID As Object
-        Public Property ReleaseDate As Object
-        Public Property ReleaseNumber As Object
-        Public Function Save(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Update(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
+    ''' <summary>An international port code (ttec_international_port_code), keyed by PortCode.</summary>
+    Public Class InternationalPort
+        Inherits BusinessBase
+
+        Public Sub New()
+            MyBase.New("ttec_international_port_code", "Port_Code")
+        End Sub
+
+        Public Property PortCode As String
+        Public Property PortName As String
+        Public Property POImportIndicator As Boolean
+        Public Property POExportIndicator As Boolean
+        Public Property POBothIndicator As Boolean
+        Public Property PODescription As String
+        Public Property ReleaseNumber As String
+        Public Property ReleaseDate As Date
+        Public Property PreviousReleaseNumber As String
+        Public Property PreviousReleaseDate As Date
+        Public Property ReferenceID As String
+        Public Property EffectiveDate As Date
+        Public Property ExpiryDate As Date
+
+        ''' <summary>The edit form of a Port Code: adds or updates the record it is given.</summary>
+        Public Class frmInternationalPort
+            Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
+
+            Public Sub New(ByVal objRecord As InternationalPort)
+                MyBase.New("Port Code", objRecord, New String() {"PortCode"})
+            End Sub
+        End Class
     End Class
 End Namespace

@@ -1,18 +1,13 @@
-' Placeholder (owned by issue 6): OldHarmoniseSystemCodeMgr, with only the members its callers use
 Namespace Global.TradEConnectUC
 
+    ''' <summary>The cached AHTN2017 HS codes kept aside at the cut-over (ttec_harmonise_system_code_ahtn2017).</summary>
     Public Class OldHarmoniseSystemCodeMgr
-        Implements IEnumerable
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Add(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property Count As Object
-        Public Shared Property GetInstance As Object
-        Public Shared Function GetInstanceRefresh(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
+        Inherits BusinessMgr(Of OldHarmoniseSystemCodeMgr, HarmoniseSystemCode)
+
+        Protected Overrides ReadOnly Property TableName() As String
+            Get
+                Return "ttec_harmonise_system_code_ahtn2017"
+            End Get
+        End Property
     End Class
 End Namespace

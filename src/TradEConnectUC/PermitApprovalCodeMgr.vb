@@ -1,24 +1,7 @@
-' Placeholder (owned by issue 6): PermitApprovalCodeMgr, with only the members its callers use
 Namespace Global.TradEConnectUC
 
+    ''' <summary>The cached permit condition codes, keyed by CASCPermitCode.</summary>
     Public Class PermitApprovalCodeMgr
-        Implements IEnumerable
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Add(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property Count As Object
-        Public Shared Property GetInstance As Object
-        Public Shared Function GetInstanceRefresh(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Item(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Remove(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
+        Inherits BusinessMgr(Of PermitApprovalCodeMgr, PermitApprovalCode)
     End Class
 End Namespace

@@ -1,12 +1,23 @@
-' Placeholder (owned by issue 6): ProhibitionOrderType, with only the members its callers use
 Namespace Global.TradEConnectUC
 
-    Public Partial Class ProhibitionOrderType
-        Public Event ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs)
-        Public Function Delete(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property POTypeCode As Object
-        Public Property POTypeDescription As Object
+    ''' <summary>A prohibition order type (ttec_prohibition_order_type), keyed by POTypeCode.</summary>
+    Public Class ProhibitionOrderType
+        Inherits BusinessBase
+
+        Public Sub New()
+            MyBase.New("ttec_prohibition_order_type", "PO_Type_Code")
+        End Sub
+
+        Public Property POTypeCode As String
+        Public Property POTypeDescription As String
+
+        ''' <summary>The edit form of a PO Type Code: adds or updates the record it is given.</summary>
+        Public Class frmProhibitionOrderType
+            Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
+
+            Public Sub New(ByVal objRecord As ProhibitionOrderType)
+                MyBase.New("PO Type Code", objRecord, New String() {"POTypeCode"})
+            End Sub
+        End Class
     End Class
 End Namespace

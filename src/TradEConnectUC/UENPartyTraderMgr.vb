@@ -1,26 +1,7 @@
-' Placeholder (owned by issue 6): UENPartyTraderMgr, with only the members its callers use
 Namespace Global.TradEConnectUC
 
+    ''' <summary>The cached parties/traders of the CR-number profile (ttec_uen_party_trader), keyed by InhouseShortCode.</summary>
     Public Class UENPartyTraderMgr
-        Implements IEnumerable
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Add(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Count(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Shared Property GetInstance As Object
-        Public Shared Function GetInstanceRefresh(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Item(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function Remove(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
+        Inherits BusinessMgr(Of UENPartyTraderMgr, UENPartyTrader)
     End Class
 End Namespace

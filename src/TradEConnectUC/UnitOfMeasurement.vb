@@ -1,12 +1,23 @@
-' Placeholder (owned by issue 6): UnitOfMeasurement, with only the members its callers use
 Namespace Global.TradEConnectUC
 
-    Public Partial Class UnitOfMeasurement
-        Public Event ObjectChanged(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs)
-        Public Function Delete(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Property UOMCode As Object
-        Public Property UOMDescription As Object
+    ''' <summary>A unit of measurement (ttec_unit_of_measurement_code), keyed by UOMCode.</summary>
+    Public Class UnitOfMeasurement
+        Inherits BusinessBase
+
+        Public Sub New()
+            MyBase.New("ttec_unit_of_measurement_code", "UOM_Code")
+        End Sub
+
+        Public Property UOMCode As String
+        Public Property UOMDescription As String
+
+        ''' <summary>The edit form of a Unit of Measurement Code: adds or updates the record it is given.</summary>
+        Public Class frmUnitOfMeasurement
+            Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
+
+            Public Sub New(ByVal objRecord As UnitOfMeasurement)
+                MyBase.New("Unit of Measurement Code", objRecord, New String() {"UOMCode"})
+            End Sub
+        End Class
     End Class
 End Namespace

@@ -1,17 +1,14 @@
-' Placeholder (owned by issue 11): MHXChangePassword, with only the members its callers use
+' Stands in for the TradeNet mailbox-exchange client's change of the 90-day mailbox password: shows the mailbox it
+' was given; no hub is connected.
 Namespace Global.CalnoRixCommunication
 
     Public Class MHXChangePassword
-        Public Function Dispose(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function ShowDialog(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Sub New()
+        Inherits Form
+
+        Public Sub New(ByVal strMailboxID As String)
+            MHXStandIn.Build(Me, "TradeNet Change 90 Days Password", New String(,) {{"Mailbox ID", strMailboxID}})
         End Sub
-        Public Sub New(ParamArray args() As Object)
-            Throw New NotImplementedException("Pending")
-        End Sub
+
     End Class
+
 End Namespace

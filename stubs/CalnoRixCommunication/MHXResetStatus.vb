@@ -1,17 +1,14 @@
-' Placeholder (owned by issue 11): MHXResetStatus, with only the members its callers use
+' Stands in for the TradeNet mailbox-exchange client's reset of the send status: shows what it was given; no hub is
+' connected.
 Namespace Global.CalnoRixCommunication
 
     Public Class MHXResetStatus
-        Public Function Dispose(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Function ShowDialog(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Sub New()
+        Inherits Form
+
+        Public Sub New(ByVal strCRNumber As String, ByVal strUserID As String, ByVal strStatus As String)
+            MHXStandIn.Build(Me, "TradeNet Reset Send Status", New String(,) {{"CR Number", strCRNumber}, {"User ID", strUserID}, {"Status", strStatus}})
         End Sub
-        Public Sub New(ParamArray args() As Object)
-            Throw New NotImplementedException("Pending")
-        End Sub
+
     End Class
+
 End Namespace
