@@ -2,9 +2,6 @@ Imports System.Windows.Forms
 Imports TradEConnectDC
 Imports TradEPermit
 
-' The tests share AppPublicVariables (the logged-in CR number that job numbers are drawn for): run them one at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>The permit screens: declaration forms, explorers, references, cancellation and reports over the ttec_ted_* tables.</summary>
 Public Class PermitScreenTests
 
