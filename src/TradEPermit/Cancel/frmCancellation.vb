@@ -1,21 +1,23 @@
-' Placeholder (owned by issue 8): frmCancellation, with only the members its callers use
 Namespace Global.TradEPermit.Cancel
 
+    ''' <summary>A cancellation: the update its caller builds with indicator CNL, shown and saved.</summary>
     Public Class frmCancellation
-        Inherits System.Windows.Forms.Form
-        Public Shared Function Bind_Controls(ParamArray args() As Object) As Object
-            Throw New NotImplementedException("Pending")
-        End Function
-        Public Shared Property CRNumber As Object
-        Public Shared Property MailboxID As Object
-        Public Shared Property MessageType As Object
-        Public Shared Property RecordType As Object
-        Public Shared Property UpdateType As Object
-        Public Shared Property UserID As Object
-        Public Sub New()
+        Inherits frmPermitDeclaration
+
+        Public Sub New(ByVal objUpdate As TradEPermit.UC.InPaymentUpdate)
+            MyBase.New(objUpdate)
         End Sub
-        Public Sub New(ParamArray args() As Object)
-            Throw New NotImplementedException("Pending")
+
+        Public Sub New(ByVal objUpdate As TradEPermit.UC.InNonPaymentUpdate)
+            MyBase.New(objUpdate)
+        End Sub
+
+        Public Sub New(ByVal objUpdate As TradEPermit.UC.OutwardUpdate)
+            MyBase.New(objUpdate)
+        End Sub
+
+        Public Sub New(ByVal objUpdate As TradEPermit.UC.TranshipmentMovementUpdate)
+            MyBase.New(objUpdate)
         End Sub
     End Class
 End Namespace
