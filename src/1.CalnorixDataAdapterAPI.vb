@@ -363,7 +363,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                         If strName <> "#text" Then
                                                                                             Select Case strName
                                                                                                 Case "SealID"
-                                                                                                    objTranshipmentMovement.CargoTransportEquipments(intItemLICount).TransportEquipmentSealID = childNode_L5.InnerText.Trim
+                                                                                                    objTranshipmentMovement.CargoTransportEquipments(intItemLICount).TransportEquipmentSealID = childNode_L6.InnerText.Trim
                                                                                             End Select
                                                                                         End If
                                                                                     Next
@@ -463,7 +463,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 objTranshipmentMovement.Transports(intItemCPCount).CRNumber = strCRNumber
                                                                 objTranshipmentMovement.Transports(intItemCPCount).UserID = strUserID
                                                                 objTranshipmentMovement.Transports(intItemCPCount).Direction = "OU"
-                                                                If objTranshipmentMovement.Transports.Count = 1 Then
+                                                                If objTranshipmentMovement.Transports.Count > 1 Then
                                                                     objTranshipmentMovement.Transports(intItemCPCount).SequenceNumber = 2
                                                                 Else
                                                                     objTranshipmentMovement.Transports(intItemCPCount).SequenceNumber = 1
@@ -936,16 +936,16 @@ Partial Public Class CalnorixDataAdapter
                                                                                                         Select Case strName
                                                                                                             Case "Name"
                                                                                                                 If Len(objParty.PartyName1) <= 0 Then
-                                                                                                                    If Len(childNode_L6.InnerText.Trim) > 50 Then
-                                                                                                                        objParty.PartyName1 = Mid(childNode_L6.InnerText.Trim, 1, 50)
+                                                                                                                    If Len(childNode_L7.InnerText.Trim) > 50 Then
+                                                                                                                        objParty.PartyName1 = Mid(childNode_L7.InnerText.Trim, 1, 50)
                                                                                                                     Else
-                                                                                                                        objParty.PartyName1 = childNode_L6.InnerText.Trim
+                                                                                                                        objParty.PartyName1 = childNode_L7.InnerText.Trim
                                                                                                                     End If
                                                                                                                 ElseIf Len(objParty.PartyName2) <= 0 Then
-                                                                                                                    If Len(childNode_L6.InnerText.Trim) > 50 Then
-                                                                                                                        objParty.PartyName2 = Mid(childNode_L6.InnerText.Trim, 51, 50)
+                                                                                                                    If Len(childNode_L7.InnerText.Trim) > 50 Then
+                                                                                                                        objParty.PartyName2 = Mid(childNode_L7.InnerText.Trim, 51, 50)
                                                                                                                     Else
-                                                                                                                        objParty.PartyName2 = childNode_L6.InnerText.Trim
+                                                                                                                        objParty.PartyName2 = childNode_L7.InnerText.Trim
                                                                                                                     End If
                                                                                                                 End If
                                                                                                         End Select
@@ -1284,62 +1284,62 @@ Partial Public Class CalnorixDataAdapter
                                                                     End If
                                                                     If Len(objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description2) <= 0 Then
                                                                         objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).SequenceNumber = intItemCMCount + 1
-                                                                        If Len(childNode_L2.InnerText.Trim) > 51 Then
+                                                                        If Len(childNode_L2.InnerText.Trim) > 50 Then
                                                                             objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description2 = Mid(childNode_L2.InnerText.Trim, 51, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description3) <= 0 Then
                                                                         objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).SequenceNumber = intItemCMCount + 1
-                                                                        If Len(childNode_L2.InnerText.Trim) > 101 Then
+                                                                        If Len(childNode_L2.InnerText.Trim) > 100 Then
                                                                             objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description3 = Mid(childNode_L2.InnerText.Trim, 101, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description4) <= 0 Then
                                                                         objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).SequenceNumber = intItemCMCount + 1
-                                                                        If Len(childNode_L2.InnerText.Trim) > 151 Then
+                                                                        If Len(childNode_L2.InnerText.Trim) > 150 Then
                                                                             objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description4 = Mid(childNode_L2.InnerText.Trim, 151, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description5) <= 0 Then
                                                                         objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).SequenceNumber = intItemCMCount + 1
-                                                                        If Len(childNode_L2.InnerText.Trim) > 201 Then
+                                                                        If Len(childNode_L2.InnerText.Trim) > 200 Then
                                                                             objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description5 = Mid(childNode_L2.InnerText.Trim, 201, 50)
                                                                         End If
                                                                     End If
 
                                                                     If Len(objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description6) <= 0 Then
                                                                         objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).SequenceNumber = intItemCMCount + 1
-                                                                        If Len(childNode_L2.InnerText.Trim) > 251 Then
+                                                                        If Len(childNode_L2.InnerText.Trim) > 250 Then
                                                                             objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description6 = Mid(childNode_L2.InnerText.Trim, 251, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description7) <= 0 Then
                                                                         objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).SequenceNumber = intItemCMCount + 1
-                                                                        If Len(childNode_L2.InnerText.Trim) > 301 Then
+                                                                        If Len(childNode_L2.InnerText.Trim) > 300 Then
                                                                             objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description7 = Mid(childNode_L2.InnerText.Trim, 301, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description8) <= 0 Then
                                                                         objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).SequenceNumber = intItemCMCount + 1
-                                                                        If Len(childNode_L2.InnerText.Trim) > 351 Then
+                                                                        If Len(childNode_L2.InnerText.Trim) > 350 Then
                                                                             objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description8 = Mid(childNode_L2.InnerText.Trim, 351, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description9) <= 0 Then
                                                                         objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).SequenceNumber = intItemCMCount + 1
-                                                                        If Len(childNode_L2.InnerText.Trim) > 401 Then
+                                                                        If Len(childNode_L2.InnerText.Trim) > 400 Then
                                                                             objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description9 = Mid(childNode_L2.InnerText.Trim, 401, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description10) <= 0 Then
                                                                         objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).SequenceNumber = intItemCMCount + 1
-                                                                        If Len(childNode_L2.InnerText.Trim) > 451 Then
+                                                                        If Len(childNode_L2.InnerText.Trim) > 450 Then
                                                                             objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description10 = Mid(childNode_L2.InnerText.Trim, 451, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description11) <= 0 Then
                                                                         objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).SequenceNumber = intItemCMCount + 1
-                                                                        If Len(childNode_L2.InnerText.Trim) > 501 Then
+                                                                        If Len(childNode_L2.InnerText.Trim) > 500 Then
                                                                             objTranshipmentMovement.Items(intCommoCount).ItemDescriptions(intItemCMCount).Description11 = Mid(childNode_L2.InnerText.Trim, 501, 50)
                                                                         End If
                                                                     End If
@@ -1483,10 +1483,10 @@ Partial Public Class CalnorixDataAdapter
                                                                                         End If
                                                                                     Case "AdditionalCASCIdentification"
                                                                                         If intCASCAddiCount < 50 Then
+                                                                                            objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).ItemCASCProductAdditionals.Add(New TradEPermit.UC.ItemCASCProductAdditional)
                                                                                             For Each childNode_L4 As XmlNode In childNode_L3
                                                                                                 Dim childNodes_L5 As XmlNodeList = childNode_L4.ChildNodes
                                                                                                 strName = childNode_L4.Name
-                                                                                                objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).ItemCASCProductAdditionals.Add(New TradEPermit.UC.ItemCASCProductAdditional)
                                                                                                 objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).ItemCASCProductAdditionals(intCASCAddiCount).JobNumber = strJobNumber
                                                                                                 objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).ItemCASCProductAdditionals(intCASCAddiCount).CRNumber = strCRNumber
                                                                                                 objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).ItemCASCProductAdditionals(intCASCAddiCount).UserID = strUserID
@@ -1587,9 +1587,9 @@ Partial Public Class CalnorixDataAdapter
                                                                                     objTranshipmentMovement.Items(intCommoCount).ItemMarksAndNumbers(intMMCount).ItemNumber = intCommoCount + 1
                                                                                     objTranshipmentMovement.Items(intCommoCount).ItemMarksAndNumbers(intMMCount).SequenceNumber = intMMCount + 1
                                                                                     objTranshipmentMovement.Items(intCommoCount).ItemMarksAndNumbers(intMMCount).MarksAndNumbers = childNode_L3.InnerText.Trim
+                                                                                    intMMCount = intMMCount + 1
                                                                             End Select
                                                                         End If
-                                                                        intMMCount = intMMCount + 1
                                                                     Next
                                                                 Case "LotIdentification"
                                                                     ' Lot numbers and marking are stored as text; a

@@ -420,7 +420,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                     If nod6.Name <> "#text" Then
                                                                                         Select Case nod6.Name
                                                                                             Case "SealID"
-                                                                                                objInNonPayment.CargoTransportEquipments(intIndex).TransportEquipmentSealID = nod5.InnerText.Trim()
+                                                                                                objInNonPayment.CargoTransportEquipments(intIndex).TransportEquipmentSealID = nod6.InnerText.Trim()
                                                                                         End Select
                                                                                     End If
                                                                                 Next
@@ -473,18 +473,9 @@ Partial Public Class CalnorixDataAdapter
                                             intIndex = 0
 
                                         Case "Transport"
-                                            ' One Transport object is prepared per Transport
-                                            ' element, with direction IN and sequence 1. It
-                                            ' reaches the list only when an InwardTransport child
-                                            ' is read.
+                                            ' Each InwardTransport child gets its own Transport object,
+                                            ' with direction IN and sequence 1.
                                             Dim objTransport As New TradEPermit.UC.Transport
-                                            objTransport.JobNumber = strJobNumber
-                                            objTransport.CRNumber = strCRNumber
-                                            objTransport.UserID = strUserID
-                                            ' Direction is a two-character code: IN for the inward
-                                            ' leg and OU for the outward leg.
-                                            objTransport.Direction = "IN"
-                                            objTransport.SequenceNumber = 1
 
                                             For Each nod4 As Xml.XmlNode In nod3ChildNodes
                                                 nod4ChildNodes = nod4.ChildNodes
@@ -493,6 +484,14 @@ Partial Public Class CalnorixDataAdapter
                                                 If nod4.Name <> "#text" Then
                                                     Select Case nod4.Name
                                                         Case "InwardTransport"
+                                                            objTransport = New TradEPermit.UC.Transport
+                                                            objTransport.JobNumber = strJobNumber
+                                                            objTransport.CRNumber = strCRNumber
+                                                            objTransport.UserID = strUserID
+                                                            ' Direction is a two-character code: IN for the inward
+                                                            ' leg and OU for the outward leg.
+                                                            objTransport.Direction = "IN"
+                                                            objTransport.SequenceNumber = 1
                                                             For Each nod5 As Xml.XmlNode In nod4ChildNodes
                                                                 nod5ChildNodes = nod5.ChildNodes
                                                                 strErrorField = nod5.Name
@@ -1079,17 +1078,17 @@ Partial Public Class CalnorixDataAdapter
                                                                                                     Select Case nod7.Name
                                                                                                         Case "Name"
                                                                                                             If Len(objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName1) <= 0 Then
-                                                                                                                If Len(nod6.InnerText.Trim()) > 35 Then
-                                                                                                                    objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName1 = Mid(nod6.InnerText.Trim(), 1, 35)
+                                                                                                                If Len(nod7.InnerText.Trim()) > 35 Then
+                                                                                                                    objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName1 = Mid(nod7.InnerText.Trim(), 1, 35)
                                                                                                                 Else
-                                                                                                                    objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName1 = nod6.InnerText.Trim()
+                                                                                                                    objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName1 = nod7.InnerText.Trim()
                                                                                                                 End If
                                                                                                             Else
                                                                                                                 If Len(objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName2) <= 0 Then
-                                                                                                                    If Len(nod6.InnerText.Trim()) > 35 Then
-                                                                                                                        objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName2 = Mid(nod6.InnerText.Trim(), 36, 35)
+                                                                                                                    If Len(nod7.InnerText.Trim()) > 35 Then
+                                                                                                                        objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName2 = Mid(nod7.InnerText.Trim(), 36, 35)
                                                                                                                     Else
-                                                                                                                        objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName2 = nod6.InnerText.Trim()
+                                                                                                                        objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName2 = nod7.InnerText.Trim()
                                                                                                                     End If
                                                                                                                 End If
                                                                                                             End If
@@ -1272,17 +1271,17 @@ Partial Public Class CalnorixDataAdapter
                                                                                                     Select Case nod7.Name
                                                                                                         Case "Name"
                                                                                                             If Len(objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName1) <= 0 Then
-                                                                                                                If Len(nod6.InnerText.Trim()) > 50 Then
-                                                                                                                    objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName1 = Mid(nod6.InnerText.Trim(), 1, 50)
+                                                                                                                If Len(nod7.InnerText.Trim()) > 50 Then
+                                                                                                                    objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName1 = Mid(nod7.InnerText.Trim(), 1, 50)
                                                                                                                 Else
-                                                                                                                    objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName1 = nod6.InnerText.Trim()
+                                                                                                                    objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName1 = nod7.InnerText.Trim()
                                                                                                                 End If
                                                                                                             Else
                                                                                                                 If Len(objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName2) <= 0 Then
-                                                                                                                    If Len(nod6.InnerText.Trim()) > 50 Then
-                                                                                                                        objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName2 = Mid(nod6.InnerText.Trim(), 51, 50)
+                                                                                                                    If Len(nod7.InnerText.Trim()) > 50 Then
+                                                                                                                        objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName2 = Mid(nod7.InnerText.Trim(), 51, 50)
                                                                                                                     Else
-                                                                                                                        objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName2 = nod6.InnerText.Trim()
+                                                                                                                        objInNonPayment.Parties(objInNonPayment.Parties.Count - 1).PartyName2 = nod7.InnerText.Trim()
                                                                                                                     End If
                                                                                                                 End If
                                                                                                             End If
@@ -1617,7 +1616,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 If Len(objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description2) <= 0 Then
                                                                     objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).SequenceNumber = intItemDescription + 1
 
-                                                                    If Len(nod4.InnerText.Trim()) > 51 Then
+                                                                    If Len(nod4.InnerText.Trim()) > 50 Then
                                                                         objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description2 = Mid(nod4.InnerText.Trim(), 51, 50)
                                                                     End If
                                                                 End If
@@ -1625,7 +1624,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 If Len(objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description3) <= 0 Then
                                                                     objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).SequenceNumber = intItemDescription + 1
 
-                                                                    If Len(nod4.InnerText.Trim()) > 101 Then
+                                                                    If Len(nod4.InnerText.Trim()) > 100 Then
                                                                         objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description3 = Mid(nod4.InnerText.Trim(), 101, 50)
                                                                     End If
                                                                 End If
@@ -1633,7 +1632,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 If Len(objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description4) <= 0 Then
                                                                     objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).SequenceNumber = intItemDescription + 1
 
-                                                                    If Len(nod4.InnerText.Trim()) > 151 Then
+                                                                    If Len(nod4.InnerText.Trim()) > 150 Then
                                                                         objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description4 = Mid(nod4.InnerText.Trim(), 151, 50)
                                                                     End If
                                                                 End If
@@ -1641,7 +1640,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 If Len(objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description5) <= 0 Then
                                                                     objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).SequenceNumber = intItemDescription + 1
 
-                                                                    If Len(nod4.InnerText.Trim()) > 201 Then
+                                                                    If Len(nod4.InnerText.Trim()) > 200 Then
                                                                         objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description5 = Mid(nod4.InnerText.Trim(), 201, 50)
                                                                     End If
                                                                 End If
@@ -1649,7 +1648,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 If Len(objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description6) <= 0 Then
                                                                     objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).SequenceNumber = intItemDescription + 1
 
-                                                                    If Len(nod4.InnerText.Trim()) > 251 Then
+                                                                    If Len(nod4.InnerText.Trim()) > 250 Then
                                                                         objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description6 = Mid(nod4.InnerText.Trim(), 251, 50)
                                                                     End If
                                                                 End If
@@ -1657,7 +1656,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 If Len(objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description7) <= 0 Then
                                                                     objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).SequenceNumber = intItemDescription + 1
 
-                                                                    If Len(nod4.InnerText.Trim()) > 301 Then
+                                                                    If Len(nod4.InnerText.Trim()) > 300 Then
                                                                         objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description7 = Mid(nod4.InnerText.Trim(), 301, 50)
                                                                     End If
                                                                 End If
@@ -1665,7 +1664,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 If Len(objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description8) <= 0 Then
                                                                     objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).SequenceNumber = intItemDescription + 1
 
-                                                                    If Len(nod4.InnerText.Trim()) > 351 Then
+                                                                    If Len(nod4.InnerText.Trim()) > 350 Then
                                                                         objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description8 = Mid(nod4.InnerText.Trim(), 351, 50)
                                                                     End If
                                                                 End If
@@ -1673,7 +1672,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 If Len(objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description9) <= 0 Then
                                                                     objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).SequenceNumber = intItemDescription + 1
 
-                                                                    If Len(nod4.InnerText.Trim()) > 401 Then
+                                                                    If Len(nod4.InnerText.Trim()) > 400 Then
                                                                         objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description9 = Mid(nod4.InnerText.Trim(), 401, 50)
                                                                     End If
                                                                 End If
@@ -1681,7 +1680,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 If Len(objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description10) <= 0 Then
                                                                     objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).SequenceNumber = intItemDescription + 1
 
-                                                                    If Len(nod4.InnerText.Trim()) > 451 Then
+                                                                    If Len(nod4.InnerText.Trim()) > 450 Then
                                                                         objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description10 = Mid(nod4.InnerText.Trim(), 451, 50)
                                                                     End If
                                                                 End If
@@ -1689,7 +1688,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 If Len(objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description11) <= 0 Then
                                                                     objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).SequenceNumber = intItemDescription + 1
 
-                                                                    If Len(nod4.InnerText.Trim()) > 501 Then
+                                                                    If Len(nod4.InnerText.Trim()) > 500 Then
                                                                         objInNonPayment.Items(intItems).ItemDescriptions(intItemDescription).Description11 = Mid(nod4.InnerText.Trim(), 501, 50)
                                                                     End If
                                                                 End If

@@ -306,6 +306,7 @@ Partial Public Class CalnorixDataAdapter
                                                 Next
 
                                                 intPos2 = intPos2 + 1
+                                                intPos8 = 0
 
                                             ElseIf strFieldname = "SubmissionDatetime" Then
 
@@ -323,7 +324,6 @@ Partial Public Class CalnorixDataAdapter
 
                                             End If
 
-                                            intPos2 = 0
                                         End If
 
                                     Next
@@ -415,7 +415,7 @@ Partial Public Class CalnorixDataAdapter
 
                                             ElseIf strFieldname = "AdditionalCertificateDetails" Then
 
-                                                If intPos3 < 5 Then
+                                                If intCertificateDetail < 5 Then
 
                                                     ' ADD and TRA rows share CertificateDetailsOthers.
                                                     ' Count - 1 always targets the row just added, and
@@ -436,7 +436,7 @@ Partial Public Class CalnorixDataAdapter
 
                                             ElseIf strFieldname = "TransportDetails" Then
 
-                                                If intPos4 < 5 Then
+                                                If intTransportCount < 5 Then
 
                                                     objOutward.Certificate.CertificateDetailsOthers.Add(New TradEPermit.UC.CertificateDetailsOthers())
                                                     objOutward.Certificate.CertificateDetailsOthers(objOutward.Certificate.CertificateDetailsOthers.Count - 1).JobNumber = strJobNumber
@@ -456,13 +456,13 @@ Partial Public Class CalnorixDataAdapter
 
                                             End If
 
-                                            intPos2 = 0
                                             intPos3 = 0
                                             intPos4 = 0
 
                                         End If
 
                                     Next
+                                    intPos2 = 0
 
                                 ElseIf strFieldname = "Cargo" Then
 
@@ -609,7 +609,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                                         If strFieldname = "SealID" Then
 
-                                                                            objOutward.CargoTransportEquipments(intPos2).TransportEquipmentSealID = objXMLNode4.InnerText.Trim
+                                                                            objOutward.CargoTransportEquipments(intPos2).TransportEquipmentSealID = objXMLNode5.InnerText.Trim
 
                                                                         End If
 
@@ -747,14 +747,12 @@ Partial Public Class CalnorixDataAdapter
                                                 objOutward.Transports(intPos2).CRNumber = strCRNumber
                                                 objOutward.Transports(intPos2).UserID = strUserID
                                                 objOutward.Transports(intPos2).Direction = "OU"
-                                                ' Count is read after the Add above. Count = 1 means
-                                                ' this outward entry is the first transport in the
-                                                ' list, and it gets sequence 2. If an inward entry
-                                                ' already exists, it gets sequence 1. Worked: Inward
-                                                ' then Outward gives IN/1 and OU/1, and Outward
-                                                ' alone gives OU/2. Direction and SequenceNumber
-                                                ' together tell the entries apart.
-                                                If objOutward.Transports.Count = 1 Then
+                                                ' Count is read after the Add above. Count > 1 means
+                                                ' an inward entry already exists, and this outward
+                                                ' entry gets sequence 2; alone it gets sequence 1.
+                                                ' Worked: Inward then Outward gives IN/1 and OU/2,
+                                                ' and Outward alone gives OU/1.
+                                                If objOutward.Transports.Count > 1 Then
                                                     objOutward.Transports(intPos2).SequenceNumber = 2
                                                 Else
                                                     objOutward.Transports(intPos2).SequenceNumber = 1
@@ -1356,16 +1354,16 @@ Partial Public Class CalnorixDataAdapter
                                                                                     ' Exporter names use 35-character slots, and only
                                                                                     ' two Name elements are used.
                                                                                     If Len(objParty.PartyName1) <= 0 Then
-                                                                                        If Len(objXMLNode5.InnerText.Trim) > 35 Then
-                                                                                            objParty.PartyName1 = Mid(objXMLNode5.InnerText.Trim, 1, 35)
+                                                                                        If Len(objXMLNode6.InnerText.Trim) > 35 Then
+                                                                                            objParty.PartyName1 = Mid(objXMLNode6.InnerText.Trim, 1, 35)
                                                                                         Else
-                                                                                            objParty.PartyName1 = objXMLNode5.InnerText.Trim
+                                                                                            objParty.PartyName1 = objXMLNode6.InnerText.Trim
                                                                                         End If
                                                                                     ElseIf Len(objParty.PartyName2) <= 0 Then
-                                                                                        If Len(objXMLNode5.InnerText.Trim) > 35 Then
-                                                                                            objParty.PartyName2 = Mid(objXMLNode5.InnerText.Trim, 36, 35)
+                                                                                        If Len(objXMLNode6.InnerText.Trim) > 35 Then
+                                                                                            objParty.PartyName2 = Mid(objXMLNode6.InnerText.Trim, 36, 35)
                                                                                         Else
-                                                                                            objParty.PartyName2 = objXMLNode5.InnerText.Trim
+                                                                                            objParty.PartyName2 = objXMLNode6.InnerText.Trim
                                                                                         End If
                                                                                     End If
                                                                                 End If
@@ -1655,16 +1653,16 @@ Partial Public Class CalnorixDataAdapter
                                                                                     ' Manufacturer names use 35-character slots, and
                                                                                     ' only two Name elements are used.
                                                                                     If Len(objParty.PartyName1) <= 0 Then
-                                                                                        If Len(objXMLNode5.InnerText.Trim) > 35 Then
-                                                                                            objParty.PartyName1 = Mid(objXMLNode5.InnerText.Trim, 1, 35)
+                                                                                        If Len(objXMLNode6.InnerText.Trim) > 35 Then
+                                                                                            objParty.PartyName1 = Mid(objXMLNode6.InnerText.Trim, 1, 35)
                                                                                         Else
-                                                                                            objParty.PartyName1 = objXMLNode5.InnerText.Trim
+                                                                                            objParty.PartyName1 = objXMLNode6.InnerText.Trim
                                                                                         End If
                                                                                     ElseIf Len(objParty.PartyName2) <= 0 Then
-                                                                                        If Len(objXMLNode5.InnerText.Trim) > 35 Then
-                                                                                            objParty.PartyName2 = Mid(objXMLNode5.InnerText.Trim, 36, 35)
+                                                                                        If Len(objXMLNode6.InnerText.Trim) > 35 Then
+                                                                                            objParty.PartyName2 = Mid(objXMLNode6.InnerText.Trim, 36, 35)
                                                                                         Else
-                                                                                            objParty.PartyName2 = objXMLNode5.InnerText.Trim
+                                                                                            objParty.PartyName2 = objXMLNode6.InnerText.Trim
                                                                                         End If
                                                                                     End If
                                                                                 End If
@@ -1799,16 +1797,16 @@ Partial Public Class CalnorixDataAdapter
                                     ' intPos1 equals Items.Count - 1. That holds when the list
                                     ' starts empty and one Outward element is parsed, because
                                     ' intPos1 is zeroed at the end of each Outward element.
+                                    If intPos1 < 50 Then
                                     objOutward.Items.Add(New TradEPermit.UC.Item())
                                     objOutward.Items(intPos1).JobNumber = strJobNumber
                                     objOutward.Items(intPos1).CRNumber = strCRNumber
                                     objOutward.Items(intPos1).UserID = strUserID
                                     objOutward.Items(intPos1).SequenceNumber = intPos1 + 1
 
-                                    ' Child elements of an Item are read only while intPos1 is
-                                    ' below 50. intPos1 advances only inside this branch, in
-                                    ' the counter reset after the item.
-                                    If intPos1 < 50 Then
+                                    ' An Item is added and read only while intPos1 is below 50.
+                                    ' intPos1 advances only inside this branch, in the counter
+                                    ' reset after the item.
 
                                         For Each objXMLNode3 As Xml.XmlNode In xmlBase5
                                             xmlBase6 = objXMLNode3.ChildNodes
@@ -1870,7 +1868,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                         objOutward.Items(intPos1).ItemDescriptions(intPos9).SequenceNumber = intPos9 + 1
 
-                                                        If Len(objXMLNode3.InnerText.Trim) > 51 Then
+                                                        If Len(objXMLNode3.InnerText.Trim) > 50 Then
                                                             objOutward.Items(intPos1).ItemDescriptions(intPos9).Description2 = Mid(objXMLNode3.InnerText.Trim, 51, 50)
                                                         End If
                                                     End If
@@ -1879,7 +1877,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                         objOutward.Items(intPos1).ItemDescriptions(intPos9).SequenceNumber = intPos9 + 1
 
-                                                        If Len(objXMLNode3.InnerText.Trim) > 101 Then
+                                                        If Len(objXMLNode3.InnerText.Trim) > 100 Then
                                                             objOutward.Items(intPos1).ItemDescriptions(intPos9).Description3 = Mid(objXMLNode3.InnerText.Trim, 101, 50)
                                                         End If
                                                     End If
@@ -1888,7 +1886,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                         objOutward.Items(intPos1).ItemDescriptions(intPos9).SequenceNumber = intPos9 + 1
 
-                                                        If Len(objXMLNode3.InnerText.Trim) > 151 Then
+                                                        If Len(objXMLNode3.InnerText.Trim) > 150 Then
                                                             objOutward.Items(intPos1).ItemDescriptions(intPos9).Description4 = Mid(objXMLNode3.InnerText.Trim, 151, 50)
                                                         End If
                                                     End If
@@ -1897,7 +1895,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                         objOutward.Items(intPos1).ItemDescriptions(intPos9).SequenceNumber = intPos9 + 1
 
-                                                        If Len(objXMLNode3.InnerText.Trim) > 201 Then
+                                                        If Len(objXMLNode3.InnerText.Trim) > 200 Then
                                                             objOutward.Items(intPos1).ItemDescriptions(intPos9).Description5 = Mid(objXMLNode3.InnerText.Trim, 201, 50)
                                                         End If
                                                     End If
@@ -1906,7 +1904,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                         objOutward.Items(intPos1).ItemDescriptions(intPos9).SequenceNumber = intPos9 + 1
 
-                                                        If Len(objXMLNode3.InnerText.Trim) > 251 Then
+                                                        If Len(objXMLNode3.InnerText.Trim) > 250 Then
                                                             objOutward.Items(intPos1).ItemDescriptions(intPos9).Description6 = Mid(objXMLNode3.InnerText.Trim, 251, 50)
                                                         End If
                                                     End If
@@ -1915,7 +1913,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                         objOutward.Items(intPos1).ItemDescriptions(intPos9).SequenceNumber = intPos9 + 1
 
-                                                        If Len(objXMLNode3.InnerText.Trim) > 301 Then
+                                                        If Len(objXMLNode3.InnerText.Trim) > 300 Then
                                                             objOutward.Items(intPos1).ItemDescriptions(intPos9).Description7 = Mid(objXMLNode3.InnerText.Trim, 301, 50)
                                                         End If
                                                     End If
@@ -1924,7 +1922,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                         objOutward.Items(intPos1).ItemDescriptions(intPos9).SequenceNumber = intPos9 + 1
 
-                                                        If Len(objXMLNode3.InnerText.Trim) > 351 Then
+                                                        If Len(objXMLNode3.InnerText.Trim) > 350 Then
                                                             objOutward.Items(intPos1).ItemDescriptions(intPos9).Description8 = Mid(objXMLNode3.InnerText.Trim, 351, 50)
                                                         End If
                                                     End If
@@ -1933,7 +1931,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                         objOutward.Items(intPos1).ItemDescriptions(intPos9).SequenceNumber = intPos9 + 1
 
-                                                        If Len(objXMLNode3.InnerText.Trim) > 401 Then
+                                                        If Len(objXMLNode3.InnerText.Trim) > 400 Then
                                                             objOutward.Items(intPos1).ItemDescriptions(intPos9).Description9 = Mid(objXMLNode3.InnerText.Trim, 401, 50)
                                                         End If
                                                     End If
@@ -1942,7 +1940,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                         objOutward.Items(intPos1).ItemDescriptions(intPos9).SequenceNumber = intPos9 + 1
 
-                                                        If Len(objXMLNode3.InnerText.Trim) > 451 Then
+                                                        If Len(objXMLNode3.InnerText.Trim) > 450 Then
                                                             objOutward.Items(intPos1).ItemDescriptions(intPos9).Description10 = Mid(objXMLNode3.InnerText.Trim, 451, 50)
                                                         End If
                                                     End If
@@ -1951,7 +1949,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                         objOutward.Items(intPos1).ItemDescriptions(intPos9).SequenceNumber = intPos9 + 1
 
-                                                        If Len(objXMLNode3.InnerText.Trim) > 501 Then
+                                                        If Len(objXMLNode3.InnerText.Trim) > 500 Then
                                                             objOutward.Items(intPos1).ItemDescriptions(intPos9).Description11 = Mid(objXMLNode3.InnerText.Trim, 501, 50)
                                                         End If
                                                     End If
@@ -2043,11 +2041,10 @@ Partial Public Class CalnorixDataAdapter
 
                                                                     If intPos3 < 50 Then
 
+                                                                        objOutward.Items(intPos1).ItemCASCProducts(intPos2).ItemCASCProductAdditionals.Add(New TradEPermit.UC.ItemCASCProductAdditional())
                                                                         For Each objXMLNode5 As Xml.XmlNode In xmlBase7
                                                                             xmlBase8 = objXMLNode5.ChildNodes
                                                                             strFieldname = objXMLNode5.Name
-
-                                                                            objOutward.Items(intPos1).ItemCASCProducts(intPos2).ItemCASCProductAdditionals.Add(New TradEPermit.UC.ItemCASCProductAdditional())
 
                                                                             objOutward.Items(intPos1).ItemCASCProducts(intPos2).ItemCASCProductAdditionals(intPos3).JobNumber = strJobNumber
                                                                             objOutward.Items(intPos1).ItemCASCProducts(intPos2).ItemCASCProductAdditionals(intPos3).CRNumber = strCRNumber

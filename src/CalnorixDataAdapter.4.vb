@@ -466,7 +466,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                                     If Len(FifthLevelNode.InnerText.Trim) > 50 Then
                                                                                                         partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 51, 50)
                                                                                                     Else
-                                                                                                        partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 51, 50)
+                                                                                                        partiesObj.PartyName2 = FifthLevelNode.InnerText.Trim
                                                                                                     End If
                                                                                                 End If
                                                                                         End Select
@@ -519,7 +519,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                                     If Len(FifthLevelNode.InnerText.Trim) > 50 Then
                                                                                                         partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 51, 50)
                                                                                                     Else
-                                                                                                        partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 51, 50)
+                                                                                                        partiesObj.PartyName2 = FifthLevelNode.InnerText.Trim
                                                                                                     End If
                                                                                                 End If
                                                                                         End Select
@@ -569,7 +569,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                                     If Len(FifthLevelNode.InnerText.Trim) > 50 Then
                                                                                                         partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 51, 50)
                                                                                                     Else
-                                                                                                        partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 51, 50)
+                                                                                                        partiesObj.PartyName2 = FifthLevelNode.InnerText.Trim
                                                                                                     End If
                                                                                                 End If
                                                                                         End Select

@@ -329,7 +329,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                         Else
                                                                                             Select Case strNodeName
                                                                                                 Case "SealID"
-                                                                                                    objInPayment.CargoTransportEquipments(i).TransportEquipmentSealID = xmlNodeTransEql.InnerText.Trim()
+                                                                                                    objInPayment.CargoTransportEquipments(i).TransportEquipmentSealID = xmlNodeTransEqlSeal.InnerText.Trim()
                                                                                             End Select
                                                                                         End If
                                                                                     Next
@@ -740,16 +740,16 @@ Partial Public Class CalnorixDataAdapter
                                                                                                         Select Case strNodeName
                                                                                                             Case "Name"
                                                                                                                 If Len(objclsParty.PartyName1) <= 0 Then
-                                                                                                                    If Len(xmlNodePD.InnerText.Trim()) > 50 Then
-                                                                                                                        objclsParty.PartyName1 = Mid(xmlNodePD.InnerText.Trim(), 1, 50)
+                                                                                                                    If Len(xmlNodePDPN.InnerText.Trim()) > 50 Then
+                                                                                                                        objclsParty.PartyName1 = Mid(xmlNodePDPN.InnerText.Trim(), 1, 50)
                                                                                                                     Else
-                                                                                                                        objclsParty.PartyName1 = xmlNodePD.InnerText.Trim()
+                                                                                                                        objclsParty.PartyName1 = xmlNodePDPN.InnerText.Trim()
                                                                                                                     End If
                                                                                                                 ElseIf Len(objclsParty.PartyName2) <= 0 Then
-                                                                                                                    If Len(xmlNodePD.InnerText.Trim()) > 50 Then
-                                                                                                                        objclsParty.PartyName2 = Mid(xmlNodePD.InnerText.Trim(), 51, 50)
+                                                                                                                    If Len(xmlNodePDPN.InnerText.Trim()) > 50 Then
+                                                                                                                        objclsParty.PartyName2 = Mid(xmlNodePDPN.InnerText.Trim(), 51, 50)
                                                                                                                     Else
-                                                                                                                        objclsParty.PartyName2 = xmlNodePD.InnerText.Trim()
+                                                                                                                        objclsParty.PartyName2 = xmlNodePDPN.InnerText.Trim()
                                                                                                                     End If
                                                                                                                 End If
                                                                                                         End Select
@@ -1050,61 +1050,61 @@ Partial Public Class CalnorixDataAdapter
                                                                     End If
                                                                     If Len(objInPayment.Items(j).ItemDescriptions(l).Description2) <= 0 Then
                                                                         objInPayment.Items(j).ItemDescriptions(l).SequenceNumber = (l + 1)
-                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 51 Then
+                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 50 Then
                                                                             objInPayment.Items(j).ItemDescriptions(l).Description2 = Mid(xmlNodeItem.InnerText.Trim(), 51, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objInPayment.Items(j).ItemDescriptions(l).Description3) <= 0 Then
                                                                         objInPayment.Items(j).ItemDescriptions(l).SequenceNumber = (l + 1)
-                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 101 Then
+                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 100 Then
                                                                             objInPayment.Items(j).ItemDescriptions(l).Description3 = Mid(xmlNodeItem.InnerText.Trim(), 101, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objInPayment.Items(j).ItemDescriptions(l).Description4) <= 0 Then
                                                                         objInPayment.Items(j).ItemDescriptions(l).SequenceNumber = (l + 1)
-                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 151 Then
+                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 150 Then
                                                                             objInPayment.Items(j).ItemDescriptions(l).Description4 = Mid(xmlNodeItem.InnerText.Trim(), 151, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objInPayment.Items(j).ItemDescriptions(l).Description5) <= 0 Then
                                                                         objInPayment.Items(j).ItemDescriptions(l).SequenceNumber = (l + 1)
-                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 201 Then
+                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 200 Then
                                                                             objInPayment.Items(j).ItemDescriptions(l).Description5 = Mid(xmlNodeItem.InnerText.Trim(), 201, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objInPayment.Items(j).ItemDescriptions(l).Description6) <= 0 Then
                                                                         objInPayment.Items(j).ItemDescriptions(l).SequenceNumber = (l + 1)
-                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 251 Then
+                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 250 Then
                                                                             objInPayment.Items(j).ItemDescriptions(l).Description6 = Mid(xmlNodeItem.InnerText.Trim(), 251, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objInPayment.Items(j).ItemDescriptions(l).Description7) <= 0 Then
                                                                         objInPayment.Items(j).ItemDescriptions(l).SequenceNumber = (l + 1)
-                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 301 Then
+                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 300 Then
                                                                             objInPayment.Items(j).ItemDescriptions(l).Description7 = Mid(xmlNodeItem.InnerText.Trim(), 301, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objInPayment.Items(j).ItemDescriptions(l).Description8) <= 0 Then
                                                                         objInPayment.Items(j).ItemDescriptions(l).SequenceNumber = (l + 1)
-                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 351 Then
+                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 350 Then
                                                                             objInPayment.Items(j).ItemDescriptions(l).Description8 = Mid(xmlNodeItem.InnerText.Trim(), 351, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objInPayment.Items(j).ItemDescriptions(l).Description9) <= 0 Then
                                                                         objInPayment.Items(j).ItemDescriptions(l).SequenceNumber = (l + 1)
-                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 401 Then
+                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 400 Then
                                                                             objInPayment.Items(j).ItemDescriptions(l).Description9 = Mid(xmlNodeItem.InnerText.Trim(), 401, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objInPayment.Items(j).ItemDescriptions(l).Description10) <= 0 Then
                                                                         objInPayment.Items(j).ItemDescriptions(l).SequenceNumber = (l + 1)
-                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 451 Then
+                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 450 Then
                                                                             objInPayment.Items(j).ItemDescriptions(l).Description10 = Mid(xmlNodeItem.InnerText.Trim(), 451, 50)
                                                                         End If
                                                                     End If
                                                                     If Len(objInPayment.Items(j).ItemDescriptions(l).Description11) <= 0 Then
                                                                         objInPayment.Items(j).ItemDescriptions(l).SequenceNumber = (l + 1)
-                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 501 Then
+                                                                        If Len(xmlNodeItem.InnerText.Trim()) > 500 Then
                                                                             objInPayment.Items(j).ItemDescriptions(l).Description11 = Mid(xmlNodeItem.InnerText.Trim(), 501, 50)
                                                                         End If
                                                                     End If
@@ -1220,10 +1220,10 @@ Partial Public Class CalnorixDataAdapter
                                                                                         ' and identifications stop being added once m
                                                                                         ' reaches 50.
                                                                                         If m < 50 Then
+                                                                                            objInPayment.Items(j).ItemCASCProducts(k).ItemCASCProductAdditionals.Add(New TradEPermit.UC.ItemCASCProductAdditional())
                                                                                             For Each xmlNodeCASCProdAdd As XmlNode In xmlNode5
                                                                                                 Dim xmlNode6 As XmlNodeList = xmlNodeCASCProdAdd.ChildNodes
                                                                                                 strNodeName = xmlNodeCASCProdAdd.Name
-                                                                                                objInPayment.Items(j).ItemCASCProducts(k).ItemCASCProductAdditionals.Add(New TradEPermit.UC.ItemCASCProductAdditional())
                                                                                                 objInPayment.Items(j).ItemCASCProducts(k).ItemCASCProductAdditionals(m).JobNumber = strJobNumber
                                                                                                 objInPayment.Items(j).ItemCASCProducts(k).ItemCASCProductAdditionals(m).CRNumber = strCRNumber
                                                                                                 objInPayment.Items(j).ItemCASCProducts(k).ItemCASCProductAdditionals(m).UserID = strUserID

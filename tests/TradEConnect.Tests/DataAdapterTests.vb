@@ -109,6 +109,80 @@ Public Class DataAdapterTests
         Assert.Equal("DT", objCertificate.Parties(0).Type)
     End Sub
 
+    Private Shared Function Reload(ByVal strKind As String, ByVal strCode As String, ByVal intJob As Integer, ByVal strCR As String) As TradEPermit.UC.Declaration
+        Dim objDeclaration As TradEPermit.UC.Declaration = Activator.CreateInstance(GetType(TradEPermit.UC.Declaration).Assembly.GetType("TradEPermit.UC." & strKind))
+        objDeclaration.LoadRecord(mstrToday & intJob.ToString("0000"), strCR, strCR, strCode)
+        Return objDeclaration
+    End Function
+
+    ''' <summary>Repeated children, two-part names and descriptions of exactly 51 characters, read by the four cargo parsers.</summary>
+    <Theory>
+    <InlineData("InPayment", "IPTDEC")>
+    <InlineData("InNonPayment", "INPDEC")>
+    <InlineData("Outward", "OUTDEC")>
+    <InlineData("TranshipmentMovement", "TNPDEC")>
+    Public Sub RepeatedChildrenAndLongTextsAreReadWhole(ByVal strKind As String, ByVal strCode As String)
+        Dim strCR As String = NewAccount()
+        Dim strError As String = ""
+        Dim strName As String = "<PartyName><Name>Exporter</Name><Name>Trading Pte Ltd</Name></PartyName>"
+        Dim strXml As String = DataFile(strKind) _
+            .Replace("</TransportEquipment>", "<TransportEquipmentSeal><SealID>SEAL1</SealID><SealID>SEAL2</SealID></TransportEquipmentSeal></TransportEquipment>") _
+            .Replace("</Party>", "<ExporterParty><PartyDetail>" & strName & "</PartyDetail></ExporterParty><ClaimantParty><PartyDetail>" & strName & "</PartyDetail></ClaimantParty><ManufacturerParty><PartyDetail>" & strName & "</PartyDetail></ManufacturerParty></Party>") _
+            .Replace("<ShippingMarksInformation>", "<GoodsDescription>" & New String("A"c, 50) & "B</GoodsDescription><CASCProduct><CASCProductCode>CASC2</CASCProductCode>" &
+                     "<AdditionalCASCIdentification><CASCCodeOne>A1</CASCCodeOne><CASCCodeTwo>A2</CASCCodeTwo><CASCCodeThree>A3</CASCCodeThree></AdditionalCASCIdentification>" &
+                     "<AdditionalCASCIdentification><CASCCodeOne>B1</CASCCodeOne><CASCCodeTwo>B2</CASCCodeTwo></AdditionalCASCIdentification></CASCProduct><ShippingMarksInformation>")
+        Assert.True(Import(strXml, strError), strError)
+
+        Dim objDeclaration As TradEPermit.UC.Declaration = Reload(strKind, strCode, 1, strCR)
+        Assert.Equal("SEAL2", objDeclaration.CargoTransportEquipments(0).TransportEquipmentSealID)
+        Assert.Equal({New String("A"c, 50), "B"}, {objDeclaration.Items(0).ItemDescriptions(1).Description1, objDeclaration.Items(0).ItemDescriptions(1).Description2})
+        Dim lstAdditionals As List(Of TradEPermit.UC.ItemCASCProductAdditional) = objDeclaration.Items(0).ItemCASCProducts.Last().ItemCASCProductAdditionals
+        Assert.Equal({"A1", "A2", "A3", "B1", "B2", ""}, {lstAdditionals(0).CASCCodeOne, lstAdditionals(0).CASCCodeTwo, lstAdditionals(0).CASCCodeThree,
+                                                        lstAdditionals(1).CASCCodeOne, lstAdditionals(1).CASCCodeTwo, lstAdditionals(1).CASCCodeThree})
+        Assert.Equal(2, lstAdditionals.Count)
+        For Each objParty As TradEPermit.UC.Party In objDeclaration.Parties.Where(Function(objP) {"EX", "CC", "MF"}.Contains(objP.Type))
+            Assert.Equal({"Exporter", "Trading Pte Ltd"}, {objParty.PartyName1, objParty.PartyName2})
+        Next
+        ' The outward leg follows the inward one.
+        For Each objTransport As TradEPermit.UC.Transport In objDeclaration.Transports
+            Assert.Equal(If(objTransport.Direction = "IN", 1, 2), objTransport.SequenceNumber)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub OutwardCountersAndOtherRepeatsKeepEachEntry()
+        Dim strCR As String = NewAccount()
+        Dim strError As String = ""
+        Dim strOutward As String = DataFile("Outward")
+        Dim strItem As String = strOutward.Split({"<Item>", "</Item>"}, StringSplitOptions.None)(1)
+        Dim strXml As String = strOutward _
+            .Replace("<SubmissionDatetime>", "<CustomsProcedureCodeInformation><CustomsProcedureCode>BKT</CustomsProcedureCode>" &
+                     "<CPCProcessingCode><ProcessingCodeOne>Q1</ProcessingCodeOne></CPCProcessingCode></CustomsProcedureCodeInformation><SubmissionDatetime>") _
+            .Replace("</Certificate>", "<CertificateDetail><SequenceNumeric>2</SequenceNumeric><CertificateType>ORG</CertificateType></CertificateDetail>" &
+                     String.Concat(Enumerable.Repeat("<AdditionalCertificateDetails>ADD</AdditionalCertificateDetails>", 6)) & "</Certificate>") _
+            .Replace("<Summary>", String.Concat(Enumerable.Repeat("<Item>" & strItem & "</Item>", 50)) & "<Summary>")
+        Assert.True(Import(strXml, strError), strError)
+        ' An outward leg alone; an outward leg listed before the inward one.
+        Dim strInwardLeg As String = strOutward.Split({"<Transport>", "<OutwardTransport>"}, StringSplitOptions.None)(1)
+        Dim strOutwardLeg As String = "<OutwardTransport>" & strOutward.Split({"<OutwardTransport>", "</Transport>"}, StringSplitOptions.None)(1)
+        Assert.True(Import(strOutward.Replace(strInwardLeg, ""), strError), strError)
+        Assert.True(Import(DataFile("InNonPayment").Replace("<InwardTransport>", strOutwardLeg & "<InwardTransport>"), strError), strError)
+        Assert.True(Import(DataFile("TranshipmentMovement").Replace("<ShippingMarks>NO MARKS</ShippingMarks>", "<ShippingMarks>NO MARKS</ShippingMarks><!-- second line --><ShippingMarks>LOT 2</ShippingMarks>"), strError), strError)
+        Assert.True(Import(DataFile("CertificateOfOrigin").Replace("</Party>", "<DeclaringAgentParty><PartyName><Name>Agent</Name><Name>Pte Ltd</Name></PartyName></DeclaringAgentParty></Party>"), strError), strError)
+
+        Dim objOutward As TradEPermit.UC.Declaration = Reload("Outward", "OUTDEC", 1, strCR)
+        Assert.Equal({"AEO", "BKT"}, objOutward.HeaderCustomsProcedureCodes.Select(Function(objCode) objCode.CustomsProcedureCode).ToArray())
+        Assert.Equal("Q1", objOutward.HeaderCustomsProcedureCodes(1).HeaderCustomsProcessingCodes.Single().ProcessingCodeOne)
+        Assert.Equal({"AFT", "ORG"}, objOutward.Certificate.CertificateDetails.Select(Function(objDetail) objDetail.CertificateType).ToArray())
+        Assert.Equal(5, objOutward.Certificate.CertificateDetailsOthers.Count)
+        Assert.Equal(50, objOutward.Items.Count)
+        Assert.All(objOutward.Items, Sub(objItem) Assert.Equal("85171200", objItem.HSCode))
+        Assert.Equal(1, Reload("Outward", "OUTDEC", 2, strCR).Transports.Single().SequenceNumber)
+        Assert.Equal({"OU/MV OCEAN", "IN/MV SEA STAR"}, Reload("InNonPayment", "INPDEC", 3, strCR).Transports.Select(Function(objT) objT.Direction & "/" & objT.VesselName).ToArray())
+        Assert.Equal({"NO MARKS", "LOT 2"}, Reload("TranshipmentMovement", "TNPDEC", 4, strCR).Items(0).ItemMarksAndNumbers.Select(Function(objM) objM.MarksAndNumbers).ToArray())
+        Assert.Equal("Pte Ltd", Reload("CertificateOfOrigin", "COODEC", 5, strCR).Parties.Single(Function(objP) objP.Type = "AE").PartyName2)
+    End Sub
+
     <Fact>
     Public Sub JobNumbersFollowTheRangeAndRestartEachDay()
         Dim strCR As String = NewAccount()
