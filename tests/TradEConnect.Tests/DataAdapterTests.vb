@@ -227,6 +227,36 @@ Public Class DataAdapterTests
     End Sub
 
     <Fact>
+    Public Sub GetPermitsImportsTheWaitingFilesZipsThemAndKeepsARefusedOne()
+        Dim strCR As String = NewAccount()
+        Dim strDataDir As String = Path.Combine(CalnoRix.Utilities.CalnoRixRegReader.ProgramDirectory(), "TransactionAdapterService", "Data")
+        Dim strArchiveDir As String = Path.Combine(CalnoRix.Utilities.CalnoRixRegReader.ProgramDirectory(), "TransactionAdapterService", "Archive")
+        If Directory.Exists(strArchiveDir) Then Directory.Delete(strArchiveDir, True)
+        Directory.CreateDirectory(strDataDir)
+        For Each strKind As String In {"InPayment", "InNonPayment", "Outward", "TranshipmentMovement", "CertificateOfOrigin"}
+            File.WriteAllText(Path.Combine(strDataDir, strKind & ".xml"), DataFile(strKind))
+        Next
+        File.WriteAllText(Path.Combine(strDataDir, "Refused.xml"), DataFile("InPayment").Replace("<ArrivalDate>20240304", "<ArrivalDate>4 March"))
+
+        Using frm As New frmCalnoRixDataIntegration, tmrAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler tmrAnswer.Tick, Sub()
+                                           For Each frmOpen As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(f) f.Modal).ToList()
+                                               frmOpen.Close()
+                                           Next
+                                       End Sub
+            tmrAnswer.Start()
+            frm.GetPermits()
+        End Using
+
+        Assert.Equal({"COODEC", "INPDEC", "IPTDEC", "OUTDEC", "TNPDEC"}, New pnlDataAdapterExplorer().LoadTradeNetMessages().Rows.Cast(Of DataRow).Select(Function(drRow) CStr(drRow(2))).OrderBy(Function(s) s).ToArray())
+        Assert.Equal({"Refused.xml"}, Directory.GetFiles(strDataDir).Select(Function(s) Path.GetFileName(s)).ToArray())
+        Using objZip As System.IO.Compression.ZipArchive = System.IO.Compression.ZipFile.OpenRead(Directory.GetFiles(strArchiveDir, "ArchiveData.*.zip").Single())
+            Assert.Equal(5, objZip.Entries.Count)
+        End Using
+        File.Delete(Path.Combine(strDataDir, "Refused.xml"))
+    End Sub
+
+    <Fact>
     Public Sub ArchiveZipsTheImportedFiles()
         Dim strDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(strDir)
