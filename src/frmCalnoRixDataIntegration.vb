@@ -83,8 +83,9 @@ Public Class frmCalnoRixDataIntegration
         ' Import stays disabled until at least one picked file loads as XML.
         btnImport.Enabled = False
 
-        txtDataDir.Text = CalnoRixRegReader.getUsefulLink("TradEConnect_DataIntegration_DataDirectory")
-        txtArchiveDir.Text = CalnoRixRegReader.getUsefulLink("TradEConnect_DataIntegration_ArchiveDirectory")
+        ' The configured directories are relative to the program folder.
+        txtDataDir.Text = Path.Combine(CalnoRixRegReader.ProgramDirectory(), CalnoRixRegReader.getUsefulLink("TradEConnect_DataIntegration_DataDirectory"))
+        txtArchiveDir.Text = Path.Combine(CalnoRixRegReader.ProgramDirectory(), CalnoRixRegReader.getUsefulLink("TradEConnect_DataIntegration_ArchiveDirectory"))
     End Sub
 
     Private Sub btnDataBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDataBrowse.Click

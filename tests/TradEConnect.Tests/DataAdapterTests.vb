@@ -227,6 +227,26 @@ Public Class DataAdapterTests
     End Sub
 
     <Fact>
+    Public Sub ImportArchivesThePickedFilesInTheConfiguredArchiveDirectory()
+        NewAccount()
+        Dim strArchiveDir As String = Path.Combine(CalnoRix.Utilities.CalnoRixRegReader.ProgramDirectory(), "TransactionAdapterService", "Archive")
+        If Directory.Exists(strArchiveDir) Then Directory.Delete(strArchiveDir, True)
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllText(strFile, DataFile("Outward"))
+
+        Using frm As New frmCalnoRixDataIntegration, tmrAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler tmrAnswer.Tick, Sub() System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
+            tmrAnswer.Start()
+            frm.Show()
+            GetType(frmCalnoRixDataIntegration).GetField("mstrInputFiles", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(frm, New String() {strFile})
+            GetType(frmCalnoRixDataIntegration).GetMethod("btnImport_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            Assert.True(frm.DataImportCompleted)
+        End Using
+        Assert.False(File.Exists(strFile))
+        Assert.Single(Directory.GetFiles(strArchiveDir, "ArchiveData.*.zip"))
+    End Sub
+
+    <Fact>
     Public Sub GetPermitsImportsTheWaitingFilesZipsThemAndKeepsARefusedOne()
         Dim strCR As String = NewAccount()
         Dim strDataDir As String = Path.Combine(CalnoRix.Utilities.CalnoRixRegReader.ProgramDirectory(), "TransactionAdapterService", "Data")
