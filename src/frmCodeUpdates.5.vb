@@ -343,7 +343,7 @@ Partial Public Class frmCodeUpdates
     ''' Same positional mapping as UpdateHSCodes, but there is no catch here, so a bad row
     ''' propagates the exception to the caller.
     ''' </summary>
-    Private Sub ImportHSCodes(ByVal DtExcelTable As DataTable, ByVal destConnection As SqlConnection, ByVal trans As SqlTransaction)
+    Friend Sub ImportHSCodes(ByVal DtExcelTable As DataTable, ByVal destConnection As SqlConnection, ByVal trans As SqlTransaction)
 
         Dim cmd As New SqlCommand
         cmd = New SqlCommand("DELETE FROM TTEC_HARMONISE_SYSTEM_CODE", destConnection)

@@ -54,7 +54,7 @@ Partial Public Class frmMain
                         Case "HSCode"
                             dtTable.DefaultView.Sort = "Inhouse_Short_Code ASC"
                             dtTable.AcceptChanges()
-                            ImportHSCodes(dtTable, destConnection, transaction)
+                            frmCodeUpdates.ImportHSCodes(dtTable, destConnection, transaction)
                     End Select
                     transaction.Commit()
                     transaction = Nothing
