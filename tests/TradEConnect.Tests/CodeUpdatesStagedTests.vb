@@ -1,0 +1,78 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports TradEConnectDC
+
+''' <summary>Staged code-table rows (*_temp) applied at the start: frmMain.PerformCuscomUpdateTrxn counts them and frmTradeNetUpdates applies them.</summary>
+<Collection("Forms")>
+Public Class CodeUpdatesStagedTests
+    ' Table, key columns, key format ({0} = row), text column, extra columns the apply converts as numbers.
+    Private Shared ReadOnly marrTables(,) As String = {
+        {"ttec_country_code", "Country_Code", "R{0}", "Country_Name", ""},
+        {"ttec_international_port_code", "Port_Code", "RRP0{0}", "Port_Name", ""},
+        {"ttec_casc_product_code_link_hs", "Inhouse_Short_Code,CASC_Product_Code", "T800000{0},RCASC0{0}", "Description_1", "CASC_Product_Quantity"},
+        {"ttec_customs_procedure_code_link_hs", "Inhouse_Short_Code,AdditionalProcedureCode,CustomsProcedureCode", "T800000{0},RR{0},R00{0}", "Description", ""},
+        {"ttec_harmonise_system_code", "Inhouse_Short_Code", "T800000{0}", "Description_1", "HS_Code,Duty_Rate_1_Full,Duty_Rate_2_Excise,Duty_Rate_3,Other_Tax_Rate,Preferential_Rate"},
+        {"ttec_singapore_place_code", "Inhouse_Short_Code,Place_Code", "T800000{0},RP00{0}", "Place_Description", ""}}
+
+    Private Shared Function Where(ByVal strKeyColumns As String) As String
+        Dim strColumns() As String = strKeyColumns.Split(","c)
+        Return " WHERE " & String.Join(" AND ", strColumns.Select(Function(strColumn, intIndex) strColumn & " = @p" & intIndex))
+    End Function
+
+    Private Shared Function Insert(ByVal strTable As String, ByVal strColumns As List(Of String), ByVal objValues As List(Of Object)) As Integer
+        Return DBHelper.ExecuteNonQuery("INSERT INTO " & strTable & " (" & String.Join(",", strColumns) & ") VALUES (" & _
+            String.Join(",", strColumns.Select(Function(strColumn, intIndex) "@p" & intIndex)) & ")", objValues.ToArray())
+    End Function
+
+    <Fact>
+    Public Sub RowsDueByTodayAreAppliedAndLeaveStagingLaterOnesWait()
+        DBHelper.EnsureDatabase()
+        Dim arrOperations() As String = {"", "ADD", "UPD", "DEL", "ADD"}
+        For intTable As Integer = 0 To marrTables.GetUpperBound(0)
+            Dim strTable As String = marrTables(intTable, 0), strKeys As String = marrTables(intTable, 1)
+            For intRow As Integer = 1 To 4
+                Dim objKeys() As Object = String.Format(marrTables(intTable, 2), intRow).Split(","c)
+                DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & Where(strKeys), objKeys)
+                DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & "_temp" & Where(strKeys), objKeys)
+                Dim strColumns As New List(Of String)(strKeys.Split(","c))
+                Dim objValues As New List(Of Object)(objKeys)
+                For Each strExtra As String In marrTables(intTable, 4).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                    strColumns.Add(strExtra) : objValues.Add(1)
+                Next
+                strColumns.Add(marrTables(intTable, 3))
+                If intRow = 2 OrElse intRow = 3 Then Insert(strTable, strColumns, New List(Of Object)(objValues) From {"old"})
+                objValues.Add("Staged " & arrOperations(intRow) & " " & intRow)
+                strColumns.AddRange({"OperationCode", "ReferenceID", "ReleaseDate", "PreviousReleaseDate", "EffectiveDate", "ExpiryDate"})
+                objValues.AddRange({arrOperations(intRow), Guid.NewGuid().ToString("N"), Today, Today, Today.AddDays(If(intRow = 4, 2, -1)), #12/31/9999#})
+                Insert(strTable & "_temp", strColumns, objValues)
+            Next
+        Next
+        TradEConnectUC.CountryMgr.GetInstanceRefresh()
+        TradEConnectUC.InternationalPortMgr.GetInstanceRefresh()
+        TradEConnectUC.CASCProductLinkHSMgr.GetInstanceRefresh()
+        TradEConnectUC.CustomsProcedureCodeMgr.GetInstanceRefresh()
+        TradEConnectUC.HarmoniseSystemCodeMgr.GetInstanceRefresh()
+        TradEConnectUC.SingaporePlaceMgr.GetInstanceRefresh()
+
+        ' The dialog closes itself when its work is done; the timer only ends a hung one.
+        Using frm As New frmMain, tmrGuard As New Timer With {.Interval = 60000}
+            AddHandler tmrGuard.Tick, Sub() Application.OpenForms.OfType(Of frmTradeNetUpdates).ToList().ForEach(Sub(frmOpen) frmOpen.Dispose())
+            tmrGuard.Start()
+            GetType(frmMain).GetMethod("PerformCuscomUpdateTrxn", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+        End Using
+
+        For intTable As Integer = 0 To marrTables.GetUpperBound(0)
+            Dim strTable As String = marrTables(intTable, 0), strWhere As String = Where(marrTables(intTable, 1))
+            Dim strSelect As String = "SELECT " & marrTables(intTable, 3) & " FROM " & strTable & strWhere
+            Dim objKeys As Func(Of Integer, Object()) = Function(intRow) String.Format(marrTables(intTable, 2), intRow).Split(","c)
+            Assert.Equal("Staged ADD 1", Convert.ToString(DBHelper.ExecuteScalar(strSelect, objKeys(1))).Trim)
+            Assert.Equal("Staged UPD 2", Convert.ToString(DBHelper.ExecuteScalar(strSelect, objKeys(2))).Trim)
+            Assert.Null(DBHelper.ExecuteScalar(strSelect, objKeys(3)))
+            Assert.Null(DBHelper.ExecuteScalar(strSelect, objKeys(4)))
+            For intRow As Integer = 1 To 4
+                Assert.Equal(If(intRow = 4, 1, 0), CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM " & strTable & "_temp" & strWhere, objKeys(intRow))))
+            Next
+            DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & "_temp" & strWhere, objKeys(4))
+        Next
+    End Sub
+End Class
