@@ -434,17 +434,17 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' The steps run in order: create tables, preload codes, build the menu, and then, only on or
-    ''' after the cutover day, alter the tables. The preload result is not checked. True is returned
+    ''' after the cutover day and once the codes are loaded, alter the tables. True is returned
     ''' only when the alter step succeeds, and every other path returns False.
     ''' </summary>
     Private Function PerformAHTN2022UpgradeCutover() As Boolean
         Try
             If Me.CreateAHTN2022Tables() Then
-                PerformAHTN2022CodeUpdates() '--preload all Cuscom codes
+                Dim bolLoaded As Boolean = PerformAHTN2022CodeUpdates() '--preload all Cuscom codes
                 '--Create AHTN2022 items in Menu
                 Me.CreateNewAHTNHarmoniseSystemCodeMenu()
 
-                If Date.Now.Date.ToString("yyyy-MM-dd") >= "2022-06-19" And DateTime.Now.ToString("hh:mm") > "00:00" Then 'Activated
+                If bolLoaded And Date.Now.Date.ToString("yyyy-MM-dd") >= "2022-06-19" And DateTime.Now.ToString("hh:mm") > "00:00" Then 'Activated
                     If Me.AlterAHTN2022Tables() Then
                         System.Windows.Forms.MessageBox.Show("AHTN 2022 HS Codes has been activated!.", "TradeConnect - AHTN 2022 Upgrade Cutover", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                         Return True

@@ -95,9 +95,9 @@ Partial Public Class frmMain
                                     If intColumn = 4 Then
                                         destCommand.Parameters.AddWithValue("@p4", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"))
                                     ElseIf intColumn <> 2 Then
-                                        ' Concatenating with "" binds every value as text and
-                                        ' turns an empty (DBNull) cell into an empty string.
-                                        destCommand.Parameters.AddWithValue("@p" & intColumn, "" & destRows(intColumn))
+                                        ' Concatenating with "" binds every value but a date as text
+                                        ' and turns an empty (DBNull) cell into an empty string.
+                                        destCommand.Parameters.AddWithValue("@p" & intColumn, If(TypeOf destRows(intColumn) Is Date, destRows(intColumn), "" & destRows(intColumn)))
                                     End If
                                 Next
                                 destCommand.ExecuteNonQuery()
@@ -125,7 +125,7 @@ Partial Public Class frmMain
                                     If intColumn = 27 Then
                                         destCommand.Parameters.AddWithValue("@p27", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"))
                                     Else
-                                        destCommand.Parameters.AddWithValue("@p" & intColumn, "" & destRows(intColumn))
+                                        destCommand.Parameters.AddWithValue("@p" & intColumn, If(TypeOf destRows(intColumn) Is Date, destRows(intColumn), "" & destRows(intColumn)))
                                     End If
                                 Next
                                 destCommand.ExecuteNonQuery()

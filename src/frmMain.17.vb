@@ -421,9 +421,8 @@ Partial Public Class frmMain
                 "CONSTRAINT [PK_ttec_harmonise_system_code_ahtn2022] PRIMARY KEY ([Inhouse_Short_Code]))"
                             .ExecuteNonQuery()
                         End With
-                        If retVal = -1 Then
-                            isCreated = True
-                        End If
+                        ' SQLite's DDL returns 0, not -1: reaching this line means both CREATEs ran.
+                        isCreated = True
                         sqLiteConnection.Close()
                         sqlCommand.Dispose()
                     Catch ex As Exception
