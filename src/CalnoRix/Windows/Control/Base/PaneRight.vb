@@ -45,6 +45,12 @@ Namespace Global.CalnoRix.Windows.Control.Base
             Controls.AddRange(New System.Windows.Forms.Control() {lvList, pnlButtons, PaneCaption2, PaneCaption1})
         End Sub
 
+        ''' <summary>The panels' designers bring the captions to the front; the list, docked last, then fills the space below them.</summary>
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            lvList.BringToFront()
+            MyBase.OnLoad(e)
+        End Sub
+
         Protected Overridable Sub btnAdd_Click(ByVal sender As Object, ByVal e As EventArgs)
         End Sub
 
