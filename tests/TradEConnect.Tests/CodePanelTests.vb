@@ -64,6 +64,17 @@ Public Class CodePanelTests
     End Sub
 
     <Fact>
+    Public Sub ShownPanelDocksItsListBelowBothCaptions()
+        Using frmHost As New Form, pnlPanel As New pnlCountry With {.Dock = DockStyle.Fill}
+            frmHost.Controls.Add(pnlPanel)
+            frmHost.Show()
+            For Each ctlCaption As Control In pnlPanel.Controls
+                If TypeOf ctlCaption Is CalnoRix.Windows.Control.Base.PaneCaption Then Assert.True(ctlCaption.Bottom <= List(pnlPanel).Top)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ClordPanelListsSortedAndFollowsObjectChanged()
         Dim strCode As String = NewCode()
         Dim objCategory As New TradEConnectUC.TextileCategory With {.CategoryCode = strCode, .Country = "SG", .UOM = "KGM", .Desc1 = "Cotton"}

@@ -45,6 +45,14 @@ Namespace Global.CalnoRix.Windows.Control.Base
             Controls.AddRange(New System.Windows.Forms.Control() {lvList, pnlButtons, PaneCaption2, PaneCaption1})
         End Sub
 
+        ''' <summary>The panels' designers bring the captions to the front, which docks them after the list and over its
+        ''' header and first rows: send them to the back so that they dock first.</summary>
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            Controls.SetChildIndex(PaneCaption2, Controls.Count - 1)
+            Controls.SetChildIndex(PaneCaption1, Controls.Count - 1)
+            MyBase.OnLoad(e)
+        End Sub
+
         Protected Overridable Sub btnAdd_Click(ByVal sender As Object, ByVal e As EventArgs)
         End Sub
 
