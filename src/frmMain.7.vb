@@ -540,6 +540,9 @@ Partial Public Class frmMain
         ' layout, so the Location set on the next line would have no effect while it is still
         ' docked.
         objControl.Dock = Windows.Forms.DockStyle.None
+        ' Mono gives back the bounds kept from before docking (already 5000, 5000 after a first
+        ' undock) without moving the window there: a move through (0, 0) makes the next one real.
+        objControl.Location = Drawing.Point.Empty
         ' The panel stays Visible and is only moved to (5000, 5000), outside the area the window
         ' shows.
         objControl.Location = New Drawing.Point(5000, 5000)

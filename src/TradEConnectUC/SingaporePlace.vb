@@ -23,6 +23,11 @@ Namespace Global.TradEConnectUC
         Public Property EffectiveDate As Date
         Public Property ExpiryDate As Date
 
+        ''' <summary>The text of the list's first column, "Inhouse/Short Code".</summary>
+        Public Overrides Function ToString() As String
+            Return InhouseShortCode
+        End Function
+
         ''' <summary>The edit form of a Singapore Place Code: adds or updates the record it is given.</summary>
         Public Class frmSingaporePlace
             Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
