@@ -24,8 +24,10 @@ Namespace Global.TradEConnectDC
             Return objConn
         End Function
 
-        Private Shared Function NewCommand(ByVal objConn As IDbConnection, ByVal strSQL As String, ByVal values() As Object) As IDbCommand
+        ''' <summary>A command on objConn (in objTrans when it is not Nothing), its values bound to @p0, @p1, ...</summary>
+        Public Shared Function NewCommand(ByVal objConn As IDbConnection, ByVal objTrans As IDbTransaction, ByVal strSQL As String, ByVal ParamArray values() As Object) As IDbCommand
             Dim objCmd As IDbCommand = objConn.CreateCommand()
+            objCmd.Transaction = objTrans
             objCmd.CommandText = strSQL
             For intIndex As Integer = 0 To values.Length - 1
                 Dim objParam As IDbDataParameter = objCmd.CreateParameter()
@@ -37,19 +39,19 @@ Namespace Global.TradEConnectDC
         End Function
 
         Public Shared Function ExecuteNonQuery(ByVal strSQL As String, ByVal ParamArray values() As Object) As Integer
-            Using objConn As IDbConnection = OpenConnection(), objCmd As IDbCommand = NewCommand(objConn, strSQL, values)
+            Using objConn As IDbConnection = OpenConnection(), objCmd As IDbCommand = NewCommand(objConn, Nothing, strSQL, values)
                 Return objCmd.ExecuteNonQuery()
             End Using
         End Function
 
         Public Shared Function ExecuteScalar(ByVal strSQL As String, ByVal ParamArray values() As Object) As Object
-            Using objConn As IDbConnection = OpenConnection(), objCmd As IDbCommand = NewCommand(objConn, strSQL, values)
+            Using objConn As IDbConnection = OpenConnection(), objCmd As IDbCommand = NewCommand(objConn, Nothing, strSQL, values)
                 Return objCmd.ExecuteScalar()
             End Using
         End Function
 
         Public Shared Function GetDataTable(ByVal strSQL As String, ByVal ParamArray values() As Object) As DataTable
-            Using objConn As IDbConnection = OpenConnection(), objCmd As IDbCommand = NewCommand(objConn, strSQL, values)
+            Using objConn As IDbConnection = OpenConnection(), objCmd As IDbCommand = NewCommand(objConn, Nothing, strSQL, values)
                 Dim dtResult As New DataTable()
                 Using objReader As IDataReader = objCmd.ExecuteReader()
                     ' Filled by hand: DataTable.Load would carry over the declared key and VARCHAR lengths as constraints,
@@ -84,7 +86,7 @@ Namespace Global.TradEConnectDC
                 If Not File.Exists(strFile) Then
                     Directory.CreateDirectory(Path.GetDirectoryName(strFile))
                     Dim strScript As String = File.ReadAllText(Path.Combine(CalnoRixRegReader.ProgramDirectory(), "Database", "tecsystem.sql"))
-                    Using objConn As IDbConnection = OpenConnection(), objCmd As IDbCommand = NewCommand(objConn, strScript, New Object() {})
+                    Using objConn As IDbConnection = OpenConnection(), objCmd As IDbCommand = NewCommand(objConn, Nothing, strScript)
                         objCmd.ExecuteNonQuery()
                     End Using
                 End If

@@ -107,14 +107,14 @@ Namespace Global.CalnoRix.ArchiveRestore
                 For Each drMessage As DataRow In dsArchive.Tables(frmArchive.MESSAGETABLE).Rows
                     Dim strKey As String = drMessage("Job_Number") & "|" & drMessage("CR_Number") & "|" & drMessage("User_ID")
                     If Not objSkip.ContainsKey(strKey) Then
-                        objSkip(strKey) = CInt(frmArchive.NewCommand(objConn, objTrans, "SELECT COUNT(*) FROM " & frmArchive.MESSAGETABLE & _
+                        objSkip(strKey) = CInt(DBHelper.NewCommand(objConn, objTrans, "SELECT COUNT(*) FROM " & frmArchive.MESSAGETABLE & _
                             " WHERE Job_Number = @p0 AND CR_Number = @p1 AND User_ID = @p2", drMessage("Job_Number"), drMessage("CR_Number"), _
                             drMessage("User_ID")).ExecuteScalar()) > 0
                     End If
                 Next
                 For Each dtRows As DataTable In dsArchive.Tables
                     Dim lstColumns As New List(Of String)
-                    Using objReader As IDataReader = frmArchive.NewCommand(objConn, objTrans, "SELECT * FROM " & dtRows.TableName & " WHERE 1 = 0").ExecuteReader()
+                    Using objReader As IDataReader = DBHelper.NewCommand(objConn, objTrans, "SELECT * FROM " & dtRows.TableName & " WHERE 1 = 0").ExecuteReader()
                         For intIndex As Integer = 0 To objReader.FieldCount - 1
                             If dtRows.Columns.Contains(objReader.GetName(intIndex)) Then lstColumns.Add(objReader.GetName(intIndex))
                         Next
@@ -131,7 +131,7 @@ Namespace Global.CalnoRix.ArchiveRestore
                             For Each strColumn As String In lstColumns
                                 lstValues.Add(drRow(strColumn))
                             Next
-                            frmArchive.NewCommand(objConn, objTrans, strSQL, lstValues.ToArray()).ExecuteNonQuery()
+                            DBHelper.NewCommand(objConn, objTrans, strSQL, lstValues.ToArray()).ExecuteNonQuery()
                         End If
                     Next
                 Next

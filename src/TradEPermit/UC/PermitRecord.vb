@@ -128,15 +128,7 @@ Namespace Global.TradEPermit.UC
         End Sub
 
         Private Shared Sub Execute(ByVal objConn As IDbConnection, ByVal objTrans As IDbTransaction, ByVal strSQL As String, ByVal values() As Object)
-            Using objCmd As IDbCommand = objConn.CreateCommand()
-                objCmd.Transaction = objTrans
-                objCmd.CommandText = strSQL
-                For intIndex As Integer = 0 To values.Length - 1
-                    Dim objParam As IDbDataParameter = objCmd.CreateParameter()
-                    objParam.ParameterName = "@p" & intIndex
-                    objParam.Value = If(values(intIndex), DBNull.Value)
-                    objCmd.Parameters.Add(objParam)
-                Next
+            Using objCmd As IDbCommand = DBHelper.NewCommand(objConn, objTrans, strSQL, values)
                 objCmd.ExecuteNonQuery()
             End Using
         End Sub
