@@ -77,7 +77,6 @@ Partial Class frmMain
         Dim strDBType As String = CLordRegReader.getDatabaseType
         Dim SrvObj As Server = New Server
         Dim dbObj As Database = Nothing
-        Dim bkp As Backup
         Dim strDatabaseName As String = CLordRegReader.getDatabaseName()
         Dim strLogFile As String
         DB_DailySheduleBackUp = False
@@ -103,33 +102,8 @@ Partial Class frmMain
                 Exit Try
             End If
 
-            bkp = New Backup
-            bkp.Devices.AddDevice(strBakFile, DeviceType.File)
-            bkp.BackupSetDescription = "TECSYSTEM_FULL_BACKUP"
-            bkp.BackupSetName = "TECSYSTEM_FULL_BACKUP"
-            bkp.Database = strDatabaseName
-            bkp.Action = BackupActionType.Database
-            bkp.Initialize = True
-            bkp.Checksum = True
-            bkp.FormatMedia = True
-            bkp.SkipTapeHeader = True
-            bkp.PercentCompleteNotification = 10
-            If bolShowSplash Then AddHandler bkp.PercentComplete, AddressOf ScheduleBackupProgress
-            bkp.SqlBackup(SrvObj)
-
-            bkp = New Backup
-            bkp.Devices.AddDevice(strLogFile, DeviceType.File)
-            bkp.BackupSetDescription = "TECSYSTEM_LOG_FULL_BACKUP"
-            bkp.BackupSetName = "TECSYSTEM_LOG_FULL_BACKUP"
-            bkp.Database = strDatabaseName
-            bkp.Action = BackupActionType.Log
-            bkp.Initialize = True
-            bkp.Checksum = True
-            bkp.FormatMedia = True
-            bkp.SkipTapeHeader = True
-            bkp.PercentCompleteNotification = 10
-            If bolShowSplash Then AddHandler bkp.PercentComplete, AddressOf ScheduleBackupProgress
-            bkp.SqlBackup(SrvObj)
+            ScheduleBackupSet(SrvObj, strDatabaseName, strBakFile, "TECSYSTEM_FULL_BACKUP", BackupActionType.Database, bolShowSplash)
+            ScheduleBackupSet(SrvObj, strDatabaseName, strLogFile, "TECSYSTEM_LOG_FULL_BACKUP", BackupActionType.Log, bolShowSplash)
 
             Dim SrceFiles() As String = {strBakFile, strLogFile}
             If ZipUtility.CreateZip(SrceFiles, System.IO.Path.GetDirectoryName(strBakFile) & "\" & "Tradenet DBBackup.zip") Then
@@ -154,6 +128,24 @@ Partial Class frmMain
             End If
         End Try
     End Function
+
+    ''' <summary>One backup set (full or log) of strDatabaseName to strFile, with the options of frmDBBackup's manual backup.</summary>
+    Private Sub ScheduleBackupSet(ByVal SrvObj As Server, ByVal strDatabaseName As String, ByVal strFile As String, ByVal strSetName As String, _
+                                  ByVal enmAction As BackupActionType, ByVal bolShowSplash As Boolean)
+        Dim bkp As New Backup
+        bkp.Devices.AddDevice(strFile, DeviceType.File)
+        bkp.BackupSetDescription = strSetName
+        bkp.BackupSetName = strSetName
+        bkp.Database = strDatabaseName
+        bkp.Action = enmAction
+        bkp.Initialize = True
+        bkp.Checksum = True
+        bkp.FormatMedia = True
+        bkp.SkipTapeHeader = True
+        bkp.PercentCompleteNotification = 10
+        If bolShowSplash Then AddHandler bkp.PercentComplete, AddressOf ScheduleBackupProgress
+        bkp.SqlBackup(SrvObj)
+    End Sub
 
     Private Sub ScheduleBackupProgress(ByVal sender As Object, ByVal e As PercentCompleteEventArgs)
         frmscr.lblStatusinfo.Text = e.Percent.ToString + "% backed up"
