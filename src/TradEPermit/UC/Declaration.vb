@@ -5,7 +5,7 @@ Namespace Global.TradEPermit.UC
     ''' Save writes the whole graph to the ttec_ted_* tables under job number, CR number and user ID; LoadRecord reads it back.
     ''' </summary>
     Public MustInherit Class Declaration
-        Inherits PermitRecord
+        Inherits DeclarationRecord
 
         Public ReadOnly Property TradeNetMessage As New TradeNetMessage
         Public ReadOnly Property Header As New Header
@@ -30,15 +30,6 @@ Namespace Global.TradEPermit.UC
             TradeNetMessage.JobNumber = strJobNumber
             TradeNetMessage.CRNumber = strCRNumber
             TradeNetMessage.UserID = strUserID
-        End Sub
-
-        Public Sub Save()
-            SaveRecord()
-        End Sub
-
-        ''' <summary>Loads the declaration stored under job number, CR number and user ID (the message type is the stored one).</summary>
-        Public Sub LoadRecord(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String, ByVal strMessageType As String)
-            LoadGraph(strJobNumber, strCRNumber, strUserID)
         End Sub
     End Class
 End Namespace

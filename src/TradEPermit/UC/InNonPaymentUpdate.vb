@@ -2,7 +2,7 @@ Namespace Global.TradEPermit.UC
 
     ''' <summary>An update of an InNonPayment declaration: the declaration as amended and the update part, saved under one job number.</summary>
     Public Class InNonPaymentUpdate
-        Inherits PermitRecord
+        Inherits DeclarationRecord
 
         Public ReadOnly Property InNonPayment As InNonPayment
         Public ReadOnly Property InNonPaymentUpdate As New DeclarationUpdate
@@ -14,14 +14,6 @@ Namespace Global.TradEPermit.UC
         Public Sub New(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String)
             MyBase.New(strJobNumber, strCRNumber, strUserID)
             InNonPayment = New InNonPayment(strJobNumber, strCRNumber, strUserID)
-        End Sub
-
-        Public Sub Save()
-            SaveRecord()
-        End Sub
-
-        Public Sub LoadRecord(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String, ByVal strMessageType As String)
-            LoadGraph(strJobNumber, strCRNumber, strUserID)
         End Sub
     End Class
 End Namespace

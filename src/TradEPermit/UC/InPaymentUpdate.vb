@@ -2,7 +2,7 @@ Namespace Global.TradEPermit.UC
 
     ''' <summary>An update of an InPayment declaration: the declaration as amended and the update part, saved under one job number.</summary>
     Public Class InPaymentUpdate
-        Inherits PermitRecord
+        Inherits DeclarationRecord
 
         Public ReadOnly Property InPayment As InPayment
         Public ReadOnly Property InPaymentUpdate As New DeclarationUpdate
@@ -21,14 +21,6 @@ Namespace Global.TradEPermit.UC
             Me.New(strJobNumber, strCRNumber, strUserID)
             InPayment.TradeNetMessage.MessageType = strMessageType
             InPayment.Header.MessageType = strMessageType
-        End Sub
-
-        Public Sub Save()
-            SaveRecord()
-        End Sub
-
-        Public Sub LoadRecord(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String, ByVal strMessageType As String)
-            LoadGraph(strJobNumber, strCRNumber, strUserID)
         End Sub
     End Class
 End Namespace
