@@ -5,16 +5,9 @@ Imports CalnoRix.Utilities
 ''' the "Currency" report, and deletes those in the old list more than 30 days (Tools, Delete Old ExchangeRates).
 ''' </summary>
 Public Class pnlOldCurrencyExchangeRate
-    Inherits CalnoRix.Windows.Control.Base.PaneRight
+    Inherits pnlExchangeRateBase
 
-    Private mobjProgressBar As New ProgressBar
     Private mbolCurrencyOldExchangeRateState As Boolean
-
-    Public WriteOnly Property MainProgressBar() As ProgressBar
-        Set(ByVal Value As ProgressBar)
-            mobjProgressBar = Value
-        End Set
-    End Property
 
     Public Property CurrencyOldExchangeRateState() As Boolean
         Get
@@ -26,32 +19,14 @@ Public Class pnlOldCurrencyExchangeRate
     End Property
 
     Public Sub LoadTitle(ByRef strPanelTitle As String)
-        btnAdd.Enabled = False
-        btnEdit.Enabled = False
-        btnDelete.Enabled = False
-        btnDuplicate.Enabled = False
-        btnFilters.Enabled = False
-        PaneCaption1.Caption = "Maintenance - Old Exchange Rate"
-        PaneCaption2.Caption = "Old Exchange Rate"
-        strPanelTitle = "Old - Currency Exchange Rate"
+        SetTitle("Old", strPanelTitle)
     End Sub
 
     Public Sub LoadList()
         Try
             Dim dtRates As DataTable = TradEConnectDC.DBHelper.GetDataTable("SELECT Currency_Code, Currency_Name, Exchange_Rate, EffectiveDate, Time_Stamp " & _
                 "FROM ttec_currency_exchange_rate_old ORDER BY Currency_Code, Time_Stamp DESC")
-            mobjProgressBar.Visible = True
-            mobjProgressBar.Value = 0
-            mobjProgressBar.Step = 1
-            mobjProgressBar.Maximum = dtRates.Rows.Count
-            If lvList.Columns.Count = 0 Then
-                lvList.Columns.Add("Currency Code", 100)
-                lvList.Columns.Add("Currency Name", 250)
-                lvList.Columns.Add("Exchange Rate", 120)
-                lvList.Columns.Add("Effective Date", 150)
-                lvList.Columns.Add("Replaced On", 150)
-            End If
-            lvList.Items.Clear()
+            StartList(dtRates.Rows.Count, "Replaced On")
             For Each drRate As DataRow In dtRates.Rows
                 Dim lviRate As New ListViewItem(Convert.ToString(drRate("Currency_Code")).Trim())
                 lviRate.SubItems.Add(Convert.ToString(drRate("Currency_Name")))
@@ -68,10 +43,6 @@ Public Class pnlOldCurrencyExchangeRate
         Finally
             mobjProgressBar.Visible = False
         End Try
-    End Sub
-
-    Public Sub LoadXML()
-        pnlCurrencyExchangeRate.WriteCurrencyXML(lvList, CalnoRixRegReader.getDatabaseDirectory() & "CurrencyExchangeRate.xml")
     End Sub
 
     ''' <summary>Deletes the rates that have been in the old list more than 30 days; returns how many.</summary>
