@@ -4,19 +4,8 @@ Namespace Global.TradEPermit.Cancel
     Public Class frmCancellation
         Inherits frmPermitDeclaration
 
-        Public Sub New(ByVal objUpdate As TradEPermit.UC.InPaymentUpdate)
-            MyBase.New(objUpdate)
-        End Sub
-
-        Public Sub New(ByVal objUpdate As TradEPermit.UC.InNonPaymentUpdate)
-            MyBase.New(objUpdate)
-        End Sub
-
-        Public Sub New(ByVal objUpdate As TradEPermit.UC.OutwardUpdate)
-            MyBase.New(objUpdate)
-        End Sub
-
-        Public Sub New(ByVal objUpdate As TradEPermit.UC.TranshipmentMovementUpdate)
+        ''' <summary>objUpdate is an InPaymentUpdate, InNonPaymentUpdate, OutwardUpdate or TranshipmentMovementUpdate.</summary>
+        Public Sub New(ByVal objUpdate As TradEPermit.UC.DeclarationRecord)
             MyBase.New(objUpdate)
         End Sub
     End Class
