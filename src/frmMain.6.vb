@@ -23,6 +23,9 @@ Partial Public Class frmMain
   Private Sub mtvMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mtvMenu.Click
     Try
       Dim Control As Control
+      ' Click re-opens the selected node when it is clicked again; a click on another node comes
+      ' before the selection moves (SelectedNode is still the old one) and is AfterSelect's to open.
+      If mtvMenu.GetNodeAt(mtvMenu.PointToClient(MousePosition)) IsNot mtvMenu.SelectedNode Then Exit Sub
       ' Gray nodes count as disabled, and clicking one does nothing.
       If CType(mtvMenu.SelectedNode, TreeNode).ForeColor <> Color.Gray Then
         ' The node is checked here before dispatch, whereas AfterSelect checks it only after a

@@ -1,9 +1,9 @@
 ' Stands in for the outside programs the program starts: chrome.exe and iexplore.exe (links), qs.exe (remote-support
 ' client), LiveUpdate.exe (updater), setpro.exe and MHXWin.exe (TradeNet mailbox client), Account.exe (user
-' maintenance). Copied under each of those names, it records how it was started (name, arguments, folder) as one
-' line in started.log beside itself and on the console, then exits. As qs.exe it first makes its support client ID
-' known where the remote-support client keeps it (registry HKLM\SOFTWARE\TeamViewer3, value ClientID), drawing one
-' at the first start.
+' maintenance), xdg-open.exe (the desktop's opener, run by the script xdg-open beside it). Copied under each of those
+' names, it records how it was started (name, arguments, folder) as one line in started.log beside itself and on the
+' console, then exits. As qs.exe it first makes its support client ID known where the remote-support client keeps it
+' (registry HKLM\SOFTWARE\TeamViewer3, value ClientID), drawing one at the first start.
 Imports System.IO
 
 Module Started
