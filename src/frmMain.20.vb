@@ -135,11 +135,13 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Adds the AHTN items beside "Harmonise System Code" in the main menu of every account type: before the
-    ''' AHTN2022 cutover the new codes ("Harmonise System Code - New"), from the cutover on the replaced AHTN2017 codes.
+    ''' AHTN2022 cutover the new codes ("Harmonise System Code - New"), from the cutover (AlterAHTN2022Tables' marker)
+    ''' on the replaced AHTN2017 codes. An item of the other kind is renamed to it.
     ''' </summary>
     Private Sub CreateNewAHTNHarmoniseSystemCodeMenu()
-        Dim strCaption As String = "Harmonise System Code - New"
-        If Date.Now.Date.ToString("yyyy-MM-dd") >= "2022-06-19" Then strCaption = "Harmonise System Code - AHTN2017"
+        Dim strCaption As String = "Harmonise System Code - New", strOther As String = "Harmonise System Code - AHTN2017"
+        If File.Exists(CalnoRixRegReader.getSystemDirectory() & "AHTN2022BigBangCutOver.txt") Then strOther = strCaption : strCaption = "Harmonise System Code - AHTN2017"
+        TradEConnectDC.DBHelper.ExecuteNonQuery("UPDATE ttec_menu SET menu_caption = @p0 WHERE menu_caption = @p1", strCaption, strOther)
         TradEConnectDC.DBHelper.ExecuteNonQuery("INSERT INTO ttec_menu (Account_Type, menu_id, menu_caption, menu_under_id, Menu_Order, menu_shortcut, enabled) " & _
             "SELECT m.Account_Type, (SELECT MAX(x.menu_id) FROM ttec_menu x WHERE x.Account_Type = m.Account_Type) + 1, @p0, m.menu_under_id, m.Menu_Order, '', m.enabled " & _
             "FROM ttec_menu m WHERE m.menu_caption = @p1 AND NOT EXISTS (SELECT 1 FROM ttec_menu y WHERE y.Account_Type = m.Account_Type AND y.menu_caption = @p0)", _
