@@ -46,10 +46,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function Verify_TradeConnect_DBConfiguration() As Boolean
         Try
-            TradEConnectDC.DBHelper.EnsureDatabase()
-            Using objConnection As IDbConnection = TradEConnectDC.DBHelper.OpenConnection()
-            End Using
-            Return True
+            Return TradEConnectDC.DBHelper.EnsureDatabase()
         Catch ex As Exception
             MessageBox.Show("The database could not be opened. Please check the database configuration." & vbCrLf & ex.Message, _
                 "iTradeConnect", MessageBoxButtons.OK, MessageBoxIcon.Error)
