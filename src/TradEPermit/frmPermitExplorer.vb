@@ -49,6 +49,7 @@ Namespace Global.TradEPermit
             Dim objCopy As Object = Activator.CreateInstance(objDeclaration.GetType(), strJobNumber, DisplayCRNumber, DisplayUserID)
             CopyParts(objDeclaration, objCopy)
             objCopy.TradeNetMessage.JobNumber = strJobNumber
+            objCopy.TradeNetMessage.DateCreated = Now
             objCopy.Save()
             Dim objReports As New CalnoRix.Reports.Reports
             objReports.Write_Audit_Trail(DisplayCRNumber, DisplayUserID, strMessageType, "Duplicated " & CStr(SelectedRow("Job_Number")) & " as " & strJobNumber)

@@ -46,7 +46,7 @@ Namespace Global.TradEPermit
         ''' <summary>The rows listed: the report's query, or the TradeNet messages of this form's message types.</summary>
         Protected Overridable Function GetRows() As DataTable
             If mstrSQL <> "" Then Return TradEConnectDC.DBHelper.GetDataTable(mstrSQL, DisplayCRNumber, DisplayUserID)
-            Dim strSQL As String = "SELECT m.Job_Number, m.Message_Type, m.Message_Status, m.User_ID, a.Mailbox_ID, m.Date_Created " & _
+            Dim strSQL As String = "SELECT m.Job_Number, m.Message_Type, m.Message_Status, m.User_ID, a.Mailbox_ID, m.Date_Created, m.Permit_Print_Indicator " & _
                 "FROM ttec_ted_trade_net_message m LEFT JOIN ttec_account a ON a.User_ID = m.User_ID " & _
                 "WHERE m.CR_Number = @p0 AND m.Message_Type IN ('" & Join(mstrMessageTypes, "','") & "')"
             If mblnByUser Then strSQL &= " AND m.User_ID = @p1"

@@ -232,4 +232,56 @@ Public Class PermitScreenTests
         Assert.Equal({strCR, strCR}, Listed(Open(Of frmUserStatistics)(strCR, strCR)))
         Assert.Single(Listed(Open(Of frmAuditTrail)(strCR, strCR)))
     End Sub
+
+    <Fact>
+    Public Sub ANewDeclarationAndADuplicateCarryTodaysDateInTheirExplorer()
+        Dim strCR As String = NewAccount()
+        AppPublicVariables.pstrUserID = strCR
+        Dim objOld As UC.Declaration = NewDeclaration("InPayment", "IPTDEC", "OLD", strCR, strCR)
+        objOld.TradeNetMessage.DateCreated = #1/1/2000#
+        objOld.Save()
+        Using pnlHome As New pnlMain, tmrUser As New Timer
+            tmrUser.Interval = 200
+            AddHandler tmrUser.Tick, Sub()
+                                         For Each frm As frmPermitDeclaration In Application.OpenForms.OfType(Of frmPermitDeclaration)().ToList()
+                                             tmrUser.Stop()
+                                             ClickSave(frm)
+                                         Next
+                                     End Sub
+            tmrUser.Start()
+            GetType(pnlMain).GetMethod("IPTDEC_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pnlHome, {Nothing, EventArgs.Empty})
+        End Using
+        Dim frmExplorer As InPayment.frmInPaymentExplorer = Open(Of InPayment.frmInPaymentExplorer)(strCR, strCR, "Duplicate")
+        Listed(frmExplorer)
+        frmExplorer.SelectJob("OLD")
+        frmExplorer.DuplicateSelected()
+
+        Dim dtRows As DataTable = frmExplorer.Controls.OfType(Of DataGridView)().First().DataSource
+        Assert.Equal({#1/1/2000#, Date.Today, Date.Today}, dtRows.Rows.Cast(Of DataRow)().Select(Function(r) CDate(r("Date_Created")).Date))
+    End Sub
+
+    <Fact>
+    Public Sub TheInTrayPrintsTheChosenPermitInTheReportViewerAndMarksItPrinted()
+        Dim strCR As String = NewAccount()
+        NewDeclaration("InPayment", "IPTPMT", "P1", strCR, strCR, "A")
+        Dim frmInTray As TradEPermit.Shortcut.frmInTrayMailBoxIDExplorer = Open(Of TradEPermit.Shortcut.frmInTrayMailBoxIDExplorer)(strCR, strCR)
+        Listed(frmInTray)
+        frmInTray.SelectJob("P1")
+        Dim dtShown As DataTable = Nothing
+        Using tmrUser As New Timer
+            tmrUser.Interval = 200
+            AddHandler tmrUser.Tick, Sub()
+                                         For Each frm As CalnoRix.Windows.Control.Base.frmReportViewer In Application.OpenForms.OfType(Of CalnoRix.Windows.Control.Base.frmReportViewer)().ToList()
+                                             tmrUser.Stop()
+                                             dtShown = frm.ReportTable
+                                             frm.Close()
+                                         Next
+                                     End Sub
+            tmrUser.Start()
+            frmInTray.Controls.OfType(Of FlowLayoutPanel)().First().Controls.OfType(Of Button)().First(Function(b) b.Text = "&Print").PerformClick()
+        End Using
+
+        Assert.Equal({"P1", "DP1"}, {dtShown.Rows(0)("Job_Number"), dtShown.Rows(0)("Declarant_ID")})
+        Assert.Equal(1, CInt(DBHelper.ExecuteScalar("SELECT Permit_Print_Indicator FROM ttec_ted_trade_net_message WHERE Job_Number = 'P1' AND CR_Number = @p0", strCR)))
+    End Sub
 End Class

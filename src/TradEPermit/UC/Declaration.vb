@@ -30,6 +30,7 @@ Namespace Global.TradEPermit.UC
             TradeNetMessage.JobNumber = strJobNumber
             TradeNetMessage.CRNumber = strCRNumber
             TradeNetMessage.UserID = strUserID
+            TradeNetMessage.DateCreated = Now
         End Sub
     End Class
 End Namespace

@@ -6,8 +6,9 @@ Namespace Global.CalnoRix.Windows.Control.Base
 
     ''' <summary>
     ''' Shows a report of the XML a panel wrote in the database directory: "Party" and "PartyUEN" the PartyTrader
-    ''' records of PartyTrader.xml, "Currency" the CurrencyExchangeRate records of CurrencyExchangeRate.xml; one row a
-    ''' record, one column an element. Print sends the rows to a printer through the print preview.
+    ''' records of PartyTrader.xml, "Currency" the CurrencyExchangeRate records of CurrencyExchangeRate.xml, "Permit" the
+    ''' in-tray's chosen permit of Permit.xml; one row a record, one column an element. Print sends the rows to a printer
+    ''' through the print preview.
     ''' </summary>
     Public Class frmReportViewer
         Inherits Form
@@ -26,6 +27,9 @@ Namespace Global.CalnoRix.Windows.Control.Base
                 Case "Currency"
                     Text = "Currency Exchange Rate"
                     LoadReport("CurrencyExchangeRate.xml", "CurrencyExchangeRate")
+                Case "Permit"
+                    Text = "Permit"
+                    LoadReport("Permit.xml", "Permit")
                 Case "PartyUEN"
                     Text = "UEN Party/Trader Profile"
                     LoadReport("PartyTrader.xml", "PartyTrader")
