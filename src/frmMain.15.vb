@@ -434,7 +434,8 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' The steps run in order: create tables, preload codes, build the menu, and then, only on or
-    ''' after the cutover day and once the codes are loaded, alter the tables. True is returned
+    ''' after the cutover day and once the codes are loaded, alter the tables (and build the menu
+    ''' again, now with the AHTN2017 item). True is returned
     ''' only when the alter step succeeds, and every other path returns False.
     ''' </summary>
     Private Function PerformAHTN2022UpgradeCutover() As Boolean
@@ -446,6 +447,8 @@ Partial Public Class frmMain
 
                 If bolLoaded And Date.Now.Date.ToString("yyyy-MM-dd") >= "2022-06-19" And DateTime.Now.ToString("hh:mm") > "00:00" Then 'Activated
                     If Me.AlterAHTN2022Tables() Then
+                        '--The menu as it is after the cut-over, in this session too
+                        Me.CreateNewAHTNHarmoniseSystemCodeMenu()
                         System.Windows.Forms.MessageBox.Show("AHTN 2022 HS Codes has been activated!.", "TradeConnect - AHTN 2022 Upgrade Cutover", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                         Return True
                     End If

@@ -13,6 +13,9 @@ Namespace Global.TradEConnectUC
 
         Public Event ObjectChanged(ByVal sender As Object, ByVal e As ChangedEventArgs)
 
+        ''' <summary>A record was inserted or deleted: the managers that cache its table follow (BusinessMgr).</summary>
+        Friend Shared Event Written(ByVal objRecord As BusinessBase, ByVal bolDeleted As Boolean)
+
         Private Shared mobjColumns As New Dictionary(Of String, String())(StringComparer.OrdinalIgnoreCase)
         Private mstrTable As String
         Private mstrKeyColumns() As String
@@ -125,7 +128,7 @@ Namespace Global.TradEConnectUC
             Return True
         End Function
 
-        ''' <summary>Inserts this record and reports it added.</summary>
+        ''' <summary>Inserts this record (into the loaded managers of its table too) and reports it added.</summary>
         Public Overridable Sub Save()
             Dim strColumns As List(Of String) = WrittenColumns()
             Dim strParams As New List(Of String)
@@ -136,6 +139,7 @@ Namespace Global.TradEConnectUC
             Next
             DBHelper.ExecuteNonQuery("INSERT INTO " & mstrTable & " ([" & String.Join("], [", strColumns.ToArray()) & "]) VALUES (" & _
                 String.Join(", ", strParams.ToArray()) & ")", objValues.ToArray())
+            RaiseEvent Written(Me, False)
             RaiseEvent ObjectChanged(Me, New ChangedEventArgs(ChangedEventArgs.eChange.Add))
         End Sub
 
@@ -152,10 +156,11 @@ Namespace Global.TradEConnectUC
             RaiseEvent ObjectChanged(Me, New ChangedEventArgs(ChangedEventArgs.eChange.Update))
         End Sub
 
-        ''' <summary>Deletes this record's row.</summary>
+        ''' <summary>Deletes this record's row (and takes it out of the loaded managers of its table).</summary>
         Public Overridable Sub Delete()
             Dim objValues As New List(Of Object)
             DBHelper.ExecuteNonQuery("DELETE FROM " & mstrTable & KeyWhere(objValues), objValues.ToArray())
+            RaiseEvent Written(Me, True)
         End Sub
 
         ''' <summary>The text of the record's first list column: its key.</summary>

@@ -4,8 +4,9 @@ Namespace Global.TradEConnectUC
 
     ''' <summary>
     ''' The common base of the code-table managers: a cached dictionary of every record of one table, keyed by the
-    ''' record's Key. GetInstance returns the cache (loading it once), GetInstanceRefresh reloads it; Item answers
-    ''' Nothing for an unknown key; For Each gives DictionaryEntry items whose Value is the record.
+    ''' record's Key. GetInstance returns the cache (loading it once), GetInstanceRefresh reloads it; a record of the
+    ''' table saved or deleted is added to or removed from the cache; Item answers Nothing for an unknown key; For Each
+    ''' gives DictionaryEntry items whose Value is the record.
     ''' </summary>
     Public MustInherit Class BusinessMgr(Of TMgr As {BusinessMgr(Of TMgr, TObj), New}, TObj As {BusinessBase, New})
         Inherits DictionaryBase
@@ -18,6 +19,24 @@ Namespace Global.TradEConnectUC
                 Return New TObj().TableName
             End Get
         End Property
+
+        Shared Sub New()
+            AddHandler BusinessBase.Written, AddressOf RecordWritten
+        End Sub
+
+        Private Shared Sub RecordWritten(ByVal objRecord As BusinessBase, ByVal bolDeleted As Boolean)
+            If mobjInstance Is Nothing OrElse Not TypeOf objRecord Is TObj Then
+                Return
+            End If
+            If Not String.Equals(objRecord.TableName, mobjInstance.TableName, StringComparison.OrdinalIgnoreCase) Then
+                Return
+            End If
+            If bolDeleted Then
+                mobjInstance.Remove(objRecord.Key)
+            Else
+                mobjInstance.Add(CType(objRecord, TObj))
+            End If
+        End Sub
 
         Public Shared Function GetInstance() As TMgr
             If mobjInstance Is Nothing Then GetInstanceRefresh()

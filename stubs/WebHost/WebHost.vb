@@ -1,7 +1,8 @@
 ' Stands in for the web hosts the program names (www.vendor.example, the useful-link and exchange-rate pages):
 ' a loopback HTTP file server, usable as the program's proxy (http_proxy=http://127.0.0.1:PORT).
 ' Usage: mono WebHost.exe <folder> [port, default 8080]
-' stubs/WebHost/site holds the files the program asks for (ver.dat, ann.xml.php, the MAS exchange-rate page).
+' stubs/WebHost/site holds the files the program asks for (ver.dat, ann.xml.php, the MAS exchange-rate page, the code
+' update's sheets).
 ' A request for http://<host>/<path> (proxy form, or plain form with a Host header) is answered with the file
 ' <folder>/<host>/<path>; a path ending in "/" or naming a folder gets its index.html; the query string is ignored.
 Imports System.IO

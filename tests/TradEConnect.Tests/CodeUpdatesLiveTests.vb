@@ -8,14 +8,14 @@ Imports TradEConnectDC
 ''' <summary>Live code updates: the files come from stubs/WebHost, reached as the program's proxy (what http_proxy does).</summary>
 <Collection("Forms")>
 Public Class CodeUpdatesLiveTests
-    ''' <summary>Starts stubs/WebHost on a free port serving the test Data folder and makes it the web proxy.</summary>
+    ''' <summary>Starts stubs/WebHost on a free port serving its site folder and makes it the web proxy.</summary>
     Friend Shared Function StartWebHost() As Process
         Dim objPort As New TcpListener(IPAddress.Loopback, 0)
         objPort.Start()
         Dim intPort As Integer = CType(objPort.LocalEndpoint, IPEndPoint).Port
         objPort.Stop()
         Dim strExe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "WebHost", "bin", "Debug", "net48", "WebHost.exe"))
-        Dim objHost As Process = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ """ & CodeUpdatesTests.DataFile("") & """ " & intPort) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        Dim objHost As Process = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ """ & CodeUpdatesTests.SiteFolder() & """ " & intPort) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & intPort)
         For intTry As Integer = 1 To 50
             Try

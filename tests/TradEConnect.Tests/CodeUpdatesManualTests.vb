@@ -58,10 +58,40 @@ Public Class CodeUpdatesManualTests
         TradEConnectUC.HarmoniseSystemCodeMgr.GetInstanceRefresh()
         TradEConnectUC.SingaporePlaceMgr.GetInstanceRefresh()
 
-        RunManualUpdate(CodeUpdatesTests.DataFile(strFile.Replace("codes/", "www.codeupdates.example/tradenet/codes/")))
+        Dim strSheet As String = CodeUpdatesTests.DataFile(strFile)
+        If strFile.StartsWith("codes/") Then
+            strSheet = CodeUpdatesTests.CodesFile(strFile.Substring(6))
+        End If
+        RunManualUpdate(strSheet)
 
         Assert.Equal(strText & " ADD 1", Convert.ToString(DBHelper.ExecuteScalar("SELECT " & strTextColumn & " FROM " & strTable & strWhere, Keys(strKeyFormat, 1))).Trim)
         Assert.Equal(strText & " UPD 2", Convert.ToString(DBHelper.ExecuteScalar("SELECT " & strTextColumn & " FROM " & strTable & strWhere, Keys(strKeyFormat, 2))).Trim)
         Assert.Equal(0, CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM " & strTable & strWhere, Keys(strKeyFormat, 3))))
+    End Sub
+    ''' <summary>
+    ''' A second update of the same table in one session sees the table as it is: its ADD of the row the first
+    ''' update added replaces it, and its UPD and DEL find the rows saved since the managers were loaded.
+    ''' </summary>
+    <Fact>
+    Public Sub SecondUpdateInOneSessionAppliesItsAdditionsUpdatesAndDeletes()
+        DBHelper.EnsureDatabase()
+        For intRow As Integer = 1 To 3
+            DBHelper.ExecuteNonQuery("DELETE FROM ttec_country_code WHERE Country_Code = @p0", "Q" & intRow)
+        Next
+        TradEConnectUC.CountryMgr.GetInstanceRefresh()
+        RunManualUpdate(CodeUpdatesTests.CodesFile("CountryPortCode.xls"))
+        ' The rows the sheet updates and deletes are added in between, as the Country panel's edit form saves them.
+        For intRow As Integer = 2 To 3
+            Dim objCountry As New TradEConnectUC.Country
+            objCountry.CountryCode = "Q" & intRow
+            objCountry.CountryName = "old"
+            objCountry.Save()
+        Next
+
+        RunManualUpdate(CodeUpdatesTests.CodesFile("CountryPortCode.xls"))
+
+        Assert.Equal("Qland ADD 1", Convert.ToString(DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code WHERE Country_Code = 'Q1'")).Trim)
+        Assert.Equal("Qland UPD 2", Convert.ToString(DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code WHERE Country_Code = 'Q2'")).Trim)
+        Assert.Equal(0, CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM ttec_country_code WHERE Country_Code = 'Q3'")))
     End Sub
 End Class

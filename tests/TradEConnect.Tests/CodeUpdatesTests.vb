@@ -1,5 +1,8 @@
 Imports System.Data
 Imports System.Reflection
+Imports System.Windows.Forms
+Imports CalnoRix.Utilities
+Imports TradEConnectDC
 
 ' Forms of several test classes must not run at once (Mono's WinForms keeps one message loop), so the classes run one after another.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -11,8 +14,13 @@ Public Class CodeUpdatesTests
         Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", strName)
     End Function
 
+    ''' <summary>The stand-in web host's site (stubs/WebHost/site), which serves the live code update's sheets.</summary>
+    Friend Shared Function SiteFolder() As String
+        Return Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "WebHost", "site"))
+    End Function
+
     Friend Shared Function CodesFile(ByVal strName As String) As String
-        Return DataFile(Path.Combine("www.codeupdates.example", "tradenet", "codes", strName))
+        Return Path.Combine(SiteFolder(), "www.codeupdates.example", "tradenet", "codes", strName)
     End Function
 
     Friend Shared Function Member(ByVal objForm As Object, ByVal strName As String) As Object
@@ -49,5 +57,54 @@ Public Class CodeUpdatesTests
             Assert.Equal("PortCode", Member(frm, "mstrImportPortCode"))
             Assert.False(CBool(objVerify.Invoke(frm, New Object() {DataFile("WrongHeaders.xls")})))
         End Using
+    End Sub
+    Private Shared Sub CloseDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If frmOpen.Modal Then
+                frmOpen.Close()
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The session of the AHTN2022 cut-over (frmMain's start: the cut-over loads the AHTN2022 sheet and renames the
+    ''' tables, then the menus are loaded) gets the menu as it is after the cut-over: the AHTN item beside Harmonise
+    ''' System Code opens the AHTN2017 codes the cut-over kept aside.
+    ''' </summary>
+    <Fact>
+    Public Sub CutOverSessionsHSItemOpensTheCodesAsTheyAreAfterTheCutOver()
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "teccutover" & Guid.NewGuid().ToString("N")) & "/"
+        Dim strDefaultConfig As String = CalnoRixRegReader.ConfigFile
+        Directory.CreateDirectory(strDir & "System")
+        Directory.CreateDirectory(strDir & "Database")
+        File.WriteAllText(strDir & "TradEConnect.exe.config", File.ReadAllText(strDefaultConfig).Replace("""System\""", """" & strDir & "System/""").Replace("""Database\""", """" & strDir & "Database/"""))
+        File.Copy(DataFile("AllCuscomCodes_AHTN2022.xls"), strDir & "Database/AllCuscomCodes_AHTN2022.xls")
+        CalnoRixRegReader.ConfigFile = strDir & "TradEConnect.exe.config"
+        Try
+            DBHelper.EnsureDatabase()
+            DBHelper.ExecuteNonQuery("INSERT INTO ttec_harmonise_system_code (Inhouse_Short_Code, HS_Code) VALUES ('T7000001', '99')")
+            AppPublicVariables.pstrAccountType = "Admin"
+            Using frm As New frmMain, tmrAnswer As New Timer
+                tmrAnswer.Interval = 200
+                AddHandler tmrAnswer.Tick, AddressOf CloseDialogs
+                tmrAnswer.Start()
+                GetType(frmMain).GetMethod("PerformAHTN2022UpgradeCutover", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                GetType(frmMain).GetMethod("LoadMenus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                Dim mnuAHTN As MenuItem = Nothing
+                For Each mnuTop As MenuItem In frm.Menu.MenuItems
+                    For Each mnuItem As MenuItem In mnuTop.MenuItems
+                        If mnuItem.Text.StartsWith("Harmonise System Code - ") Then
+                            mnuAHTN = mnuItem
+                        End If
+                    Next
+                Next
+                mnuAHTN.PerformClick()
+                Dim pnlOld As Control = CType(Member(frm, "_PnlOldHarmoniseSystemCode1"), Control)
+                Assert.Equal(DockStyle.Fill, pnlOld.Dock)
+                Assert.Equal("T7000001", Convert.ToString(CType(pnlOld.Controls.Find("lvList", True)(0), ListView).Items(0).Tag).Trim)
+            End Using
+        Finally
+            CalnoRixRegReader.ConfigFile = strDefaultConfig
+        End Try
     End Sub
 End Class
