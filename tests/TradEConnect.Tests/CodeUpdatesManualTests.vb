@@ -68,6 +68,7 @@ Public Class CodeUpdatesManualTests
         Assert.Equal(strText & " UPD 2", Convert.ToString(DBHelper.ExecuteScalar("SELECT " & strTextColumn & " FROM " & strTable & strWhere, Keys(strKeyFormat, 2))).Trim)
         Assert.Equal(0, CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM " & strTable & strWhere, Keys(strKeyFormat, 3))))
     End Sub
+
     ''' <summary>
     ''' A second update of the same table in one session sees the table as it is: its ADD of the row the first
     ''' update added replaces it, and its UPD and DEL find the rows saved since the managers were loaded.

@@ -58,6 +58,7 @@ Public Class CodeUpdatesTests
             Assert.False(CBool(objVerify.Invoke(frm, New Object() {DataFile("WrongHeaders.xls")})))
         End Using
     End Sub
+
     Private Shared Sub CloseDialogs(ByVal sender As Object, ByVal e As EventArgs)
         For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
             If frmOpen.Modal Then
