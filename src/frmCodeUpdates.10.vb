@@ -41,7 +41,7 @@ Partial Public Class frmCodeUpdates
 
                                 ' The lookup uses the short code and the place code, the manager's key.
                                 objSingaporePlace = objSingaporePlaceMgr.Item(Convert.ToString(ds.Tables(0).Rows(Cnt)("Inhouse_Short_Code")).Trim & Convert.ToString(ds.Tables(0).Rows(Cnt)("Place_Code")).Trim)
-                                ' A Nothing result means nothing is stored under this short code.
+                                ' A Nothing result means nothing is stored under these codes.
                                 ' Only a found record is loaded, so the fields compared and copied
                                 ' below hold stored values.
                                 If Not objSingaporePlace Is Nothing Then
@@ -55,10 +55,7 @@ Partial Public Class frmCodeUpdates
                                         If Not objSingaporePlace Is Nothing Then
                                             ' ADD replaces rather than duplicates. A stored record
                                             ' whose short code and place code both match the row
-                                            ' is deleted and then rebuilt from the row. If the
-                                            ' lookup found a record whose place code differs, that
-                                            ' loaded object is kept, and every field below is
-                                            ' overwritten before Save.
+                                            ' is deleted and then rebuilt from the row.
                                             If objSingaporePlace.InhouseShortCode = Convert.ToString(ds.Tables(0).Rows(Cnt)("Inhouse_Short_Code")).Trim And objSingaporePlace.PlaceCode = Convert.ToString(ds.Tables(0).Rows(Cnt)("Place_Code")).Trim Then
                                                 objSingaporePlace.Delete()
                                                 objSingaporePlace = New SingaporePlace()
@@ -233,10 +230,7 @@ Partial Public Class frmCodeUpdates
                                         Case "ADD"
                                             If Not objCustomsProcedureCodeLinkHS Is Nothing Then
                                                 ' ADD deletes the stored record and starts a fresh
-                                                ' one only when all three keys match the row. If the
-                                                ' lookup found a record that differs in either
-                                                ' procedure code, the loaded object is kept and
-                                                ' overwritten before Save.
+                                                ' one only when all three keys match the row.
                                                 If objCustomsProcedureCodeLinkHS.InhouseShortCode = Convert.ToString(ds.Tables(0).Rows(Cnt)("Inhouse_Short_Code")).Trim And objCustomsProcedureCodeLinkHS.AdditionalProcedureCode = Convert.ToString(ds.Tables(0).Rows(Cnt)("AdditionalProcedureCode")).Trim And objCustomsProcedureCodeLinkHS.CustomsProcedureCode = Convert.ToString(ds.Tables(0).Rows(Cnt)("CustomsProcedureCode")).Trim Then
                                                     objCustomsProcedureCodeLinkHS.Delete()
                                                     objCustomsProcedureCodeLinkHS = New CustomsProcedureCodeLinkHS
@@ -320,16 +314,14 @@ Partial Public Class frmCodeUpdates
                                                         End If
                                                     End With
                                                     ' The keys passed are the ones just copied from the
-                                                    ' row. Because the lookup matched on short code
-                                                    ' only, the procedure codes may differ from those
-                                                    ' loaded.
+                                                    ' row.
                                                     objCustomsProcedureCodeLinkHS.Update(objCustomsProcedureCodeLinkHS.InhouseShortCode, objCustomsProcedureCodeLinkHS.AdditionalProcedureCode, objCustomsProcedureCodeLinkHS.CustomsProcedureCode)
                                                 End If
                                             End If
                                         Case "DEL"
                                             If Not objCustomsProcedureCodeLinkHS Is Nothing Then
                                                 If objCustomsProcedureCodeLinkHS.InhouseShortCode Is Nothing = False Then
-                                                    ' DEL of a short code that is not stored is ignored.
+                                                    ' DEL of codes that are not stored is ignored.
                                                     objCustomsProcedureCodeLinkHS.Delete()
                                                 End If
                                             End If

@@ -103,9 +103,7 @@ Partial Public Class frmCodeUpdates
                                         If Not objCASCProductLinkHS Is Nothing Then
                                             ' When both codes match, ADD deletes the stored record
                                             ' and saves a fresh one, so a repeated ADD replaces
-                                            ' the record instead of duplicating it. If only the
-                                            ' short code matches, the loaded object is reused and
-                                            ' overwritten with the row's values.
+                                            ' the record instead of duplicating it.
                                             If objCASCProductLinkHS.InhouseShortCode = Convert.ToString(ds.Tables(0).Rows(intCounter).Item("Inhouse_Short_Code")).Trim And objCASCProductLinkHS.CASCProductCode = Convert.ToString(ds.Tables(0).Rows(intCounter).Item("CASC_Product_Code")).Trim Then
                                                 objCASCProductLinkHS.Delete()
                                                 objCASCProductLinkHS = New TradEConnectUC.CASCProductLinkHS()
@@ -173,7 +171,7 @@ Partial Public Class frmCodeUpdates
                                         End With
                                         objCASCProductLinkHS.Save()
 
-                                    ' UPD changes only a record that was found by short code.
+                                    ' UPD changes only a record that was found by both codes.
                                     ' Product code and quantity are never changed by an update.
                                     Case "UPD"
                                         If Not objCASCProductLinkHS Is Nothing Then

@@ -189,10 +189,18 @@ Public Class frmDBBackup
     End Sub
 
     Private Sub btnCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnCancel.Click, ExitToolStripMenuItem.Click
-        ' Clearing the flag before Close stops FormClosing from asking to save, so Cancel
-        ' discards unsaved changes.
-        mbolSettingChanged = False
-        Me.Close()
+        If (txtDBPath.Text.Trim.Length = 0) Then
+            MessageBox.Show("Please select path for Database Backup", "Database Backup", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            txtDBPath.Clear()
+        Else
+            ' Clearing the flag before Close stops FormClosing from asking to save, so Cancel
+            ' discards unsaved changes.
+            mbolSettingChanged = False
+            If (txtDBPath.Text.Trim.Length = 0) Then
+                UpdateDatabase()
+            End If
+            Me.Close()
+        End If
     End Sub
 
     Private Sub cbxUseDefault_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cbxUseDefault.CheckedChanged
@@ -467,7 +475,7 @@ Public Class frmDBBackup
 
     ''' <summary>
     ''' For SQLEXPRESS only, runs a table check, a full backup and then a log backup to the two
-    ''' paths set by CheckDBPath, then zips those two .bak files and deletes them. Expects
+    ''' paths set by CheckDBPath, then zips the folder's .bak files and deletes them. Expects
     ''' CheckDBPath to have returned True.
     ''' </summary>
     Private Sub Do_DatabaseBackUp()
@@ -545,12 +553,17 @@ Public Class frmDBBackup
 
                 Dim Dir_Name As String = System.IO.Path.GetDirectoryName(Me.mstrDBBackLocation)
                 Dim ZipFeLn As String = System.IO.Path.GetDirectoryName(Me.mstrDBBackLocation)
-                ' Only the two backup files written above are zipped.
-                Dim SrceFiles() As String = {mstrDBBackLocation, mstrDBLOGBackLocation}
+                ' This picks up every .bak file in the folder, not only the two written above. In
+                ' Directory.GetFiles, a three-letter extension pattern also matches longer
+                ' extensions that start with "bak".
+                Dim SrceFiles() As String = System.IO.Directory.GetFiles(Dir_Name, "*.bak")
                 If ZipUtility.CreateZip(SrceFiles, ZipFeLn & "\" & "Tradenet DBBackup.zip") Then
-                    ' Once the zip reports success, the two zipped .bak files are deleted, so the
-                    ' zip holds the only copy of this run's backups.
-                    ClearZipTemp(SrceFiles)
+                    ' Once the zip reports success, every *.bak file in the backup folder is
+                    ' deleted. The zip then holds the only copy of this run's backups, and any
+                    ' other .bak file kept in that folder is zipped and removed along with them.
+                    ' When CreateZip returns False, nothing is deleted and no success message is
+                    ' shown.
+                    ClearZipTemp(Dir_Name)
                     MessageBox.Show(String.Concat("The backup of database '", mstrDatabaseName, "' completed successfully."), "TradeConnect Database BackUp", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             Else
@@ -573,14 +586,25 @@ Public Class frmDBBackup
         bkpProgressbar.PerformStep()
     End Sub
 
-    Private Sub ClearZipTemp(ByVal strFiles() As String)
+    Private Sub ClearZipTemp(ByVal strFilePath As String)
+        Dim FileCnt As System.IO.DirectoryInfo = New System.IO.DirectoryInfo(strFilePath)
+        Dim fso As Object
         Try
-            For Each strFile As String In strFiles
-                ' Files are deleted one at a time; an error stops the loop and is swallowed,
-                ' so some .bak files can remain.
-                System.IO.File.Delete(strFile)
-            Next
+            ' This late-bound COM call needs Option Strict Off.
+            fso = CreateObject("Scripting.FileSystemObject")
+            If FileCnt.Exists Then
+                Dim FilName As System.IO.FileInfo() = FileCnt.GetFiles("*.bak")
+                Dim f1 As System.IO.FileInfo
+                For Each f1 In FilName
+                    ' Files are deleted one at a time; an error stops the loop and is swallowed,
+                    ' so some .bak files can remain.
+                    fso.Deletefile(f1.FullName)
+                Next
+            End If
         Catch ex As Exception
+            fso = Nothing
+        Finally
+            fso = Nothing
         End Try
 
     End Sub

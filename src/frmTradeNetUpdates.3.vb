@@ -242,7 +242,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
     End Sub
 
     ''' <summary>
-    ''' Replaces every row of TTEC_HARMONISE_SYSTEM_CODE inside trans. The sheet needs 44 columns in
+    ''' Replaces every row of TTEC_HARMONISE_SYSTEM_CODE inside trans. The sheet needs 46 columns in
     ''' insert order. Reading stops at the first row without a first cell.
     ''' </summary>
     Private Sub ImportHSCodes(ByVal DtExcelTable As DataTable, ByVal strDatabaseType As String, _

@@ -7,6 +7,7 @@ Imports System.Data.SQLite
 Imports System.Data.SqlClient
 Imports Microsoft.SqlServer.Management.Smo
 Imports Microsoft.SqlServer.Management.Common
+Imports Interop.Shell32
 Imports System.Management.ManagementObjectSearcher
 Imports CalnoRix.ArchiveRestore
 
