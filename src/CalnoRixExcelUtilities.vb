@@ -24,7 +24,10 @@ Public Module CalnoRixExcelUtilities
                         Dim objValues(LDT_Table.Columns.Count - 1) As Object
                         Dim bolBlank As Boolean = True
                         For intCol As Integer = 0 To objValues.Length - 1
-                            Dim objValue As Object = If(intCol < objReader.FieldCount, objReader.GetValue(intCol), Nothing)
+                            Dim objValue As Object = Nothing
+                            If intCol < objReader.FieldCount Then
+                                objValue = objReader.GetValue(intCol)
+                            End If
                             If objValue Is Nothing OrElse (TypeOf objValue Is String AndAlso CStr(objValue) = "") Then
                                 objValues(intCol) = DBNull.Value
                             Else

@@ -9,11 +9,15 @@ Public Class frmAboutTradEConnect
         MaximizeBox = False
         MinimizeBox = False
         ClientSize = New Size(360, 170)
-        Dim lblAbout As New Label With {.Location = New Point(12, 12), .Size = New Size(336, 110)}
+        Dim lblAbout As New Label
+        lblAbout.Location = New Point(12, 12)
+        lblAbout.Size = New Size(336, 110)
         lblAbout.Text = My.Application.Info.Title & vbCrLf & "Version " & My.Application.Info.Version.ToString & vbCrLf & vbCrLf & _
             "Phone: " & pstrAppCompanyPhone & "    Fax: " & pstrAppCompanyFax & vbCrLf & _
             "Email: " & pstrAppCompanyEmail & vbCrLf & pstrAppCompanyURL
-        Dim btnOK As New Button With {.Text = "OK", .DialogResult = Windows.Forms.DialogResult.OK}
+        Dim btnOK As New Button
+        btnOK.Text = "OK"
+        btnOK.DialogResult = Windows.Forms.DialogResult.OK
         btnOK.SetBounds(273, 132, 75, 26)
         Controls.AddRange(New Control() {lblAbout, btnOK})
         AcceptButton = btnOK

@@ -255,7 +255,12 @@ StartLoop:
 
             'Set button state to Download completed!
             If injLoop = 6 Then
-                mstrImportCASCCode = "CASCProductCode" : mstrImportCountryCode = "CountryCode" : mstrImportCPCCode = "CustomsProcedureCode" : mstrImportHSCode = "HSCode" : mstrImportPortCode = "PortCode" : mstrImportSGPlaceCode = "SGPlaceCode"
+                mstrImportCASCCode = "CASCProductCode"
+                mstrImportCountryCode = "CountryCode"
+                mstrImportCPCCode = "CustomsProcedureCode"
+                mstrImportHSCode = "HSCode"
+                mstrImportPortCode = "PortCode"
+                mstrImportSGPlaceCode = "SGPlaceCode"
                 Dim dlde As New DownloadCompleteSafe(AddressOf DownloadComplete)
                 Invoke(dlde, False)
                 Exit Sub
@@ -283,7 +288,17 @@ StartLoop:
         Dim conversion As String
 
         If Len(mstrImportFilePath) > 0 Then ' Manual: the picked file goes in under the name its table's block below reads
-            conversion = If(Len(mstrImportHSCode) > 0, "AllHSCode.xls", If(Len(mstrImportCASCCode) > 0, "AllProductCode.xls", If(Len(mstrImportCPCCode) > 0, "CustomsProcedureCode.xls", If(Len(mstrImportSGPlaceCode) > 0, "SGPlaceCode.xls", "CountryPortCode.xls"))))
+            If Len(mstrImportHSCode) > 0 Then
+                conversion = "AllHSCode.xls"
+            ElseIf Len(mstrImportCASCCode) > 0 Then
+                conversion = "AllProductCode.xls"
+            ElseIf Len(mstrImportCPCCode) > 0 Then
+                conversion = "CustomsProcedureCode.xls"
+            ElseIf Len(mstrImportSGPlaceCode) > 0 Then
+                conversion = "SGPlaceCode.xls"
+            Else
+                conversion = "CountryPortCode.xls"
+            End If
             If Path.GetFullPath(mstrImportFilePath) <> Path.GetFullPath(mstrDatabasePath & conversion) Then File.Copy(mstrImportFilePath, mstrDatabasePath & conversion, True)
             mstrImportFilePath = ""
         End If

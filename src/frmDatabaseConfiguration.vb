@@ -9,11 +9,12 @@ Public Class frmDatabaseConfiguration
     Inherits System.Windows.Forms.Form
 
     Private txtServer As New TextBox
-    Private txtDatabase As New TextBox With {.Text = CalnoRixRegReader.getDatabaseName}
+    Private txtDatabase As New TextBox
     Private WithEvents btnSave As New Button
     Private WithEvents btnCancel As New Button
 
     Public Sub New()
+        txtDatabase.Text = CalnoRixRegReader.getDatabaseName
         Text = "iTradeConnect - Database Configuration"
         FormBorderStyle = Windows.Forms.FormBorderStyle.FixedDialog
         StartPosition = FormStartPosition.CenterScreen
@@ -23,7 +24,11 @@ Public Class frmDatabaseConfiguration
         Dim intTop As Integer = 12
         For Each objField As KeyValuePair(Of String, TextBox) In New KeyValuePair(Of String, TextBox)() { _
                 New KeyValuePair(Of String, TextBox)("Database Server :", txtServer), New KeyValuePair(Of String, TextBox)("Database Name :", txtDatabase)}
-            Controls.Add(New Label With {.Text = objField.Key, .Location = New Point(12, intTop + 3), .AutoSize = True})
+            Dim lblField As New Label
+            lblField.Text = objField.Key
+            lblField.Location = New Point(12, intTop + 3)
+            lblField.AutoSize = True
+            Controls.Add(lblField)
             objField.Value.SetBounds(140, intTop, 228, 22)
             Controls.Add(objField.Value)
             intTop += 30

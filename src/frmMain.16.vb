@@ -97,7 +97,11 @@ Partial Public Class frmMain
                                     ElseIf intColumn <> 2 Then
                                         ' Concatenating with "" binds every value but a date as text
                                         ' and turns an empty (DBNull) cell into an empty string.
-                                        destCommand.Parameters.AddWithValue("@p" & intColumn, If(TypeOf destRows(intColumn) Is Date, destRows(intColumn), "" & destRows(intColumn)))
+                                        If TypeOf destRows(intColumn) Is Date Then
+                                            destCommand.Parameters.AddWithValue("@p" & intColumn, destRows(intColumn))
+                                        Else
+                                            destCommand.Parameters.AddWithValue("@p" & intColumn, "" & destRows(intColumn))
+                                        End If
                                     End If
                                 Next
                                 destCommand.ExecuteNonQuery()
@@ -124,8 +128,10 @@ Partial Public Class frmMain
                                 For intColumn As Integer = 0 To 45
                                     If intColumn = 27 Then
                                         destCommand.Parameters.AddWithValue("@p27", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"))
+                                    ElseIf TypeOf destRows(intColumn) Is Date Then
+                                        destCommand.Parameters.AddWithValue("@p" & intColumn, destRows(intColumn))
                                     Else
-                                        destCommand.Parameters.AddWithValue("@p" & intColumn, If(TypeOf destRows(intColumn) Is Date, destRows(intColumn), "" & destRows(intColumn)))
+                                        destCommand.Parameters.AddWithValue("@p" & intColumn, "" & destRows(intColumn))
                                     End If
                                 Next
                                 destCommand.ExecuteNonQuery()

@@ -137,7 +137,10 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub CreateNewAHTNHarmoniseSystemCodeMenu()
         Dim strCaption As String = "Harmonise System Code - New", strOther As String = "Harmonise System Code - AHTN2017"
-        If File.Exists(CalnoRixRegReader.getSystemDirectory() & "AHTN2022BigBangCutOver.txt") Then strOther = strCaption : strCaption = "Harmonise System Code - AHTN2017"
+        If File.Exists(CalnoRixRegReader.getSystemDirectory() & "AHTN2022BigBangCutOver.txt") Then
+            strOther = strCaption
+            strCaption = "Harmonise System Code - AHTN2017"
+        End If
         TradEConnectDC.DBHelper.ExecuteNonQuery("UPDATE ttec_menu SET menu_caption = @p0 WHERE menu_caption = @p1", strCaption, strOther)
         TradEConnectDC.DBHelper.ExecuteNonQuery("INSERT INTO ttec_menu (Account_Type, menu_id, menu_caption, menu_under_id, Menu_Order, menu_shortcut, enabled) " & _
             "SELECT m.Account_Type, (SELECT MAX(x.menu_id) FROM ttec_menu x WHERE x.Account_Type = m.Account_Type) + 1, @p0, m.menu_under_id, m.Menu_Order, '', m.enabled " & _

@@ -43,8 +43,15 @@ Partial Public Class frmMain
             If strCells.Count < 2 OrElse Not Regex.IsMatch(strCells(0), "^[A-Z]{3}$") _
                 OrElse Not Double.TryParse(strCells(strCells.Count - 1), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dblRate) Then Continue For
             If strCells.Count < 4 OrElse Not Double.TryParse(strCells(strCells.Count - 2), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dblUnit) OrElse dblUnit = 0 Then dblUnit = 1
-            Dim objRate As New TradEConnectUC.CurrencyExchangeRate With {.CurrencyCode = strCells(0), .ExchangeRate = dblRate / dblUnit,
-                .CurrencyName = If(strCells.Count > 2, strCells(1), ""), .EffectiveDate = Now.Date}
+            Dim objRate As New TradEConnectUC.CurrencyExchangeRate
+            objRate.CurrencyCode = strCells(0)
+            objRate.ExchangeRate = dblRate / dblUnit
+            If strCells.Count > 2 Then
+                objRate.CurrencyName = strCells(1)
+            Else
+                objRate.CurrencyName = ""
+            End If
+            objRate.EffectiveDate = Now.Date
             objRate.Save()
             intRates += 1
         Next
@@ -59,8 +66,14 @@ Partial Public Class frmMain
         Dim strCurrentParts() As String = strCurrent.Trim.Split("."c)
         Dim strNewestParts() As String = strNewest.Trim.Split("."c)
         For intPart As Integer = 0 To Math.Max(strCurrentParts.Length, strNewestParts.Length) - 1
-            Dim strOld As String = If(intPart < strCurrentParts.Length, strCurrentParts(intPart), "0")
-            Dim strNew As String = If(intPart < strNewestParts.Length, strNewestParts(intPart), "0")
+            Dim strOld As String = "0"
+            Dim strNew As String = "0"
+            If intPart < strCurrentParts.Length Then
+                strOld = strCurrentParts(intPart)
+            End If
+            If intPart < strNewestParts.Length Then
+                strNew = strNewestParts(intPart)
+            End If
             Dim lngOld, lngNew As Long
             If Long.TryParse(strOld, lngOld) AndAlso Long.TryParse(strNew, lngNew) Then
                 If lngOld <> lngNew Then Return lngOld < lngNew

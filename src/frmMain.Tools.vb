@@ -98,12 +98,29 @@ Partial Public Class frmMain
     End Function
 
     Private Sub tsmItemPermitDeletion_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tsmItemPermitDeletion.Click
-        Dim frm As New Form With {.Text = "Deletion by Date", .FormBorderStyle = FormBorderStyle.FixedDialog, .MaximizeBox = False, _
-                                  .MinimizeBox = False, .StartPosition = FormStartPosition.CenterParent, .ClientSize = New Size(340, 80)}
-        Dim dtpDate As New DateTimePicker With {.Format = DateTimePickerFormat.Short, .Value = Date.Today.AddYears(-1), .Bounds = New Rectangle(230, 12, 100, 20)}
-        Dim btnDelete As New Button With {.Text = "&Delete", .DialogResult = DialogResult.OK, .Bounds = New Rectangle(174, 45, 75, 25)}
-        Dim btnCancel As New Button With {.Text = "&Cancel", .DialogResult = DialogResult.Cancel, .Bounds = New Rectangle(255, 45, 75, 25)}
-        frm.Controls.AddRange(New Control() {New Label With {.Text = "Delete declarations created before:", .Bounds = New Rectangle(10, 15, 215, 20)}, dtpDate, btnDelete, btnCancel})
+        Dim frm As New Form
+        Dim dtpDate As New DateTimePicker
+        Dim btnDelete As New Button
+        Dim btnCancel As New Button
+        Dim lblDate As New Label
+        frm.Text = "Deletion by Date"
+        frm.FormBorderStyle = FormBorderStyle.FixedDialog
+        frm.MaximizeBox = False
+        frm.MinimizeBox = False
+        frm.StartPosition = FormStartPosition.CenterParent
+        frm.ClientSize = New Size(340, 80)
+        dtpDate.Format = DateTimePickerFormat.Short
+        dtpDate.Value = Date.Today.AddYears(-1)
+        dtpDate.Bounds = New Rectangle(230, 12, 100, 20)
+        btnDelete.Text = "&Delete"
+        btnDelete.DialogResult = DialogResult.OK
+        btnDelete.Bounds = New Rectangle(174, 45, 75, 25)
+        btnCancel.Text = "&Cancel"
+        btnCancel.DialogResult = DialogResult.Cancel
+        btnCancel.Bounds = New Rectangle(255, 45, 75, 25)
+        lblDate.Text = "Delete declarations created before:"
+        lblDate.Bounds = New Rectangle(10, 15, 215, 20)
+        frm.Controls.AddRange(New Control() {lblDate, dtpDate, btnDelete, btnCancel})
         frm.AcceptButton = btnDelete
         frm.CancelButton = btnCancel
         Try

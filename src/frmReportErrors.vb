@@ -8,8 +8,8 @@ Imports CalnoRix.Utilities
 Public Class frmReportErrors
     Inherits System.Windows.Forms.Form
 
-    Private dgvErrors As New DataGridView With {.ReadOnly = True, .AllowUserToAddRows = False, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells}
-    Private txtDescription As New TextBox With {.Multiline = True, .ScrollBars = ScrollBars.Vertical}
+    Private dgvErrors As New DataGridView
+    Private txtDescription As New TextBox
     Private WithEvents btnSave As New Button
     Private WithEvents btnClose As New Button
 
@@ -17,9 +17,22 @@ Public Class frmReportErrors
         Text = "iTradeConnect - Report Errors"
         StartPosition = FormStartPosition.CenterParent
         ClientSize = New Size(640, 420)
-        Controls.Add(New Label With {.Text = "Errors logged by the program:", .Location = New Point(12, 8), .AutoSize = True})
+        Dim lblErrors As New Label
+        Dim lblDescription As New Label
+        lblErrors.Text = "Errors logged by the program:"
+        lblErrors.Location = New Point(12, 8)
+        lblErrors.AutoSize = True
+        Controls.Add(lblErrors)
+        dgvErrors.ReadOnly = True
+        dgvErrors.AllowUserToAddRows = False
+        dgvErrors.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells
         dgvErrors.SetBounds(12, 28, 616, 220)
-        Controls.Add(New Label With {.Text = "Please describe what you were doing when the problem occurred:", .Location = New Point(12, 256), .AutoSize = True})
+        lblDescription.Text = "Please describe what you were doing when the problem occurred:"
+        lblDescription.Location = New Point(12, 256)
+        lblDescription.AutoSize = True
+        Controls.Add(lblDescription)
+        txtDescription.Multiline = True
+        txtDescription.ScrollBars = ScrollBars.Vertical
         txtDescription.SetBounds(12, 276, 616, 96)
         btnSave.Text = "Save Report"
         btnSave.SetBounds(452, 382, 95, 26)
@@ -46,7 +59,7 @@ Public Class frmReportErrors
             Dim dtErrors As DataTable = TryCast(dgvErrors.DataSource, DataTable)
             If dtErrors IsNot Nothing Then
                 For Each drError As DataRow In dtErrors.Rows
-                    objWriter.WriteLine(String.Join(" | ", Array.ConvertAll(drError.ItemArray, Function(o As Object) Convert.ToString(o))))
+                    objWriter.WriteLine(String.Join(" | ", Array.ConvertAll(Of Object, String)(drError.ItemArray, AddressOf Convert.ToString)))
                 Next
             End If
         End Using

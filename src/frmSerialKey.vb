@@ -13,7 +13,10 @@ Public Class frmSerialKey
         MaximizeBox = False
         MinimizeBox = False
         ClientSize = New Size(420, 110)
-        Dim lblSerialKey As New Label With {.Text = "Please enter the activation key of this mailbox:", .Location = New Point(12, 12), .AutoSize = True}
+        Dim lblSerialKey As New Label
+        lblSerialKey.Text = "Please enter the activation key of this mailbox:"
+        lblSerialKey.Location = New Point(12, 12)
+        lblSerialKey.AutoSize = True
         txtSerialKey.SetBounds(12, 36, 396, 22)
         btnOK.Text = "OK"
         btnOK.SetBounds(252, 72, 75, 26)

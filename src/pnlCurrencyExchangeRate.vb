@@ -32,8 +32,11 @@ Public Class pnlCurrencyExchangeRate
             StartList(objMgr.Count)
             For Each objEntry As DictionaryEntry In objMgr
                 Dim objRate As TradEConnectUC.CurrencyExchangeRate = CType(objEntry.Value, TradEConnectUC.CurrencyExchangeRate)
-                Dim lviRate As New ListViewItem(New String() {objRate.CurrencyCode, objRate.CurrencyName, objRate.ExchangeRate.ToString(), _
-                    If(objRate.EffectiveDate <= CalnoRixConstant.MinDate, " ", objRate.EffectiveDate.ToString())})
+                Dim strEffectiveDate As String = objRate.EffectiveDate.ToString()
+                If objRate.EffectiveDate <= CalnoRixConstant.MinDate Then
+                    strEffectiveDate = " "
+                End If
+                Dim lviRate As New ListViewItem(New String() {objRate.CurrencyCode, objRate.CurrencyName, objRate.ExchangeRate.ToString(), strEffectiveDate})
                 lviRate.Tag = objRate.CurrencyCode
                 lvList.Items.Add(lviRate)
                 mobjProgressBar.PerformStep()

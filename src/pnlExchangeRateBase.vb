@@ -48,7 +48,9 @@ Public Class pnlExchangeRateBase
 
     ''' <summary>Writes the listed rates to CurrencyExchangeRate.xml: one CurrencyExchangeRate element a row, one child element a column (named by the header without spaces).</summary>
     Public Sub LoadXML()
-        Using xmlWriter As XmlWriter = XmlWriter.Create(CalnoRixRegReader.getDatabaseDirectory() & "CurrencyExchangeRate.xml", New XmlWriterSettings With {.Indent = True})
+        Dim xmlSettings As New XmlWriterSettings
+        xmlSettings.Indent = True
+        Using xmlWriter As XmlWriter = XmlWriter.Create(CalnoRixRegReader.getDatabaseDirectory() & "CurrencyExchangeRate.xml", xmlSettings)
             xmlWriter.WriteStartElement("CurrencyExchangeRates")
             For Each lviRate As ListViewItem In lvList.Items
                 xmlWriter.WriteStartElement("CurrencyExchangeRate")

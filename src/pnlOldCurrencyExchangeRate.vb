@@ -31,7 +31,11 @@ Public Class pnlOldCurrencyExchangeRate
                 Dim lviRate As New ListViewItem(Convert.ToString(drRate("Currency_Code")).Trim())
                 lviRate.SubItems.Add(Convert.ToString(drRate("Currency_Name")))
                 lviRate.SubItems.Add(Convert.ToString(drRate("Exchange_Rate")))
-                lviRate.SubItems.Add(If(IsDBNull(drRate("EffectiveDate")) OrElse CDate(drRate("EffectiveDate")) <= CalnoRixConstant.MinDate, " ", Convert.ToString(drRate("EffectiveDate"))))
+                If IsDBNull(drRate("EffectiveDate")) OrElse CDate(drRate("EffectiveDate")) <= CalnoRixConstant.MinDate Then
+                    lviRate.SubItems.Add(" ")
+                Else
+                    lviRate.SubItems.Add(Convert.ToString(drRate("EffectiveDate")))
+                End If
                 lviRate.SubItems.Add(Convert.ToString(drRate("Time_Stamp")))
                 lvList.Items.Add(lviRate)
                 mobjProgressBar.PerformStep()

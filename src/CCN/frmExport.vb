@@ -14,13 +14,13 @@ Namespace Global.CCN
         Public Property DisplayCRNumber As String
         Public Property DisplayUserID As String
 
-        Private WithEvents cboCodeTable As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(110, 40), .Width = 300}
-        Private WithEvents txtFileName As New TextBox With {.Location = New Point(110, 72), .Width = 270}
-        Private WithEvents btnBrowse As New Button With {.Text = "...", .Location = New Point(385, 70), .Width = 25}
-        Private WithEvents btnExport As New Button With {.Text = "&Export", .Location = New Point(254, 110)}
-        Private WithEvents btnClose As New Button With {.Text = "&Close", .Location = New Point(335, 110), .DialogResult = DialogResult.Cancel}
-        Private lblUser As New Label With {.Location = New Point(12, 12), .AutoSize = True}
-        Private lblStatus As New Label With {.Location = New Point(12, 145), .AutoSize = True}
+        Private WithEvents cboCodeTable As New ComboBox
+        Private WithEvents txtFileName As New TextBox
+        Private WithEvents btnBrowse As New Button
+        Private WithEvents btnExport As New Button
+        Private WithEvents btnClose As New Button
+        Private lblUser As New Label
+        Private lblStatus As New Label
 
         ' The master code tables, by caption.
         Private Shared ReadOnly mstrCodeTables(,) As String = {
@@ -37,10 +37,34 @@ Namespace Global.CCN
             Me.FormBorderStyle = FormBorderStyle.FixedDialog
             Me.StartPosition = FormStartPosition.CenterParent
             Me.CancelButton = btnClose
-            Me.Controls.AddRange(New Control() {lblUser, New Label With {.Text = "Code Table", .Location = New Point(12, 43), .AutoSize = True},
-                cboCodeTable, New Label With {.Text = "Export To", .Location = New Point(12, 75), .AutoSize = True},
+            cboCodeTable.DropDownStyle = ComboBoxStyle.DropDownList
+            cboCodeTable.Location = New Point(110, 40)
+            cboCodeTable.Width = 300
+            txtFileName.Location = New Point(110, 72)
+            txtFileName.Width = 270
+            btnBrowse.Text = "..."
+            btnBrowse.Location = New Point(385, 70)
+            btnBrowse.Width = 25
+            btnExport.Text = "&Export"
+            btnExport.Location = New Point(254, 110)
+            btnClose.Text = "&Close"
+            btnClose.Location = New Point(335, 110)
+            btnClose.DialogResult = DialogResult.Cancel
+            lblUser.Location = New Point(12, 12)
+            lblUser.AutoSize = True
+            lblStatus.Location = New Point(12, 145)
+            lblStatus.AutoSize = True
+            Me.Controls.AddRange(New Control() {lblUser, NewLabel("Code Table", 43), cboCodeTable, NewLabel("Export To", 75),
                 txtFileName, btnBrowse, btnExport, btnClose, lblStatus})
         End Sub
+
+        Private Shared Function NewLabel(ByVal strText As String, ByVal intTop As Integer) As Label
+            Dim lblNew As New Label
+            lblNew.Text = strText
+            lblNew.Location = New Point(12, intTop)
+            lblNew.AutoSize = True
+            Return lblNew
+        End Function
 
         Public Sub Bind_Controls()
             lblUser.Text = "CR Number : " & DisplayCRNumber & "     User ID : " & DisplayUserID
@@ -56,7 +80,9 @@ Namespace Global.CCN
         End Sub
 
         Private Sub btnBrowse_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBrowse.Click
-            Using dlgSave As New SaveFileDialog With {.Filter = "CSV files (*.csv)|*.csv", .FileName = txtFileName.Text}
+            Using dlgSave As New SaveFileDialog
+                dlgSave.Filter = "CSV files (*.csv)|*.csv"
+                dlgSave.FileName = txtFileName.Text
                 If dlgSave.ShowDialog(Me) = DialogResult.OK Then txtFileName.Text = dlgSave.FileName
             End Using
         End Sub
@@ -86,7 +112,11 @@ Namespace Global.CCN
             For Each objRow As DataRow In dtCodes.Rows
                 strFields.Clear()
                 For Each objValue As Object In objRow.ItemArray
-                    strFields.Add(CsvField(If(TypeOf objValue Is Date, CDate(objValue).ToString("yyyy-MM-dd HH:mm:ss"), objValue.ToString)))
+                    If TypeOf objValue Is Date Then
+                        strFields.Add(CsvField(CDate(objValue).ToString("yyyy-MM-dd HH:mm:ss")))
+                    Else
+                        strFields.Add(CsvField(objValue.ToString))
+                    End If
                 Next
                 sbText.AppendLine(String.Join(",", strFields))
             Next

@@ -30,7 +30,11 @@ Namespace Global.Configuration
                     New KeyValuePair(Of String, TextBox)("Company Name 2 :", txtName2), _
                     New KeyValuePair(Of String, TextBox)("Communication Directory :", txtCommunicationDirectory), _
                     New KeyValuePair(Of String, TextBox)("GST Rate (%) :", txtGSTRate)}
-                Controls.Add(New Label With {.Text = objField.Key, .Location = New Point(12, intTop + 3), .AutoSize = True})
+                Dim lblField As New Label
+                lblField.Text = objField.Key
+                lblField.Location = New Point(12, intTop + 3)
+                lblField.AutoSize = True
+                Controls.Add(lblField)
                 objField.Value.SetBounds(180, intTop, 268, 22)
                 Controls.Add(objField.Value)
                 intTop += 30

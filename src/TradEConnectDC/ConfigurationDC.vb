@@ -9,8 +9,8 @@ Namespace Global.TradEConnectDC
         ''' <summary>The configuration of the company; a company with no row gets blank values.</summary>
         Public Function LoadRecord(ByVal strCRNumber As String) As Structures.structConfiguration Implements Interfaces.IConfiguration.LoadRecord
             Dim strConfig As New Structures.structConfiguration()
-            Dim dtConfig As DataTable = DBHelper.GetDataTable("SELECT * FROM ttec_configuration_code WHERE Company_CR_Number = @p0", If(strCRNumber, "").Trim)
-            strConfig.CompanyCRNumber = If(strCRNumber, "").Trim
+            Dim dtConfig As DataTable = DBHelper.GetDataTable("SELECT * FROM ttec_configuration_code WHERE Company_CR_Number = @p0", Trim(strCRNumber))
+            strConfig.CompanyCRNumber = Trim(strCRNumber)
             strConfig.CompanyName1 = ""
             strConfig.CompanyName2 = ""
             strConfig.CommunicationDirectory = ""

@@ -32,7 +32,11 @@ Namespace Global.TradEConnectDC
             For intIndex As Integer = 0 To values.Length - 1
                 Dim objParam As IDbDataParameter = objCmd.CreateParameter()
                 objParam.ParameterName = "@p" & intIndex
-                objParam.Value = If(values(intIndex), DBNull.Value)
+                If values(intIndex) Is Nothing Then
+                    objParam.Value = DBNull.Value
+                Else
+                    objParam.Value = values(intIndex)
+                End If
                 objCmd.Parameters.Add(objParam)
             Next
             Return objCmd

@@ -26,21 +26,35 @@ Namespace Global.TradEConnectUC
             Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
 
             Public Sub New(ByVal objRecord As Account)
-                MyBase.New("User Profile", objRecord, New String() {"UserID"}, New String() {"UserID", "Password", "Name1", "Name2", "Name3", _
-                    "Address1", "Address2", "TelephoneNumber", "FaxNumber", "Email", "Role", "AccountTypeForMenu", "Department", "Nationality", _
-                    "ICNumber", "MailboxID", "CRNumber"}.Where(Function(strField) strField <> "Password" OrElse Len(Trim(objRecord.UserID)) = 0).ToArray())
+                MyBase.New("User Profile", objRecord, New String() {"UserID"}, FieldsOf(objRecord))
             End Sub
+
+            ''' <summary>The fields shown; Password only for a new account (one with no user ID).</summary>
+            Private Shared Function FieldsOf(ByVal objRecord As Account) As String()
+                Dim strFields As New List(Of String)(New String() {"UserID", "Password", "Name1", "Name2", "Name3", _
+                    "Address1", "Address2", "TelephoneNumber", "FaxNumber", "Email", "Role", "AccountTypeForMenu", "Department", "Nationality", _
+                    "ICNumber", "MailboxID", "CRNumber"})
+                If Len(Trim(objRecord.UserID)) <> 0 Then
+                    strFields.Remove("Password")
+                End If
+                Return strFields.ToArray()
+            End Function
 
             Protected Overrides Sub SaveRecord()
                 Dim objAccount As Account = CType(mobjRecord, Account)
                 If mbolNewRecord Then
-                    Dim objPassword As New CalnoRixPassword With {.PasswordToEncrypt = objAccount.Password}
+                    Dim objPassword As New CalnoRixPassword
+                    objPassword.PasswordToEncrypt = objAccount.Password
                     objAccount.Password = objPassword.EncryptPassword()
                     objAccount.PasswordChangeDate = Now
                     objAccount.RegistrationDate = Now
                 End If
                 MyBase.SaveRecord()
-                objAccount.OnObjectChanged(If(mbolNewRecord, ChangedEventArgs.eChange.Add, ChangedEventArgs.eChange.Update))
+                If mbolNewRecord Then
+                    objAccount.OnObjectChanged(ChangedEventArgs.eChange.Add)
+                Else
+                    objAccount.OnObjectChanged(ChangedEventArgs.eChange.Update)
+                End If
             End Sub
         End Class
     End Class

@@ -46,7 +46,7 @@ Namespace Global.TradEConnectUC
 
         ''' <summary>Loads the row of UserID. When there is none, UserID becomes Nothing and the rest is cleared.</summary>
         Public Sub LoadRecord()
-            Dim dtAccount As DataTable = DBHelper.GetDataTable(SELECT_SQL & " WHERE User_ID = @p0", If(UserID, "").Trim)
+            Dim dtAccount As DataTable = DBHelper.GetDataTable(SELECT_SQL & " WHERE User_ID = @p0", Trim(UserID))
             If dtAccount.Rows.Count = 0 Then
                 FillFromRow(Nothing)
             Else
@@ -55,7 +55,11 @@ Namespace Global.TradEConnectUC
         End Sub
 
         Friend Sub FillFromRow(ByVal drAccount As DataRow)
-            UserID = If(drAccount Is Nothing, Nothing, CStr(drAccount("User_ID")))
+            If drAccount Is Nothing Then
+                UserID = Nothing
+            Else
+                UserID = CStr(drAccount("User_ID"))
+            End If
             Password = TextOf(drAccount, "Password")
             Name1 = TextOf(drAccount, "Name_1")
             Name2 = TextOf(drAccount, "Name_2")
@@ -77,7 +81,11 @@ Namespace Global.TradEConnectUC
             CRNumber = TextOf(drAccount, "CR_Number")
             SerialKey = TextOf(drAccount, "Serial_Key")
             DBExtPath = TextOf(drAccount, "DB_Ext_Path")
-            UserLoginStatus = If(drAccount Is Nothing OrElse IsDBNull(drAccount("User_Login_Status")), 0, CInt(drAccount("User_Login_Status")))
+            If drAccount Is Nothing OrElse IsDBNull(drAccount("User_Login_Status")) Then
+                UserLoginStatus = 0
+            Else
+                UserLoginStatus = CInt(drAccount("User_Login_Status"))
+            End If
             UserLastLoginDateTime = DateOf(drAccount, "User_Last_Login_DateTime")
             UserLastLoginHostName = TextOf(drAccount, "User_Last_Login_HostName")
             UserLastLoginHostIP = TextOf(drAccount, "User_Last_Login_HostIP")

@@ -94,7 +94,13 @@ Namespace Global.TradEConnectUC
         Private Function ColumnValue(ByVal strColumn As String) As Object
             If strColumn.Equals("Time_Stamp", StringComparison.OrdinalIgnoreCase) Then Return Now
             Dim objValue As Object = ColumnProperty(strColumn).GetValue(Me, Nothing)
-            If TypeOf objValue Is Boolean Then Return If(CBool(objValue), 1, 0)
+            If TypeOf objValue Is Boolean Then
+                If CBool(objValue) Then
+                    Return 1
+                Else
+                    Return 0
+                End If
+            End If
             Return objValue
         End Function
 

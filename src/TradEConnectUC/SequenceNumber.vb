@@ -36,10 +36,26 @@ Namespace Global.TradEConnectUC
         Friend Sub FillFromRow(ByVal drRange As DataRow)
             CompanyCRNumber = CStr(drRange("Company_CR_Number"))
             SequenceRangeType = CStr(drRange("Sequence_Range_Type"))
-            PermitStartSequence = If(IsDBNull(drRange("Permit_Start_Sequence")), 0, CInt(drRange("Permit_Start_Sequence")))
-            PermitEndSequence = If(IsDBNull(drRange("Permit_End_Sequence")), 0, CInt(drRange("Permit_End_Sequence")))
-            PermitSequence = If(IsDBNull(drRange("Permit_Sequence")), 0, CInt(drRange("Permit_Sequence")))
-            PermitSequenceDate = If(IsDBNull(drRange("Permit_Sequence_Date")), CalnoRixConstant.MinDate, CDate(drRange("Permit_Sequence_Date")))
+            If IsDBNull(drRange("Permit_Start_Sequence")) Then
+                PermitStartSequence = 0
+            Else
+                PermitStartSequence = CInt(drRange("Permit_Start_Sequence"))
+            End If
+            If IsDBNull(drRange("Permit_End_Sequence")) Then
+                PermitEndSequence = 0
+            Else
+                PermitEndSequence = CInt(drRange("Permit_End_Sequence"))
+            End If
+            If IsDBNull(drRange("Permit_Sequence")) Then
+                PermitSequence = 0
+            Else
+                PermitSequence = CInt(drRange("Permit_Sequence"))
+            End If
+            If IsDBNull(drRange("Permit_Sequence_Date")) Then
+                PermitSequenceDate = CalnoRixConstant.MinDate
+            Else
+                PermitSequenceDate = CDate(drRange("Permit_Sequence_Date"))
+            End If
         End Sub
 
         Public Sub Save()

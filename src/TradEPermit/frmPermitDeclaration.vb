@@ -32,8 +32,12 @@ Namespace Global.TradEPermit
             btnSave.Text = "&Save"
             pnlButtons.Controls.AddRange(New Control() {btnClose, btnSave})
             Controls.AddRange(New Control() {pgFields, tvParts, pnlButtons})
-            AddHandler tvParts.AfterSelect, Sub(s, e) pgFields.SelectedObject = e.Node.Tag
+            AddHandler tvParts.AfterSelect, AddressOf tvParts_AfterSelect
             CancelButton = btnClose
+        End Sub
+
+        Private Sub tvParts_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs)
+            pgFields.SelectedObject = e.Node.Tag
         End Sub
 
         Public Property RecordType As String = ""

@@ -13,9 +13,9 @@ Namespace Global.TradEPermit
 
         Public Sub New(ByVal strTitle As String, ByVal ParamArray strMessageTypes() As String)
             MyBase.New(strTitle, strMessageTypes)
-            btnDuplicate = AddButton("&Duplicate", Sub(s, e) DuplicateSelected())
-            AddButton("&Edit", Sub(s, e) EditSelected())
-            AddHandler dgvList.CellDoubleClick, Sub(s, e) EditSelected()
+            btnDuplicate = AddButton("&Duplicate", AddressOf DuplicateSelected)
+            AddButton("&Edit", AddressOf EditSelected)
+            AddHandler dgvList.CellDoubleClick, AddressOf EditSelected
         End Sub
 
         Protected Overrides Function GetRows() As DataTable
@@ -57,21 +57,34 @@ Namespace Global.TradEPermit
         End Function
 
         ''' <summary>Shows a declaration form modally (tests put a stand-in for the user here).</summary>
-        Public Shared ShowDeclaration As Action(Of frmPermitDeclaration) = Sub(f) f.ShowDialog()
+        Public Shared ShowDeclaration As Action(Of frmPermitDeclaration) = AddressOf ShowModal
+
+        Private Shared Sub ShowModal(ByVal frmDeclaration As frmPermitDeclaration)
+            frmDeclaration.ShowDialog()
+        End Sub
 
         ''' <summary>The UC object of a message, read from the database: XXXDEC/PMT/DCI the declaration, XXXUPD/UPT the update.</summary>
         Public Shared Function LoadDeclaration(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String, ByVal strMessageType As String) As Object
             Dim objDeclaration As Object
             Select Case Mid(strMessageType, 1, 4)
-                Case "IPTD", "IPTP" : objDeclaration = New TradEPermit.UC.InPayment
-                Case "INPD", "INPP" : objDeclaration = New TradEPermit.UC.InNonPayment
-                Case "OUTD", "OUTP" : objDeclaration = New TradEPermit.UC.Outward
-                Case "TNPD", "TNPP" : objDeclaration = New TradEPermit.UC.TranshipmentMovement
-                Case "COOD" : objDeclaration = New TradEPermit.UC.CertificateOfOrigin
-                Case "IPTU" : objDeclaration = New TradEPermit.UC.InPaymentUpdate
-                Case "INPU" : objDeclaration = New TradEPermit.UC.InNonPaymentUpdate
-                Case "OUTU" : objDeclaration = New TradEPermit.UC.OutwardUpdate
-                Case Else : objDeclaration = New TradEPermit.UC.TranshipmentMovementUpdate
+                Case "IPTD", "IPTP"
+                    objDeclaration = New TradEPermit.UC.InPayment
+                Case "INPD", "INPP"
+                    objDeclaration = New TradEPermit.UC.InNonPayment
+                Case "OUTD", "OUTP"
+                    objDeclaration = New TradEPermit.UC.Outward
+                Case "TNPD", "TNPP"
+                    objDeclaration = New TradEPermit.UC.TranshipmentMovement
+                Case "COOD"
+                    objDeclaration = New TradEPermit.UC.CertificateOfOrigin
+                Case "IPTU"
+                    objDeclaration = New TradEPermit.UC.InPaymentUpdate
+                Case "INPU"
+                    objDeclaration = New TradEPermit.UC.InNonPaymentUpdate
+                Case "OUTU"
+                    objDeclaration = New TradEPermit.UC.OutwardUpdate
+                Case Else
+                    objDeclaration = New TradEPermit.UC.TranshipmentMovementUpdate
             End Select
             objDeclaration.LoadRecord(strJobNumber, strCRNumber, strUserID, strMessageType)
             Return objDeclaration

@@ -36,7 +36,7 @@ Namespace Global.TradEPermit
             pnlButtons.Height = 36
             pnlButtons.FlowDirection = FlowDirection.RightToLeft
             Controls.AddRange(New Control() {dgvList, pnlButtons})
-            CancelButton = AddButton("&Close", Sub(s, e) Close())
+            CancelButton = AddButton("&Close", AddressOf Close)
         End Sub
 
         Public Sub Bind_Controls()

@@ -12,8 +12,8 @@ Namespace Global.TradEPermit
         Public Sub New(ByVal strTitle As String, ByVal strUpdateType As String, ByVal strPermitType As String)
             MyBase.New(strTitle, strPermitType)
             mstrUpdateType = strUpdateType
-            AddButton("&" & strUpdateType, Sub(s, e) OpenUpdate())
-            AddHandler dgvList.CellDoubleClick, Sub(s, e) OpenUpdate()
+            AddButton("&" & strUpdateType, AddressOf OpenUpdate)
+            AddHandler dgvList.CellDoubleClick, AddressOf OpenUpdate
         End Sub
 
         ''' <summary>Builds the update of the chosen permit (indicator AMD or RFD) and opens it; returns it.</summary>
@@ -24,10 +24,14 @@ Namespace Global.TradEPermit
             Dim strJobNumber As String = frmPermitExplorer.NewJobNumber(DisplayCRNumber, DisplayUserID)
             Dim objUpdate As Object
             Select Case Mid(strMessageType, 1, 3)
-                Case "IPT" : objUpdate = New TradEPermit.UC.InPaymentUpdate(strJobNumber, DisplayCRNumber, DisplayUserID)
-                Case "INP" : objUpdate = New TradEPermit.UC.InNonPaymentUpdate(strJobNumber, DisplayCRNumber, DisplayUserID)
-                Case "OUT" : objUpdate = New TradEPermit.UC.OutwardUpdate(strJobNumber, DisplayCRNumber, DisplayUserID)
-                Case Else : objUpdate = New TradEPermit.UC.TranshipmentMovementUpdate(strJobNumber, DisplayCRNumber, DisplayUserID)
+                Case "IPT"
+                    objUpdate = New TradEPermit.UC.InPaymentUpdate(strJobNumber, DisplayCRNumber, DisplayUserID)
+                Case "INP"
+                    objUpdate = New TradEPermit.UC.InNonPaymentUpdate(strJobNumber, DisplayCRNumber, DisplayUserID)
+                Case "OUT"
+                    objUpdate = New TradEPermit.UC.OutwardUpdate(strJobNumber, DisplayCRNumber, DisplayUserID)
+                Case Else
+                    objUpdate = New TradEPermit.UC.TranshipmentMovementUpdate(strJobNumber, DisplayCRNumber, DisplayUserID)
             End Select
             Dim strKind As String = Replace(objUpdate.GetType().Name, "Update", "")
             Dim objDeclaration As Object = CallByName(objUpdate, strKind, CallType.Get)
@@ -38,7 +42,11 @@ Namespace Global.TradEPermit
             objDeclaration.TradeNetMessage.DateCreated = Now
             objDeclaration.Header.MessageType = strMessageType
             objDeclaration.Header.PreviousPermitNumber = strPermitJobNumber
-            CallByName(objUpdate, strKind & "Update", CallType.Get).UpdateIndicatorCode = If(mstrUpdateType = "Refund", "RFD", "AMD")
+            Dim strIndicator As String = "AMD"
+            If mstrUpdateType = "Refund" Then
+                strIndicator = "RFD"
+            End If
+            CallByName(objUpdate, strKind & "Update", CallType.Get).UpdateIndicatorCode = strIndicator
             Using frmUpdate As New frmPermitDeclaration(objUpdate)
                 frmUpdate.UpdateType = mstrUpdateType
                 frmUpdate.RecordType = "New"

@@ -16,9 +16,15 @@ Namespace Global.CalnoRixCommunication
         End Function
 
         Friend Sub Build(ByVal frm As Form, ByVal strJob As String, ByVal strValues(,) As String)
-            Dim lblText As New Label With {.Dock = DockStyle.Fill, .Padding = New Padding(10), .Name = "lblText",
-                .Text = Describe(strJob, strValues) & vbCrLf & NO_HUB}
-            Dim btnClose As New Button With {.Text = "Close", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.OK}
+            Dim lblText As New Label
+            Dim btnClose As New Button
+            lblText.Dock = DockStyle.Fill
+            lblText.Padding = New Padding(10)
+            lblText.Name = "lblText"
+            lblText.Text = Describe(strJob, strValues) & vbCrLf & NO_HUB
+            btnClose.Text = "Close"
+            btnClose.Dock = DockStyle.Bottom
+            btnClose.DialogResult = DialogResult.OK
             frm.Text = strJob
             frm.ClientSize = New Size(420, 220)
             frm.StartPosition = FormStartPosition.CenterParent

@@ -18,24 +18,30 @@ Module MailSink
         End If
         mstrFolder = Path.GetFullPath(args(0))
         Directory.CreateDirectory(mstrFolder)
-        Dim intPort As Integer = If(args.Length > 1, CInt(args(1)), 2525)
+        Dim intPort As Integer = 2525
+        If args.Length > 1 Then
+            intPort = CInt(args(1))
+        End If
         Dim objListener As New TcpListener(IPAddress.Loopback, intPort)
         objListener.Start()
         Console.WriteLine("Saving mail to " & mstrFolder & " from smtp://127.0.0.1:" & intPort)
         Do
             Dim objClient As TcpClient = objListener.AcceptTcpClient()
-            Dim objThread As New Thread(Sub() Converse(objClient))
+            Dim objThread As New Thread(AddressOf Converse)
             objThread.IsBackground = True
-            objThread.Start()
+            objThread.Start(objClient)
         Loop
     End Function
 
-    Private Sub Converse(ByVal objClient As TcpClient)
+    Private Sub Converse(ByVal objState As Object)
+        Dim objClient As TcpClient = CType(objState, TcpClient)
         Try
             Using objClient
                 Dim objStream As NetworkStream = objClient.GetStream()
                 Dim objReader As New StreamReader(objStream, Encoding.ASCII)
-                Dim objWriter As New StreamWriter(objStream, Encoding.ASCII) With {.AutoFlush = True, .NewLine = vbCrLf}
+                Dim objWriter As New StreamWriter(objStream, Encoding.ASCII)
+                objWriter.AutoFlush = True
+                objWriter.NewLine = vbCrLf
                 Dim objEnvelope As New StringBuilder
                 objWriter.WriteLine("220 localhost SMTP sink ready")
                 Do
@@ -56,7 +62,10 @@ Module MailSink
                             Dim objMessage As New StringBuilder(objEnvelope.ToString)
                             strLine = objReader.ReadLine()
                             Do While strLine IsNot Nothing AndAlso strLine <> "."
-                                objMessage.AppendLine(If(strLine.StartsWith(".."), strLine.Substring(1), strLine))
+                                If strLine.StartsWith("..") Then
+                                    strLine = strLine.Substring(1)
+                                End If
+                                objMessage.AppendLine(strLine)
                                 strLine = objReader.ReadLine()
                             Loop
                             Dim strFile As String = Path.Combine(mstrFolder, Now.ToString("yyyyMMdd-HHmmss-fff") & ".eml")

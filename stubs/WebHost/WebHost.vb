@@ -20,19 +20,23 @@ Module WebHost
             Return 1
         End If
         mstrRoot = Path.GetFullPath(args(0))
-        Dim intPort As Integer = If(args.Length > 1, CInt(args(1)), 8080)
+        Dim intPort As Integer = 8080
+        If args.Length > 1 Then
+            intPort = CInt(args(1))
+        End If
         Dim objListener As New TcpListener(IPAddress.Loopback, intPort)
         objListener.Start()
         Console.WriteLine("Serving " & mstrRoot & " on http://127.0.0.1:" & intPort & "/")
         Do
             Dim objClient As TcpClient = objListener.AcceptTcpClient()
-            Dim objThread As New Thread(Sub() Answer(objClient))
+            Dim objThread As New Thread(AddressOf Answer)
             objThread.IsBackground = True
-            objThread.Start()
+            objThread.Start(objClient)
         Loop
     End Function
 
-    Private Sub Answer(ByVal objClient As TcpClient)
+    Private Sub Answer(ByVal objState As Object)
+        Dim objClient As TcpClient = CType(objState, TcpClient)
         Try
             Using objClient
                 Dim objStream As NetworkStream = objClient.GetStream()
@@ -67,7 +71,13 @@ Module WebHost
                     bytBody = Encoding.ASCII.GetBytes("Not found: " & strTarget)
                 End If
                 Console.WriteLine(strRequest(0) & " " & strTarget & " -> " & intStatus & " " & strFile)
-                Dim strHead As String = "HTTP/1.0 " & intStatus & If(intStatus = 200, " OK", If(intStatus = 404, " Not Found", " Not Implemented")) & vbCrLf _
+                Dim strReason As String = " Not Implemented"
+                If intStatus = 200 Then
+                    strReason = " OK"
+                ElseIf intStatus = 404 Then
+                    strReason = " Not Found"
+                End If
+                Dim strHead As String = "HTTP/1.0 " & intStatus & strReason & vbCrLf _
                     & "Content-Type: " & ContentType(strFile) & vbCrLf _
                     & "Content-Length: " & bytBody.Length & vbCrLf _
                     & "Connection: close" & vbCrLf & vbCrLf
@@ -83,10 +93,14 @@ Module WebHost
 
     Private Function ContentType(ByVal strFile As String) As String
         Select Case Path.GetExtension(strFile).ToLower
-            Case ".html", ".htm" : Return "text/html"
-            Case ".xml", ".php" : Return "text/xml"
-            Case ".txt", ".dat" : Return "text/plain"
-            Case Else : Return "application/octet-stream"
+            Case ".html", ".htm"
+                Return "text/html"
+            Case ".xml", ".php"
+                Return "text/xml"
+            Case ".txt", ".dat"
+                Return "text/plain"
+            Case Else
+                Return "application/octet-stream"
         End Select
     End Function
 

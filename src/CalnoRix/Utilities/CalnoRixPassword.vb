@@ -23,7 +23,7 @@ Namespace Global.CalnoRix.Utilities
             Dim bytHash() As Byte
             Dim sbHex As New StringBuilder()
             Using objSHA As SHA256 = SHA256.Create()
-                bytHash = objSHA.ComputeHash(Encoding.UTF8.GetBytes(If(mstrPasswordToEncrypt, "")))
+                bytHash = objSHA.ComputeHash(Encoding.UTF8.GetBytes("" & mstrPasswordToEncrypt))
             End Using
             For Each bytValue As Byte In bytHash
                 sbHex.Append(bytValue.ToString("X2"))

@@ -63,7 +63,10 @@ Namespace Global.TradEPermit.UC
         Public Shared Sub PartTypes(ByVal objType As Type, ByVal lstTypes As List(Of Type))
             If Not lstTypes.Contains(objType) Then lstTypes.Add(objType)
             For Each objProp As PropertyInfo In objType.GetProperties()
-                Dim objPart As Type = If(ListType(objProp.PropertyType), objProp.PropertyType)
+                Dim objPart As Type = ListType(objProp.PropertyType)
+                If objPart Is Nothing Then
+                    objPart = objProp.PropertyType
+                End If
                 If GetType(PermitRecord).IsAssignableFrom(objPart) Then PartTypes(objPart, lstTypes)
             Next
         End Sub

@@ -4,7 +4,11 @@ Namespace java.io
         Friend ReadOnly Stream As System.IO.FileStream
 
         Public Sub New(ByVal strName As String, ByVal bolAppend As Boolean)
-            Stream = New System.IO.FileStream(strName, If(bolAppend, System.IO.FileMode.Append, System.IO.FileMode.Create), System.IO.FileAccess.Write)
+            If bolAppend Then
+                Stream = New System.IO.FileStream(strName, System.IO.FileMode.Append, System.IO.FileAccess.Write)
+            Else
+                Stream = New System.IO.FileStream(strName, System.IO.FileMode.Create, System.IO.FileAccess.Write)
+            End If
         End Sub
     End Class
 End Namespace

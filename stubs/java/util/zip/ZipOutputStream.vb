@@ -15,7 +15,11 @@ Namespace java.util.zip
             closeEntry()
             If mlstNames.Contains(objEntry.Name) Then Throw New System.IO.IOException("duplicate entry: " & objEntry.Name)
             mlstNames.Add(objEntry.Name)
-            mobjEntry = mobjArchive.CreateEntry(objEntry.Name, If(objEntry.Method = ZipEntry.STORED, CompressionLevel.NoCompression, CompressionLevel.Optimal)).Open()
+            Dim intLevel As CompressionLevel = CompressionLevel.Optimal
+            If objEntry.Method = ZipEntry.STORED Then
+                intLevel = CompressionLevel.NoCompression
+            End If
+            mobjEntry = mobjArchive.CreateEntry(objEntry.Name, intLevel).Open()
         End Sub
 
         Public Sub write(ByVal sBuff As SByte(), ByVal intOffset As Integer, ByVal intLength As Integer)

@@ -101,12 +101,20 @@ Namespace Global.CalnoRix.Windows.Control.Base
 
             Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
                 Dim intResult As Integer = String.Compare(CellText(x), CellText(y), StringComparison.CurrentCultureIgnoreCase)
-                Return If(mbolDescending, -intResult, intResult)
+                If mbolDescending Then
+                    Return -intResult
+                Else
+                    Return intResult
+                End If
             End Function
 
             Private Function CellText(ByVal objItem As Object) As String
                 Dim lviItem As ListViewItem = CType(objItem, ListViewItem)
-                Return If(mintColumn < lviItem.SubItems.Count, lviItem.SubItems(mintColumn).Text, "")
+                If mintColumn < lviItem.SubItems.Count Then
+                    Return lviItem.SubItems(mintColumn).Text
+                Else
+                    Return ""
+                End If
             End Function
         End Class
     End Class

@@ -26,7 +26,11 @@ Namespace Global.CalnoRix.Windows.Control.Base
             For Each strKey As String In strKeyProperties
                 If Len(Trim(Convert.ToString(CallByName(objRecord, strKey, CallType.Get)))) > 0 Then mbolNewRecord = False
             Next
-            Text = strTitle & If(mbolNewRecord, " - Add", " - Edit")
+            If mbolNewRecord Then
+                Text = strTitle & " - Add"
+            Else
+                Text = strTitle & " - Edit"
+            End If
             StartPosition = FormStartPosition.CenterParent
             Size = New Size(560, 520)
             MinimizeBox = False
@@ -63,19 +67,27 @@ Namespace Global.CalnoRix.Windows.Control.Base
         ''' <summary>Adds a row for one property of objTarget (the record or a part of it).</summary>
         Protected Sub AddField(ByVal objTarget As Object, ByVal objProperty As PropertyInfo, Optional ByVal bolKey As Boolean = False)
             Dim ctlField As System.Windows.Forms.Control
+            Dim lblField As New Label
             Dim objValue As Object = objProperty.GetValue(objTarget, Nothing)
             If objProperty.PropertyType Is GetType(Boolean) Then
-                ctlField = New CheckBox With {.Checked = CBool(objValue)}
+                ctlField = New CheckBox
+                CType(ctlField, CheckBox).Checked = CBool(objValue)
             ElseIf objProperty.PropertyType Is GetType(String) OrElse objProperty.PropertyType Is GetType(Date) _
                     OrElse objProperty.PropertyType Is GetType(Double) OrElse objProperty.PropertyType Is GetType(Integer) Then
                 Dim strText As String = Convert.ToString(objValue)
                 If TypeOf objValue Is Date AndAlso CDate(objValue) <= CalnoRixConstant.MinDate Then strText = ""
-                ctlField = New TextBox With {.Text = strText, .Dock = DockStyle.Fill, .ReadOnly = bolKey And Not mbolNewRecord}
+                ctlField = New TextBox
+                ctlField.Text = strText
+                ctlField.Dock = DockStyle.Fill
+                CType(ctlField, TextBox).ReadOnly = bolKey And Not mbolNewRecord
             Else
                 Exit Sub
             End If
             ctlField.Name = "txt" & objProperty.Name
-            mtlpFields.Controls.Add(New Label With {.Text = objProperty.Name, .AutoSize = True, .Anchor = AnchorStyles.Left})
+            lblField.Text = objProperty.Name
+            lblField.AutoSize = True
+            lblField.Anchor = AnchorStyles.Left
+            mtlpFields.Controls.Add(lblField)
             mtlpFields.Controls.Add(ctlField)
             mobjFields.Add(New KeyValuePair(Of System.Windows.Forms.Control, KeyValuePair(Of Object, PropertyInfo))(ctlField, New KeyValuePair(Of Object, PropertyInfo)(objTarget, objProperty)))
         End Sub
@@ -89,11 +101,17 @@ Namespace Global.CalnoRix.Windows.Control.Base
                     If TypeOf objField.Key Is CheckBox Then
                         objValue = CType(objField.Key, CheckBox).Checked
                     ElseIf objProperty.PropertyType Is GetType(Date) Then
-                        objValue = If(Trim(objField.Key.Text) = "", CalnoRixConstant.MinDate, CDate(objField.Key.Text))
+                        If Trim(objField.Key.Text) = "" Then
+                            objValue = CalnoRixConstant.MinDate
+                        Else
+                            objValue = CDate(objField.Key.Text)
+                        End If
                     ElseIf objProperty.PropertyType Is GetType(String) Then
                         objValue = Trim(objField.Key.Text)
+                    ElseIf Trim(objField.Key.Text) = "" Then
+                        objValue = CTypeDynamic("0", objProperty.PropertyType)
                     Else
-                        objValue = CTypeDynamic(If(Trim(objField.Key.Text) = "", "0", objField.Key.Text), objProperty.PropertyType)
+                        objValue = CTypeDynamic(objField.Key.Text, objProperty.PropertyType)
                     End If
                     objProperty.SetValue(objField.Value.Key, objValue, Nothing)
                 Next
@@ -107,7 +125,11 @@ Namespace Global.CalnoRix.Windows.Control.Base
 
         ''' <summary>Saves a new record, updates an edited one.</summary>
         Protected Overridable Sub SaveRecord()
-            CallByName(mobjRecord, If(mbolNewRecord, "Save", "Update"), CallType.Method)
+            If mbolNewRecord Then
+                CallByName(mobjRecord, "Save", CallType.Method)
+            Else
+                CallByName(mobjRecord, "Update", CallType.Method)
+            End If
         End Sub
     End Class
 End Namespace
