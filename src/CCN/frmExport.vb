@@ -11,8 +11,24 @@ Namespace Global.CCN
     Public Class frmExport
         Inherits System.Windows.Forms.Form
 
-        Public Property DisplayCRNumber As String
-        Public Property DisplayUserID As String
+        Private mstrDisplayCRNumber As String
+        Public Property DisplayCRNumber() As String
+            Get
+                Return mstrDisplayCRNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrDisplayCRNumber = Value
+            End Set
+        End Property
+        Private mstrDisplayUserID As String
+        Public Property DisplayUserID() As String
+            Get
+                Return mstrDisplayUserID
+            End Get
+            Set(ByVal Value As String)
+                mstrDisplayUserID = Value
+            End Set
+        End Property
 
         Private WithEvents cboCodeTable As New ComboBox
         Private WithEvents txtFileName As New TextBox

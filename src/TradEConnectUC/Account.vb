@@ -10,32 +10,240 @@ Namespace Global.TradEConnectUC
     Partial Public Class Account
         Private Const SELECT_SQL As String = "SELECT * FROM ttec_account"
 
-        Public Property UserID As String
-        Public Property Password As String
-        Public Property Name1 As String = ""
-        Public Property Name2 As String = ""
-        Public Property Name3 As String = ""
-        Public Property Address1 As String = ""
-        Public Property Address2 As String = ""
-        Public Property TelephoneNumber As String = ""
-        Public Property FaxNumber As String = ""
-        Public Property Email As String = ""
-        Public Property PasswordChangeDate As Date = CalnoRixConstant.MinDate
-        Public Property Role As String = ""
-        Public Property AccountTypeForMenu As String = ""
-        Public Property Department As String = ""
-        Public Property Nationality As String = ""
-        Public Property ICNumber As String = ""
-        Public Property MailboxID As String = ""
-        Public Property MailboxTypeForSequence As String = ""
-        Public Property RegistrationDate As Date = CalnoRixConstant.MinDate
-        Public Property CRNumber As String = ""
-        Public Property SerialKey As String = ""
-        Public Property DBExtPath As String = ""
-        Public Property UserLoginStatus As Integer
-        Public Property UserLastLoginDateTime As Date = CalnoRixConstant.MinDate
-        Public Property UserLastLoginHostName As String = ""
-        Public Property UserLastLoginHostIP As String = ""
+        Private mstrUserID As String
+        Public Property UserID() As String
+            Get
+                Return mstrUserID
+            End Get
+            Set(ByVal Value As String)
+                mstrUserID = Value
+            End Set
+        End Property
+        Private mstrPassword As String
+        Public Property Password() As String
+            Get
+                Return mstrPassword
+            End Get
+            Set(ByVal Value As String)
+                mstrPassword = Value
+            End Set
+        End Property
+        Private mstrName1 As String = ""
+        Public Property Name1() As String
+            Get
+                Return mstrName1
+            End Get
+            Set(ByVal Value As String)
+                mstrName1 = Value
+            End Set
+        End Property
+        Private mstrName2 As String = ""
+        Public Property Name2() As String
+            Get
+                Return mstrName2
+            End Get
+            Set(ByVal Value As String)
+                mstrName2 = Value
+            End Set
+        End Property
+        Private mstrName3 As String = ""
+        Public Property Name3() As String
+            Get
+                Return mstrName3
+            End Get
+            Set(ByVal Value As String)
+                mstrName3 = Value
+            End Set
+        End Property
+        Private mstrAddress1 As String = ""
+        Public Property Address1() As String
+            Get
+                Return mstrAddress1
+            End Get
+            Set(ByVal Value As String)
+                mstrAddress1 = Value
+            End Set
+        End Property
+        Private mstrAddress2 As String = ""
+        Public Property Address2() As String
+            Get
+                Return mstrAddress2
+            End Get
+            Set(ByVal Value As String)
+                mstrAddress2 = Value
+            End Set
+        End Property
+        Private mstrTelephoneNumber As String = ""
+        Public Property TelephoneNumber() As String
+            Get
+                Return mstrTelephoneNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrTelephoneNumber = Value
+            End Set
+        End Property
+        Private mstrFaxNumber As String = ""
+        Public Property FaxNumber() As String
+            Get
+                Return mstrFaxNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrFaxNumber = Value
+            End Set
+        End Property
+        Private mstrEmail As String = ""
+        Public Property Email() As String
+            Get
+                Return mstrEmail
+            End Get
+            Set(ByVal Value As String)
+                mstrEmail = Value
+            End Set
+        End Property
+        Private mdtePasswordChangeDate As Date = CalnoRixConstant.MinDate
+        Public Property PasswordChangeDate() As Date
+            Get
+                Return mdtePasswordChangeDate
+            End Get
+            Set(ByVal Value As Date)
+                mdtePasswordChangeDate = Value
+            End Set
+        End Property
+        Private mstrRole As String = ""
+        Public Property Role() As String
+            Get
+                Return mstrRole
+            End Get
+            Set(ByVal Value As String)
+                mstrRole = Value
+            End Set
+        End Property
+        Private mstrAccountTypeForMenu As String = ""
+        Public Property AccountTypeForMenu() As String
+            Get
+                Return mstrAccountTypeForMenu
+            End Get
+            Set(ByVal Value As String)
+                mstrAccountTypeForMenu = Value
+            End Set
+        End Property
+        Private mstrDepartment As String = ""
+        Public Property Department() As String
+            Get
+                Return mstrDepartment
+            End Get
+            Set(ByVal Value As String)
+                mstrDepartment = Value
+            End Set
+        End Property
+        Private mstrNationality As String = ""
+        Public Property Nationality() As String
+            Get
+                Return mstrNationality
+            End Get
+            Set(ByVal Value As String)
+                mstrNationality = Value
+            End Set
+        End Property
+        Private mstrICNumber As String = ""
+        Public Property ICNumber() As String
+            Get
+                Return mstrICNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrICNumber = Value
+            End Set
+        End Property
+        Private mstrMailboxID As String = ""
+        Public Property MailboxID() As String
+            Get
+                Return mstrMailboxID
+            End Get
+            Set(ByVal Value As String)
+                mstrMailboxID = Value
+            End Set
+        End Property
+        Private mstrMailboxTypeForSequence As String = ""
+        Public Property MailboxTypeForSequence() As String
+            Get
+                Return mstrMailboxTypeForSequence
+            End Get
+            Set(ByVal Value As String)
+                mstrMailboxTypeForSequence = Value
+            End Set
+        End Property
+        Private mdteRegistrationDate As Date = CalnoRixConstant.MinDate
+        Public Property RegistrationDate() As Date
+            Get
+                Return mdteRegistrationDate
+            End Get
+            Set(ByVal Value As Date)
+                mdteRegistrationDate = Value
+            End Set
+        End Property
+        Private mstrCRNumber As String = ""
+        Public Property CRNumber() As String
+            Get
+                Return mstrCRNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrCRNumber = Value
+            End Set
+        End Property
+        Private mstrSerialKey As String = ""
+        Public Property SerialKey() As String
+            Get
+                Return mstrSerialKey
+            End Get
+            Set(ByVal Value As String)
+                mstrSerialKey = Value
+            End Set
+        End Property
+        Private mstrDBExtPath As String = ""
+        Public Property DBExtPath() As String
+            Get
+                Return mstrDBExtPath
+            End Get
+            Set(ByVal Value As String)
+                mstrDBExtPath = Value
+            End Set
+        End Property
+        Private mintUserLoginStatus As Integer
+        Public Property UserLoginStatus() As Integer
+            Get
+                Return mintUserLoginStatus
+            End Get
+            Set(ByVal Value As Integer)
+                mintUserLoginStatus = Value
+            End Set
+        End Property
+        Private mdteUserLastLoginDateTime As Date = CalnoRixConstant.MinDate
+        Public Property UserLastLoginDateTime() As Date
+            Get
+                Return mdteUserLastLoginDateTime
+            End Get
+            Set(ByVal Value As Date)
+                mdteUserLastLoginDateTime = Value
+            End Set
+        End Property
+        Private mstrUserLastLoginHostName As String = ""
+        Public Property UserLastLoginHostName() As String
+            Get
+                Return mstrUserLastLoginHostName
+            End Get
+            Set(ByVal Value As String)
+                mstrUserLastLoginHostName = Value
+            End Set
+        End Property
+        Private mstrUserLastLoginHostIP As String = ""
+        Public Property UserLastLoginHostIP() As String
+            Get
+                Return mstrUserLastLoginHostIP
+            End Get
+            Set(ByVal Value As String)
+                mstrUserLastLoginHostIP = Value
+            End Set
+        End Property
 
         Public Sub New()
         End Sub

@@ -22,7 +22,15 @@ Namespace Global.TradEConnectUC
             DBUpdate = 2
         End Enum
 
-        Public Property Change As eChange
+        Private mobjChange As eChange
+        Public Property Change() As eChange
+            Get
+                Return mobjChange
+            End Get
+            Set(ByVal Value As eChange)
+                mobjChange = Value
+            End Set
+        End Property
 
         Public Sub New(ByVal enmChange As eChange)
             Change = enmChange

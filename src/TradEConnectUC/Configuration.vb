@@ -4,11 +4,51 @@ Namespace Global.TradEConnectUC
 
     ''' <summary>The system configuration of a company (ttec_configuration_code), keyed by CompanyCRNumber.</summary>
     Public Class Configuration
-        Public Property CompanyCRNumber As String = ""
-        Public Property CompanyName1 As String = ""
-        Public Property CompanyName2 As String = ""
-        Public Property CommunicationDirectory As String = ""
-        Public Property GSTRate As String = ""
+        Private mstrCompanyCRNumber As String = ""
+        Public Property CompanyCRNumber() As String
+            Get
+                Return mstrCompanyCRNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrCompanyCRNumber = Value
+            End Set
+        End Property
+        Private mstrCompanyName1 As String = ""
+        Public Property CompanyName1() As String
+            Get
+                Return mstrCompanyName1
+            End Get
+            Set(ByVal Value As String)
+                mstrCompanyName1 = Value
+            End Set
+        End Property
+        Private mstrCompanyName2 As String = ""
+        Public Property CompanyName2() As String
+            Get
+                Return mstrCompanyName2
+            End Get
+            Set(ByVal Value As String)
+                mstrCompanyName2 = Value
+            End Set
+        End Property
+        Private mstrCommunicationDirectory As String = ""
+        Public Property CommunicationDirectory() As String
+            Get
+                Return mstrCommunicationDirectory
+            End Get
+            Set(ByVal Value As String)
+                mstrCommunicationDirectory = Value
+            End Set
+        End Property
+        Private mstrGSTRate As String = ""
+        Public Property GSTRate() As String
+            Get
+                Return mstrGSTRate
+            End Get
+            Set(ByVal Value As String)
+                mstrGSTRate = Value
+            End Set
+        End Property
 
         Public Sub New()
         End Sub

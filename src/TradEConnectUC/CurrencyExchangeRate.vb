@@ -13,10 +13,42 @@ Namespace Global.TradEConnectUC
             MyBase.New("ttec_currency_exchange_rate", "Currency_Code")
         End Sub
 
-        Public Property CurrencyCode As String
-        Public Property CurrencyName As String
-        Public Property ExchangeRate As Double
-        Public Property EffectiveDate As Date
+        Private mstrCurrencyCode As String
+        Public Property CurrencyCode() As String
+            Get
+                Return mstrCurrencyCode
+            End Get
+            Set(ByVal Value As String)
+                mstrCurrencyCode = Value
+            End Set
+        End Property
+        Private mstrCurrencyName As String
+        Public Property CurrencyName() As String
+            Get
+                Return mstrCurrencyName
+            End Get
+            Set(ByVal Value As String)
+                mstrCurrencyName = Value
+            End Set
+        End Property
+        Private mdblExchangeRate As Double
+        Public Property ExchangeRate() As Double
+            Get
+                Return mdblExchangeRate
+            End Get
+            Set(ByVal Value As Double)
+                mdblExchangeRate = Value
+            End Set
+        End Property
+        Private mdteEffectiveDate As Date
+        Public Property EffectiveDate() As Date
+            Get
+                Return mdteEffectiveDate
+            End Get
+            Set(ByVal Value As Date)
+                mdteEffectiveDate = Value
+            End Set
+        End Property
 
         Public Overrides Sub Save()
             DBHelper.ExecuteNonQuery("INSERT INTO ttec_currency_exchange_rate_old (Currency_Code, Currency_Name, Exchange_Rate, EffectiveDate, Time_Stamp) " & _

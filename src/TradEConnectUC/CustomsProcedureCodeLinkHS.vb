@@ -16,18 +16,114 @@ Namespace Global.TradEConnectUC
             MyBase.New("ttec_customs_procedure_code_link_hs", "Inhouse_Short_Code", "AdditionalProcedureCode", "CustomsProcedureCode")
         End Sub
 
-        Public Property InhouseShortCode As String
-        Public Property AdditionalProcedureCode As String
-        Public Property CustomsProcedureCode As String
-        Public Property Description As String
-        Public Property ReleaseNumber As String
-        Public Property ReleaseDate As Date
-        Public Property PreviousReleaseNumber As String
-        Public Property PreviousReleaseDate As Date
-        Public Property ReferenceID As String
-        Public Property EffectiveDate As Date
-        Public Property ExpiryDate As Date
-        Public Property CustomsProcessingCodeLinkHSs As New List(Of CustomsProcessingCodeLinkHS)
+        Private mstrInhouseShortCode As String
+        Public Property InhouseShortCode() As String
+            Get
+                Return mstrInhouseShortCode
+            End Get
+            Set(ByVal Value As String)
+                mstrInhouseShortCode = Value
+            End Set
+        End Property
+        Private mstrAdditionalProcedureCode As String
+        Public Property AdditionalProcedureCode() As String
+            Get
+                Return mstrAdditionalProcedureCode
+            End Get
+            Set(ByVal Value As String)
+                mstrAdditionalProcedureCode = Value
+            End Set
+        End Property
+        Private mstrCustomsProcedureCode As String
+        Public Property CustomsProcedureCode() As String
+            Get
+                Return mstrCustomsProcedureCode
+            End Get
+            Set(ByVal Value As String)
+                mstrCustomsProcedureCode = Value
+            End Set
+        End Property
+        Private mstrDescription As String
+        Public Property Description() As String
+            Get
+                Return mstrDescription
+            End Get
+            Set(ByVal Value As String)
+                mstrDescription = Value
+            End Set
+        End Property
+        Private mstrReleaseNumber As String
+        Public Property ReleaseNumber() As String
+            Get
+                Return mstrReleaseNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrReleaseNumber = Value
+            End Set
+        End Property
+        Private mdteReleaseDate As Date
+        Public Property ReleaseDate() As Date
+            Get
+                Return mdteReleaseDate
+            End Get
+            Set(ByVal Value As Date)
+                mdteReleaseDate = Value
+            End Set
+        End Property
+        Private mstrPreviousReleaseNumber As String
+        Public Property PreviousReleaseNumber() As String
+            Get
+                Return mstrPreviousReleaseNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrPreviousReleaseNumber = Value
+            End Set
+        End Property
+        Private mdtePreviousReleaseDate As Date
+        Public Property PreviousReleaseDate() As Date
+            Get
+                Return mdtePreviousReleaseDate
+            End Get
+            Set(ByVal Value As Date)
+                mdtePreviousReleaseDate = Value
+            End Set
+        End Property
+        Private mstrReferenceID As String
+        Public Property ReferenceID() As String
+            Get
+                Return mstrReferenceID
+            End Get
+            Set(ByVal Value As String)
+                mstrReferenceID = Value
+            End Set
+        End Property
+        Private mdteEffectiveDate As Date
+        Public Property EffectiveDate() As Date
+            Get
+                Return mdteEffectiveDate
+            End Get
+            Set(ByVal Value As Date)
+                mdteEffectiveDate = Value
+            End Set
+        End Property
+        Private mdteExpiryDate As Date
+        Public Property ExpiryDate() As Date
+            Get
+                Return mdteExpiryDate
+            End Get
+            Set(ByVal Value As Date)
+                mdteExpiryDate = Value
+            End Set
+        End Property
+        Private mobjCustomsProcessingCodeLinkHSs As New List(Of CustomsProcessingCodeLinkHS)
+        Public Property CustomsProcessingCodeLinkHSs() As List(Of CustomsProcessingCodeLinkHS)
+            Get
+                Return mobjCustomsProcessingCodeLinkHSs
+            End Get
+            Set(ByVal Value As List(Of CustomsProcessingCodeLinkHS))
+                mobjCustomsProcessingCodeLinkHSs = Value
+            End Set
+        End Property
 
         Public Overrides Sub Fill(ByVal drRow As DataRow)
             MyBase.Fill(drRow)

@@ -8,8 +8,24 @@ Namespace Global.TradEConnectUC
             MyBase.New("ttec_permit_approval_code", "CASC_Permit_Code")
         End Sub
 
-        Public Property CASCPermitCode As String
-        Public Property CASCPermitCondition As String
+        Private mstrCASCPermitCode As String
+        Public Property CASCPermitCode() As String
+            Get
+                Return mstrCASCPermitCode
+            End Get
+            Set(ByVal Value As String)
+                mstrCASCPermitCode = Value
+            End Set
+        End Property
+        Private mstrCASCPermitCondition As String
+        Public Property CASCPermitCondition() As String
+            Get
+                Return mstrCASCPermitCondition
+            End Get
+            Set(ByVal Value As String)
+                mstrCASCPermitCondition = Value
+            End Set
+        End Property
 
         ''' <summary>The edit form of a Permit Condition Code: adds or updates the record it is given.</summary>
         Public Class frmPermitApprovalCode

@@ -8,8 +8,24 @@ Namespace Global.TradEConnectUC
             MyBase.New("ttec_prohibition_order_type", "PO_Type_Code")
         End Sub
 
-        Public Property POTypeCode As String
-        Public Property POTypeDescription As String
+        Private mstrPOTypeCode As String
+        Public Property POTypeCode() As String
+            Get
+                Return mstrPOTypeCode
+            End Get
+            Set(ByVal Value As String)
+                mstrPOTypeCode = Value
+            End Set
+        End Property
+        Private mstrPOTypeDescription As String
+        Public Property POTypeDescription() As String
+            Get
+                Return mstrPOTypeDescription
+            End Get
+            Set(ByVal Value As String)
+                mstrPOTypeDescription = Value
+            End Set
+        End Property
 
         ''' <summary>The edit form of a PO Type Code: adds or updates the record it is given.</summary>
         Public Class frmProhibitionOrderType

@@ -4,8 +4,24 @@ Namespace Global.TradEConnectUC
 
     ''' <summary>The TradeNet mailbox that receives one kind of message (ttec_recipient_mailbox), keyed by ModuleName.</summary>
     Public Class RecipientMailbox
-        Public Property ModuleName As String = ""
-        Public Property PrimaryRecipientMailbox As String = ""
+        Private mstrModuleName As String = ""
+        Public Property ModuleName() As String
+            Get
+                Return mstrModuleName
+            End Get
+            Set(ByVal Value As String)
+                mstrModuleName = Value
+            End Set
+        End Property
+        Private mstrPrimaryRecipientMailbox As String = ""
+        Public Property PrimaryRecipientMailbox() As String
+            Get
+                Return mstrPrimaryRecipientMailbox
+            End Get
+            Set(ByVal Value As String)
+                mstrPrimaryRecipientMailbox = Value
+            End Set
+        End Property
 
         ''' <summary>Loads the mailbox of ModuleName; a module with none is an error.</summary>
         Public Sub LoadRecord()

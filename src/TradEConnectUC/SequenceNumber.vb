@@ -8,12 +8,60 @@ Namespace Global.TradEConnectUC
     ''' (SEQRANGE_A .. SEQRANGE_U, the account's MailboxTypeForSequence), with the last sequence issued and its date.
     ''' </summary>
     Public Class SequenceNumber
-        Public Property CompanyCRNumber As String = ""
-        Public Property SequenceRangeType As String = ""
-        Public Property PermitStartSequence As Integer
-        Public Property PermitEndSequence As Integer
-        Public Property PermitSequence As Integer
-        Public Property PermitSequenceDate As Date = CalnoRixConstant.MinDate
+        Private mstrCompanyCRNumber As String = ""
+        Public Property CompanyCRNumber() As String
+            Get
+                Return mstrCompanyCRNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrCompanyCRNumber = Value
+            End Set
+        End Property
+        Private mstrSequenceRangeType As String = ""
+        Public Property SequenceRangeType() As String
+            Get
+                Return mstrSequenceRangeType
+            End Get
+            Set(ByVal Value As String)
+                mstrSequenceRangeType = Value
+            End Set
+        End Property
+        Private mintPermitStartSequence As Integer
+        Public Property PermitStartSequence() As Integer
+            Get
+                Return mintPermitStartSequence
+            End Get
+            Set(ByVal Value As Integer)
+                mintPermitStartSequence = Value
+            End Set
+        End Property
+        Private mintPermitEndSequence As Integer
+        Public Property PermitEndSequence() As Integer
+            Get
+                Return mintPermitEndSequence
+            End Get
+            Set(ByVal Value As Integer)
+                mintPermitEndSequence = Value
+            End Set
+        End Property
+        Private mintPermitSequence As Integer
+        Public Property PermitSequence() As Integer
+            Get
+                Return mintPermitSequence
+            End Get
+            Set(ByVal Value As Integer)
+                mintPermitSequence = Value
+            End Set
+        End Property
+        Private mdtePermitSequenceDate As Date = CalnoRixConstant.MinDate
+        Public Property PermitSequenceDate() As Date
+            Get
+                Return mdtePermitSequenceDate
+            End Get
+            Set(ByVal Value As Date)
+                mdtePermitSequenceDate = Value
+            End Set
+        End Property
 
         Public Sub New()
         End Sub

@@ -8,8 +8,24 @@ Namespace Global.TradEConnectUC
             MyBase.New("ttec_unit_of_measurement_code", "UOM_Code")
         End Sub
 
-        Public Property UOMCode As String
-        Public Property UOMDescription As String
+        Private mstrUOMCode As String
+        Public Property UOMCode() As String
+            Get
+                Return mstrUOMCode
+            End Get
+            Set(ByVal Value As String)
+                mstrUOMCode = Value
+            End Set
+        End Property
+        Private mstrUOMDescription As String
+        Public Property UOMDescription() As String
+            Get
+                Return mstrUOMDescription
+            End Get
+            Set(ByVal Value As String)
+                mstrUOMDescription = Value
+            End Set
+        End Property
 
         ''' <summary>The edit form of a Unit of Measurement Code: adds or updates the record it is given.</summary>
         Public Class frmUnitOfMeasurement

@@ -40,12 +40,60 @@ Namespace Global.TradEPermit
             pgFields.SelectedObject = e.Node.Tag
         End Sub
 
-        Public Property RecordType As String = ""
-        Public Property CRNumber As String = ""
-        Public Property UserID As String = ""
-        Public Property MailboxID As String = ""
-        Public Property MessageType As String = ""
-        Public Property UpdateType As String = ""
+        Private mstrRecordType As String = ""
+        Public Property RecordType() As String
+            Get
+                Return mstrRecordType
+            End Get
+            Set(ByVal Value As String)
+                mstrRecordType = Value
+            End Set
+        End Property
+        Private mstrCRNumber As String = ""
+        Public Property CRNumber() As String
+            Get
+                Return mstrCRNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrCRNumber = Value
+            End Set
+        End Property
+        Private mstrUserID As String = ""
+        Public Property UserID() As String
+            Get
+                Return mstrUserID
+            End Get
+            Set(ByVal Value As String)
+                mstrUserID = Value
+            End Set
+        End Property
+        Private mstrMailboxID As String = ""
+        Public Property MailboxID() As String
+            Get
+                Return mstrMailboxID
+            End Get
+            Set(ByVal Value As String)
+                mstrMailboxID = Value
+            End Set
+        End Property
+        Private mstrMessageType As String = ""
+        Public Property MessageType() As String
+            Get
+                Return mstrMessageType
+            End Get
+            Set(ByVal Value As String)
+                mstrMessageType = Value
+            End Set
+        End Property
+        Private mstrUpdateType As String = ""
+        Public Property UpdateType() As String
+            Get
+                Return mstrUpdateType
+            End Get
+            Set(ByVal Value As String)
+                mstrUpdateType = Value
+            End Set
+        End Property
 
         ''' <summary>The object shown and saved by this form.</summary>
         Public ReadOnly Property Declaration() As Object

@@ -8,12 +8,60 @@ Namespace Global.TradEPermit
     Public Class frmPermitList
         Inherits Form
 
-        Public Property DisplayCRNumber As String = ""
-        Public Property DisplayUserID As String = ""
-        Public Property DisplayMailboxID As String = ""
-        Public Property DisplayAccountType As String = ""
-        Public Property TaskName As String = ""
-        Public Property ViewType As Integer
+        Private mstrDisplayCRNumber As String = ""
+        Public Property DisplayCRNumber() As String
+            Get
+                Return mstrDisplayCRNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrDisplayCRNumber = Value
+            End Set
+        End Property
+        Private mstrDisplayUserID As String = ""
+        Public Property DisplayUserID() As String
+            Get
+                Return mstrDisplayUserID
+            End Get
+            Set(ByVal Value As String)
+                mstrDisplayUserID = Value
+            End Set
+        End Property
+        Private mstrDisplayMailboxID As String = ""
+        Public Property DisplayMailboxID() As String
+            Get
+                Return mstrDisplayMailboxID
+            End Get
+            Set(ByVal Value As String)
+                mstrDisplayMailboxID = Value
+            End Set
+        End Property
+        Private mstrDisplayAccountType As String = ""
+        Public Property DisplayAccountType() As String
+            Get
+                Return mstrDisplayAccountType
+            End Get
+            Set(ByVal Value As String)
+                mstrDisplayAccountType = Value
+            End Set
+        End Property
+        Private mstrTaskName As String = ""
+        Public Property TaskName() As String
+            Get
+                Return mstrTaskName
+            End Get
+            Set(ByVal Value As String)
+                mstrTaskName = Value
+            End Set
+        End Property
+        Private mintViewType As Integer
+        Public Property ViewType() As Integer
+            Get
+                Return mintViewType
+            End Get
+            Set(ByVal Value As Integer)
+                mintViewType = Value
+            End Set
+        End Property
         Protected mstrMessageTypes() As String
         Protected mblnByUser As Boolean = True
         Protected mblnByMailbox As Boolean = False

@@ -4,6 +4,14 @@ Namespace Global.TradEPermit.UC
     Public Class DeclarationUpdate
         Inherits PermitRecord
 
-        Public Property UpdateIndicatorCode As String
+        Private mstrUpdateIndicatorCode As String
+        Public Property UpdateIndicatorCode() As String
+            Get
+                Return mstrUpdateIndicatorCode
+            End Get
+            Set(ByVal Value As String)
+                mstrUpdateIndicatorCode = Value
+            End Set
+        End Property
     End Class
 End Namespace

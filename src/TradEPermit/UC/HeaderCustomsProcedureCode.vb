@@ -3,11 +3,56 @@ Namespace Global.TradEPermit.UC
     Public Class HeaderCustomsProcedureCode
         Inherits PermitRecord
 
-        Public ReadOnly Property HeaderCustomsProcessingCodes As New List(Of HeaderCustomsProcessingCode)
-        Public Property CRNumber As String
-        Public Property CustomsProcedureCode As String
-        Public Property JobNumber As String
-        Public Property SequenceNumber As Integer
-        Public Property UserID As String
+        Private mobjHeaderCustomsProcessingCodes As New List(Of HeaderCustomsProcessingCode)
+        Public ReadOnly Property HeaderCustomsProcessingCodes() As List(Of HeaderCustomsProcessingCode)
+            Get
+                Return mobjHeaderCustomsProcessingCodes
+            End Get
+        End Property
+        Private mstrCRNumber As String
+        Public Property CRNumber() As String
+            Get
+                Return mstrCRNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrCRNumber = Value
+            End Set
+        End Property
+        Private mstrCustomsProcedureCode As String
+        Public Property CustomsProcedureCode() As String
+            Get
+                Return mstrCustomsProcedureCode
+            End Get
+            Set(ByVal Value As String)
+                mstrCustomsProcedureCode = Value
+            End Set
+        End Property
+        Private mstrJobNumber As String
+        Public Property JobNumber() As String
+            Get
+                Return mstrJobNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrJobNumber = Value
+            End Set
+        End Property
+        Private mintSequenceNumber As Integer
+        Public Property SequenceNumber() As Integer
+            Get
+                Return mintSequenceNumber
+            End Get
+            Set(ByVal Value As Integer)
+                mintSequenceNumber = Value
+            End Set
+        End Property
+        Private mstrUserID As String
+        Public Property UserID() As String
+            Get
+                Return mstrUserID
+            End Get
+            Set(ByVal Value As String)
+                mstrUserID = Value
+            End Set
+        End Property
     End Class
 End Namespace

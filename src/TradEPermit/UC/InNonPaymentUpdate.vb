@@ -4,16 +4,26 @@ Namespace Global.TradEPermit.UC
     Public Class InNonPaymentUpdate
         Inherits DeclarationRecord
 
-        Public ReadOnly Property InNonPayment As InNonPayment
-        Public ReadOnly Property InNonPaymentUpdate As New DeclarationUpdate
+        Private mobjInNonPayment As InNonPayment
+        Public ReadOnly Property InNonPayment() As InNonPayment
+            Get
+                Return mobjInNonPayment
+            End Get
+        End Property
+        Private mobjInNonPaymentUpdate As New DeclarationUpdate
+        Public ReadOnly Property InNonPaymentUpdate() As DeclarationUpdate
+            Get
+                Return mobjInNonPaymentUpdate
+            End Get
+        End Property
 
         Public Sub New()
-            InNonPayment = New InNonPayment()
+            mobjInNonPayment = New InNonPayment()
         End Sub
 
         Public Sub New(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String)
             MyBase.New(strJobNumber, strCRNumber, strUserID)
-            InNonPayment = New InNonPayment(strJobNumber, strCRNumber, strUserID)
+            mobjInNonPayment = New InNonPayment(strJobNumber, strCRNumber, strUserID)
         End Sub
     End Class
 End Namespace

@@ -4,16 +4,26 @@ Namespace Global.TradEPermit.UC
     Public Class InPaymentUpdate
         Inherits DeclarationRecord
 
-        Public ReadOnly Property InPayment As InPayment
-        Public ReadOnly Property InPaymentUpdate As New DeclarationUpdate
+        Private mobjInPayment As InPayment
+        Public ReadOnly Property InPayment() As InPayment
+            Get
+                Return mobjInPayment
+            End Get
+        End Property
+        Private mobjInPaymentUpdate As New DeclarationUpdate
+        Public ReadOnly Property InPaymentUpdate() As DeclarationUpdate
+            Get
+                Return mobjInPaymentUpdate
+            End Get
+        End Property
 
         Public Sub New()
-            InPayment = New InPayment()
+            mobjInPayment = New InPayment()
         End Sub
 
         Public Sub New(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String)
             MyBase.New(strJobNumber, strCRNumber, strUserID)
-            InPayment = New InPayment(strJobNumber, strCRNumber, strUserID)
+            mobjInPayment = New InPayment(strJobNumber, strCRNumber, strUserID)
         End Sub
 
         ''' <summary>The message type goes to the message and header of the declaration; the callers pass "" as strReference.</summary>

@@ -4,16 +4,26 @@ Namespace Global.TradEPermit.UC
     Public Class OutwardUpdate
         Inherits DeclarationRecord
 
-        Public ReadOnly Property Outward As Outward
-        Public ReadOnly Property OutwardUpdate As New DeclarationUpdate
+        Private mobjOutward As Outward
+        Public ReadOnly Property Outward() As Outward
+            Get
+                Return mobjOutward
+            End Get
+        End Property
+        Private mobjOutwardUpdate As New DeclarationUpdate
+        Public ReadOnly Property OutwardUpdate() As DeclarationUpdate
+            Get
+                Return mobjOutwardUpdate
+            End Get
+        End Property
 
         Public Sub New()
-            Outward = New Outward()
+            mobjOutward = New Outward()
         End Sub
 
         Public Sub New(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String)
             MyBase.New(strJobNumber, strCRNumber, strUserID)
-            Outward = New Outward(strJobNumber, strCRNumber, strUserID)
+            mobjOutward = New Outward(strJobNumber, strCRNumber, strUserID)
         End Sub
     End Class
 End Namespace

@@ -3,11 +3,59 @@ Namespace Global.TradEPermit.UC
     Public Class SupportingDocRef
         Inherits PermitRecord
 
-        Public Property CRNumber As String
-        Public Property DocumentID As String
-        Public Property FileName As String
-        Public Property JobNumber As String
-        Public Property SequenceNumber As Integer
-        Public Property UserID As String
+        Private mstrCRNumber As String
+        Public Property CRNumber() As String
+            Get
+                Return mstrCRNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrCRNumber = Value
+            End Set
+        End Property
+        Private mstrDocumentID As String
+        Public Property DocumentID() As String
+            Get
+                Return mstrDocumentID
+            End Get
+            Set(ByVal Value As String)
+                mstrDocumentID = Value
+            End Set
+        End Property
+        Private mstrFileName As String
+        Public Property FileName() As String
+            Get
+                Return mstrFileName
+            End Get
+            Set(ByVal Value As String)
+                mstrFileName = Value
+            End Set
+        End Property
+        Private mstrJobNumber As String
+        Public Property JobNumber() As String
+            Get
+                Return mstrJobNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrJobNumber = Value
+            End Set
+        End Property
+        Private mintSequenceNumber As Integer
+        Public Property SequenceNumber() As Integer
+            Get
+                Return mintSequenceNumber
+            End Get
+            Set(ByVal Value As Integer)
+                mintSequenceNumber = Value
+            End Set
+        End Property
+        Private mstrUserID As String
+        Public Property UserID() As String
+            Get
+                Return mstrUserID
+            End Get
+            Set(ByVal Value As String)
+                mstrUserID = Value
+            End Set
+        End Property
     End Class
 End Namespace

@@ -6,15 +6,87 @@ Namespace Global.TradEPermit.UC
 
         Private mbolMatchMessageType As Boolean
 
-        Public Property JobNumber As String
-        Public Property CRNumber As String
-        Public Property UserID As String
-        Public Property MessageType As String
-        Public Property MessageStatus As String
-        Public Property DateCreated As Date
-        Public Property PermitPrintIndicator As Boolean
-        Public Property ReceivedInterchangeNumber As String
-        Public Property TaskID As String
+        Private mstrJobNumber As String
+        Public Property JobNumber() As String
+            Get
+                Return mstrJobNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrJobNumber = Value
+            End Set
+        End Property
+        Private mstrCRNumber As String
+        Public Property CRNumber() As String
+            Get
+                Return mstrCRNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrCRNumber = Value
+            End Set
+        End Property
+        Private mstrUserID As String
+        Public Property UserID() As String
+            Get
+                Return mstrUserID
+            End Get
+            Set(ByVal Value As String)
+                mstrUserID = Value
+            End Set
+        End Property
+        Private mstrMessageType As String
+        Public Property MessageType() As String
+            Get
+                Return mstrMessageType
+            End Get
+            Set(ByVal Value As String)
+                mstrMessageType = Value
+            End Set
+        End Property
+        Private mstrMessageStatus As String
+        Public Property MessageStatus() As String
+            Get
+                Return mstrMessageStatus
+            End Get
+            Set(ByVal Value As String)
+                mstrMessageStatus = Value
+            End Set
+        End Property
+        Private mdteDateCreated As Date
+        Public Property DateCreated() As Date
+            Get
+                Return mdteDateCreated
+            End Get
+            Set(ByVal Value As Date)
+                mdteDateCreated = Value
+            End Set
+        End Property
+        Private mbolPermitPrintIndicator As Boolean
+        Public Property PermitPrintIndicator() As Boolean
+            Get
+                Return mbolPermitPrintIndicator
+            End Get
+            Set(ByVal Value As Boolean)
+                mbolPermitPrintIndicator = Value
+            End Set
+        End Property
+        Private mstrReceivedInterchangeNumber As String
+        Public Property ReceivedInterchangeNumber() As String
+            Get
+                Return mstrReceivedInterchangeNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrReceivedInterchangeNumber = Value
+            End Set
+        End Property
+        Private mstrTaskID As String
+        Public Property TaskID() As String
+            Get
+                Return mstrTaskID
+            End Get
+            Set(ByVal Value As String)
+                mstrTaskID = Value
+            End Set
+        End Property
 
         Public Sub New()
         End Sub

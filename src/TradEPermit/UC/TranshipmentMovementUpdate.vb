@@ -4,16 +4,26 @@ Namespace Global.TradEPermit.UC
     Public Class TranshipmentMovementUpdate
         Inherits DeclarationRecord
 
-        Public ReadOnly Property TranshipmentMovement As TranshipmentMovement
-        Public ReadOnly Property TranshipmentMovementUpdate As New DeclarationUpdate
+        Private mobjTranshipmentMovement As TranshipmentMovement
+        Public ReadOnly Property TranshipmentMovement() As TranshipmentMovement
+            Get
+                Return mobjTranshipmentMovement
+            End Get
+        End Property
+        Private mobjTranshipmentMovementUpdate As New DeclarationUpdate
+        Public ReadOnly Property TranshipmentMovementUpdate() As DeclarationUpdate
+            Get
+                Return mobjTranshipmentMovementUpdate
+            End Get
+        End Property
 
         Public Sub New()
-            TranshipmentMovement = New TranshipmentMovement()
+            mobjTranshipmentMovement = New TranshipmentMovement()
         End Sub
 
         Public Sub New(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String)
             MyBase.New(strJobNumber, strCRNumber, strUserID)
-            TranshipmentMovement = New TranshipmentMovement(strJobNumber, strCRNumber, strUserID)
+            mobjTranshipmentMovement = New TranshipmentMovement(strJobNumber, strCRNumber, strUserID)
         End Sub
     End Class
 End Namespace
