@@ -8,12 +8,60 @@ Namespace Global.TradEConnectUC
     ''' (SEQRANGE_A .. SEQRANGE_U, the account's MailboxTypeForSequence), with the last sequence issued and its date.
     ''' </summary>
     Public Class SequenceNumber
-        Public Property CompanyCRNumber As String = ""
-        Public Property SequenceRangeType As String = ""
-        Public Property PermitStartSequence As Integer
-        Public Property PermitEndSequence As Integer
-        Public Property PermitSequence As Integer
-        Public Property PermitSequenceDate As Date = CalnoRixConstant.MinDate
+        Private mstrCompanyCRNumber As String = ""
+        Public Property CompanyCRNumber() As String
+            Get
+                Return mstrCompanyCRNumber
+            End Get
+            Set(ByVal Value As String)
+                mstrCompanyCRNumber = Value
+            End Set
+        End Property
+        Private mstrSequenceRangeType As String = ""
+        Public Property SequenceRangeType() As String
+            Get
+                Return mstrSequenceRangeType
+            End Get
+            Set(ByVal Value As String)
+                mstrSequenceRangeType = Value
+            End Set
+        End Property
+        Private mintPermitStartSequence As Integer
+        Public Property PermitStartSequence() As Integer
+            Get
+                Return mintPermitStartSequence
+            End Get
+            Set(ByVal Value As Integer)
+                mintPermitStartSequence = Value
+            End Set
+        End Property
+        Private mintPermitEndSequence As Integer
+        Public Property PermitEndSequence() As Integer
+            Get
+                Return mintPermitEndSequence
+            End Get
+            Set(ByVal Value As Integer)
+                mintPermitEndSequence = Value
+            End Set
+        End Property
+        Private mintPermitSequence As Integer
+        Public Property PermitSequence() As Integer
+            Get
+                Return mintPermitSequence
+            End Get
+            Set(ByVal Value As Integer)
+                mintPermitSequence = Value
+            End Set
+        End Property
+        Private mdtePermitSequenceDate As Date = CalnoRixConstant.MinDate
+        Public Property PermitSequenceDate() As Date
+            Get
+                Return mdtePermitSequenceDate
+            End Get
+            Set(ByVal Value As Date)
+                mdtePermitSequenceDate = Value
+            End Set
+        End Property
 
         Public Sub New()
         End Sub
@@ -36,10 +84,26 @@ Namespace Global.TradEConnectUC
         Friend Sub FillFromRow(ByVal drRange As DataRow)
             CompanyCRNumber = CStr(drRange("Company_CR_Number"))
             SequenceRangeType = CStr(drRange("Sequence_Range_Type"))
-            PermitStartSequence = If(IsDBNull(drRange("Permit_Start_Sequence")), 0, CInt(drRange("Permit_Start_Sequence")))
-            PermitEndSequence = If(IsDBNull(drRange("Permit_End_Sequence")), 0, CInt(drRange("Permit_End_Sequence")))
-            PermitSequence = If(IsDBNull(drRange("Permit_Sequence")), 0, CInt(drRange("Permit_Sequence")))
-            PermitSequenceDate = If(IsDBNull(drRange("Permit_Sequence_Date")), CalnoRixConstant.MinDate, CDate(drRange("Permit_Sequence_Date")))
+            If IsDBNull(drRange("Permit_Start_Sequence")) Then
+                PermitStartSequence = 0
+            Else
+                PermitStartSequence = CInt(drRange("Permit_Start_Sequence"))
+            End If
+            If IsDBNull(drRange("Permit_End_Sequence")) Then
+                PermitEndSequence = 0
+            Else
+                PermitEndSequence = CInt(drRange("Permit_End_Sequence"))
+            End If
+            If IsDBNull(drRange("Permit_Sequence")) Then
+                PermitSequence = 0
+            Else
+                PermitSequence = CInt(drRange("Permit_Sequence"))
+            End If
+            If IsDBNull(drRange("Permit_Sequence_Date")) Then
+                PermitSequenceDate = CalnoRixConstant.MinDate
+            Else
+                PermitSequenceDate = CDate(drRange("Permit_Sequence_Date"))
+            End If
         End Sub
 
         Public Sub Save()
