@@ -666,6 +666,7 @@ Partial Public Class frmMain
     Private Sub LoadListOldCurrencyExchangeRate()
         PnlOldCurrencyExchangeRate1.MainProgressBar = TradEConnectProgressBar
         PnlOldCurrencyExchangeRate1.LoadList()
+        PnlOldCurrencyExchangeRate1.CurrencyOldExchangeRateState = True
     End Sub
 
     Private Sub FillComboColumnOldCurrencyExchangeRate()

@@ -244,6 +244,7 @@ Partial Public Class pnlAccount
             Next
 
             Me.lvList.Focus()
+            TmrRefresh.Start()
         Catch ex As Exception
             MessageBox.Show("TradEConnect Error: " & ex.Message & " Error has been logged.", "Account Panel")
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ex)

@@ -388,5 +388,13 @@ Public Class pnlCustomsProcedureCode
         mfrmCustomsProcedureCode = New frmCustomsProcedureCode(mobjCustomsProcedureCode)
         mfrmCustomsProcedureCode.ShowDialog()
     End Sub
+
+    ''' <summary>Opens the edit form on a new record filled from the selected one; saved, it is a new row.</summary>
+    Protected Overrides Sub btnDuplicate_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjCustomsProcedureCode = mobjCustomsProcedureCodeMgr.Item(lvList.SelectedItems(0).Tag).Duplicate()
+        mfrmCustomsProcedureCode = New frmCustomsProcedureCode(mobjCustomsProcedureCode)
+        mfrmCustomsProcedureCode.ShowDialog()
+    End Sub
 #End Region
 End Class

@@ -531,5 +531,13 @@ Public Class pnlHarmoniseSystemCode
         mfrmHarmoniseSystemCode = New HarmoniseSystemCode.frmHarmoniseSystemCode(mobjHarmoniseSystemCode)
         mfrmHarmoniseSystemCode.ShowDialog()
     End Sub
+
+    ''' <summary>Opens the edit form on a new record filled from the selected one; saved, it is a new row.</summary>
+    Protected Overrides Sub btnDuplicate_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjHarmoniseSystemCode = mobjHarmoniseSystemCodeMgr.Item(lvList.SelectedItems(0).Tag).Duplicate()
+        mfrmHarmoniseSystemCode = New HarmoniseSystemCode.frmHarmoniseSystemCode(mobjHarmoniseSystemCode)
+        mfrmHarmoniseSystemCode.ShowDialog()
+    End Sub
 #End Region
 End Class

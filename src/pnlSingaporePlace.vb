@@ -280,5 +280,13 @@ Public Class pnlSingaporePlace
         mfrmSingaporePlace = New TradEConnectUC.SingaporePlace.frmSingaporePlace(mobjSingaporePlace)
         mfrmSingaporePlace.ShowDialog()
     End Sub
+
+    ''' <summary>Opens the edit form on a new record filled from the selected one; saved, it is a new row.</summary>
+    Protected Overrides Sub btnDuplicate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDuplicate.Click
+        If lvList.SelectedItems.Count = 0 Then Exit Sub
+        mobjSingaporePlace = mobjSingaporePlaceMgr.Item(lvList.SelectedItems(0).Tag).Duplicate()
+        mfrmSingaporePlace = New TradEConnectUC.SingaporePlace.frmSingaporePlace(mobjSingaporePlace)
+        mfrmSingaporePlace.ShowDialog()
+    End Sub
 #End Region
 End Class

@@ -2,7 +2,8 @@ Namespace Global.Configuration
 
     ''' <summary>
     ''' The administrator's company configuration: company CR number, names, communication directory and GST rate.
-    ''' OK saves it (a new company) or updates it; CompanyRegistrationNumber is the CR number it ends with.
+    ''' OK saves it (a new company, in place of the first run's blank row) or updates it; CompanyRegistrationNumber is the
+    ''' CR number it ends with.
     ''' </summary>
     Public Class frmSystemConfiguration
         Inherits System.Windows.Forms.Form
@@ -73,6 +74,7 @@ Namespace Global.Configuration
                     .GSTRate = txtGSTRate.Text.Trim
                     If CInt(TradEConnectDC.DBHelper.ExecuteScalar("SELECT COUNT(*) FROM ttec_configuration_code WHERE Company_CR_Number = @p0", .CompanyCRNumber)) = 0 Then
                         .Save()
+                        TradEConnectDC.DBHelper.ExecuteNonQuery("DELETE FROM ttec_configuration_code WHERE Company_CR_Number = @p0", "")
                     Else
                         .Update()
                     End If

@@ -19,8 +19,8 @@ Namespace Global.TradEConnectUC
         End Function
 
         ''' <summary>
-        ''' The edit form of a user profile. A new account takes a password (stored in its encrypted form) and is
-        ''' saved; an edited one is updated. Either way the account reports the change through ObjectChanged.
+        ''' The edit form of a user profile. A new account takes a password (stored upper-cased and encrypted, as the
+        ''' login box compares it) and is saved; an edited one is updated. Either way the account reports the change through ObjectChanged.
         ''' </summary>
         Public Class frmAccount
             Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
@@ -34,7 +34,7 @@ Namespace Global.TradEConnectUC
             Protected Overrides Sub SaveRecord()
                 Dim objAccount As Account = CType(mobjRecord, Account)
                 If mbolNewRecord Then
-                    Dim objPassword As New CalnoRixPassword With {.PasswordToEncrypt = objAccount.Password}
+                    Dim objPassword As New CalnoRixPassword With {.PasswordToEncrypt = UCase(objAccount.Password)}
                     objAccount.Password = objPassword.EncryptPassword()
                     objAccount.PasswordChangeDate = Now
                     objAccount.RegistrationDate = Now

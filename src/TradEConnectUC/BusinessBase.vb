@@ -125,6 +125,18 @@ Namespace Global.TradEConnectUC
             Return True
         End Function
 
+        ''' <summary>A new record filled from this one's row, its key fields blank (the record Duplicate opens).</summary>
+        Public Function Duplicate() As BusinessBase
+            Dim objRecord As BusinessBase = CType(Activator.CreateInstance(Me.GetType()), BusinessBase)
+            Dim objValues As New List(Of Object)
+            objRecord.TableName = mstrTable
+            objRecord.Fill(DBHelper.GetDataTable("SELECT * FROM " & mstrTable & KeyWhere(objValues), objValues.ToArray()).Rows(0))
+            For Each strColumn As String In mstrKeyColumns
+                objRecord.ColumnProperty(strColumn).SetValue(objRecord, "", Nothing)
+            Next
+            Return objRecord
+        End Function
+
         ''' <summary>Inserts this record and reports it added.</summary>
         Public Overridable Sub Save()
             Dim strColumns As List(Of String) = WrittenColumns()
