@@ -207,4 +207,55 @@ Public Class CodePanelTests
             Assert.Equal("user@example.com", lviRow.SubItems(8).Text)
         End Using
     End Sub
+    Private mstrKeys() As String
+
+    ''' <summary>Types the new key (pairs of field, value) into the open edit form and saves it.</summary>
+    Private Sub SaveEditForm(ByVal sender As Object, ByVal e As EventArgs)
+        For Each frmOpen As Form In Application.OpenForms
+            If TypeOf frmOpen Is CalnoRix.Windows.Control.Base.frmCodeMaintenance Then
+                CType(sender, Timer).Stop()
+                For intIndex As Integer = 0 To mstrKeys.Length - 1 Step 2
+                    frmOpen.Controls.Find("txt" & mstrKeys(intIndex), True)(0).Text = mstrKeys(intIndex + 1)
+                Next
+                CType(frmOpen.Controls.Find("btnSave", True)(0), Button).PerformClick()
+                Exit For
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Lists the panel, selects the row and clicks Duplicate; the edit form gets the new key and is saved.</summary>
+    Private Sub Duplicate(ByVal pnlPanel As Object, ByVal strTag As String, ByVal ParamArray strKeys() As String)
+        Dim tmrForm As New Timer
+        mstrKeys = strKeys
+        tmrForm.Interval = 200
+        AddHandler tmrForm.Tick, AddressOf SaveEditForm
+        pnlPanel.CreateControl()
+        pnlPanel.LoadTitle()
+        pnlPanel.LoadList()
+        Row(pnlPanel, strTag).Selected = True
+        tmrForm.Start()
+        CType(pnlPanel.Controls.Find("btnDuplicate", True)(0), Button).PerformClick()
+        tmrForm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub DuplicateSavesANewRowFilledFromTheSelectedOne()
+        Dim strCode As String = NewCode()
+        Dim strCopy As String = NewCode()
+        DBHelper.ExecuteNonQuery("INSERT INTO ttec_harmonise_system_code (Inhouse_Short_Code, HS_Code) VALUES (@p0, '01012100')", strCode)
+        DBHelper.ExecuteNonQuery("INSERT INTO ttec_singapore_place_code (Inhouse_Short_Code, Place_Code, Place_Description) VALUES (@p0, 'X1', 'Jurong')", strCode)
+        DBHelper.ExecuteNonQuery("INSERT INTO ttec_customs_procedure_code_link_hs (Inhouse_Short_Code, AdditionalProcedureCode, CustomsProcedureCode) VALUES (@p0, 'A1', 'C1')", strCode)
+        DBHelper.ExecuteNonQuery("INSERT INTO ttec_customs_processing_code_link_hs (Inhouse_Short_Code, AdditionalProcedureCode, CustomsProcedureCode, ProcessingCodeOne) VALUES (@p0, 'A1', 'C1', 'P01')", strCode)
+        Using pnlHS As New pnlHarmoniseSystemCode, pnlPlace As New pnlSingaporePlace, pnlCustoms As New pnlCustomsProcedureCode
+            Duplicate(pnlHS, strCode, "InhouseShortCode", strCopy)
+            Assert.Equal("01012100", Row(pnlHS, strCopy).SubItems(1).Text)
+            Duplicate(pnlPlace, strCode & "X1", "InhouseShortCode", strCopy, "PlaceCode", "X2")
+            Assert.Equal("Jurong", Row(pnlPlace, strCopy & "X2").SubItems(2).Text)
+            Duplicate(pnlCustoms, strCode & "A1C1", "InhouseShortCode", strCopy, "AdditionalProcedureCode", "A1", "CustomsProcedureCode", "C2")
+            Assert.Equal("P01", Row(pnlCustoms, strCopy & "A1C2").SubItems(5).Text)
+        End Using
+        Assert.Equal("01012100", DBHelper.ExecuteScalar("SELECT HS_Code FROM ttec_harmonise_system_code WHERE Inhouse_Short_Code = @p0", strCopy))
+        Assert.Equal("Jurong", DBHelper.ExecuteScalar("SELECT Place_Description FROM ttec_singapore_place_code WHERE Inhouse_Short_Code = @p0", strCopy))
+        Assert.Equal("P01", DBHelper.ExecuteScalar("SELECT ProcessingCodeOne FROM ttec_customs_processing_code_link_hs WHERE Inhouse_Short_Code = @p0", strCopy))
+    End Sub
 End Class

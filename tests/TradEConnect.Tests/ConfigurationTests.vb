@@ -32,4 +32,26 @@ Public Class ConfigurationTests
         Assert.Equal("8", New ConfigurationDC().LoadRecord(strCRNumber).GSTRate)
         Assert.Contains(New Configurations(True).Cast(Of TradEConnectUC.Configuration)(), Function(c) c.CompanyCRNumber = strCRNumber)
     End Sub
+    <Fact>
+    Public Sub FirstRunConfigurationLeavesOneCompanyRowReadFirst()
+        Dim strCRNumber As String = Guid.NewGuid().ToString("N").Substring(0, 20)
+        Dim objFirst As Configurations
+        Try
+            Using frmConfig As New Global.Configuration.frmSystemConfiguration(New TradEConnectUC.Configuration)
+                Dim txtFields() As System.Windows.Forms.TextBox = frmConfig.Controls.OfType(Of System.Windows.Forms.TextBox)().ToArray()
+                txtFields(0).Text = strCRNumber
+                txtFields(1).Text = "One Company"
+                frmConfig.Show()
+                CType(frmConfig.AcceptButton, System.Windows.Forms.Button).PerformClick()
+            End Using
+            Assert.Equal(0L, DBHelper.ExecuteScalar("SELECT COUNT(*) FROM ttec_configuration_code WHERE Company_CR_Number = @p0", ""))
+            ' frmMain.12's support mail names the first configuration's company.
+            objFirst = New Configurations(True)
+            Assert.NotEqual("", objFirst(0).CompanyName1)
+        Finally
+            ' The other tests read the first run's blank row: it is put back.
+            DBHelper.ExecuteNonQuery("INSERT OR IGNORE INTO ttec_configuration_code (Company_CR_Number, Company_Name_1, Company_Name_2, GST_Rate) VALUES (@p0, @p0, @p0, @p1)", "", "9")
+            DBHelper.ExecuteNonQuery("DELETE FROM ttec_configuration_code WHERE Company_CR_Number = @p0", strCRNumber)
+        End Try
+    End Sub
 End Class

@@ -152,4 +152,47 @@ Public Class ShellTests
         Next
         Assert.Equal(1, AuditCount("CRNumber", strCR, "Deletion By Date"))
     End Sub
+    Private mstrNewUserID As String
+    Private mfrmLogin As frmLogin
+
+    ''' <summary>Types the new account's user ID and lower-case password into User Profile's edit form and saves it.</summary>
+    Private Sub SaveNewAccount(ByVal sender As Object, ByVal e As EventArgs)
+        For Each frmOpen As Form In Application.OpenForms
+            If TypeOf frmOpen Is TradEConnectUC.Account.frmAccount Then
+                CType(sender, Timer).Stop()
+                frmOpen.Controls.Find("txtUserID", True)(0).Text = mstrNewUserID
+                frmOpen.Controls.Find("txtPassword", True)(0).Text = "secret1"
+                CType(frmOpen.Controls.Find("btnSave", True)(0), Button).PerformClick()
+                Exit For
+            End If
+        Next
+    End Sub
+
+    Private Sub CheckSerialKey()
+        CallPrivate(mfrmLogin, "Check_Serial_Key")
+    End Sub
+
+    <Fact>
+    Public Sub AccountAddedInUserProfileLogsInWithItsLowerCasePasswordUpToTheActivationKey()
+        Dim tmrForm As New Timer
+        mstrNewUserID = "L" & Guid.NewGuid().ToString("N").Substring(0, 12).ToUpper()
+        tmrForm.Interval = 200
+        AddHandler tmrForm.Tick, AddressOf SaveNewAccount
+        Using pnlPanel As New pnlAccount
+            pnlPanel.LoadTitle()
+            pnlPanel.LoadList()
+            tmrForm.Start()
+            CType(pnlPanel.Controls.Find("btnAdd", True)(0), Button).PerformClick()
+        End Using
+        tmrForm.Dispose()
+        mfrmLogin = New frmLogin
+        ' The login box upper-cases the keys typed (CharacterCasing); under Mono a Text set in code keeps its case.
+        TypeLogin(mfrmLogin, mstrNewUserID, "SECRET1")
+        mfrmLogin.LoginAccount.UserID = mstrNewUserID
+        mfrmLogin.LoginAccount.LoadRecord()
+        Assert.Equal(Member(mfrmLogin, "strEncryptdPassword"), mfrmLogin.LoginAccount.Password)
+        Assert.Equal(1, AnsweringDialogs(AddressOf CheckSerialKey))
+        Assert.False(Member(mfrmLogin, "bolIsSerialKeyOK"))
+        mfrmLogin.Dispose()
+    End Sub
 End Class
