@@ -20,7 +20,8 @@ Namespace Global.TradEConnectUC
 
         ''' <summary>
         ''' The edit form of a user profile. A new account takes a password (stored upper-cased and encrypted, as the
-        ''' login box compares it) and is saved; an edited one is updated. Either way the account reports the change through ObjectChanged.
+        ''' login box compares it) and is saved; an edited one is updated. Either way the account reports the change
+        ''' through ObjectChanged.
         ''' </summary>
         Public Class frmAccount
             Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance

@@ -32,6 +32,7 @@ Public Class ConfigurationTests
         Assert.Equal("8", New ConfigurationDC().LoadRecord(strCRNumber).GSTRate)
         Assert.Contains(New Configurations(True).Cast(Of TradEConnectUC.Configuration)(), Function(c) c.CompanyCRNumber = strCRNumber)
     End Sub
+
     <Fact>
     Public Sub FirstRunConfigurationLeavesOneCompanyRowReadFirst()
         Dim strCRNumber As String = Guid.NewGuid().ToString("N").Substring(0, 20)

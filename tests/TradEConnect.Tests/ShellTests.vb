@@ -152,6 +152,7 @@ Public Class ShellTests
         Next
         Assert.Equal(1, AuditCount("CRNumber", strCR, "Deletion By Date"))
     End Sub
+
     Private mstrNewUserID As String
     Private mfrmLogin As frmLogin
 
