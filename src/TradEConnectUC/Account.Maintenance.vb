@@ -19,8 +19,9 @@ Namespace Global.TradEConnectUC
         End Function
 
         ''' <summary>
-        ''' The edit form of a user profile. A new account takes a password (stored in its encrypted form) and is
-        ''' saved; an edited one is updated. Either way the account reports the change through ObjectChanged.
+        ''' The edit form of a user profile. A new account takes a password (stored upper-cased and encrypted, as the
+        ''' login box compares it) and is saved; an edited one is updated. Either way the account reports the change
+        ''' through ObjectChanged.
         ''' </summary>
         Public Class frmAccount
             Inherits CalnoRix.Windows.Control.Base.frmCodeMaintenance
@@ -44,7 +45,7 @@ Namespace Global.TradEConnectUC
                 Dim objAccount As Account = CType(mobjRecord, Account)
                 If mbolNewRecord Then
                     Dim objPassword As New CalnoRixPassword
-                    objPassword.PasswordToEncrypt = objAccount.Password
+                    objPassword.PasswordToEncrypt = UCase(objAccount.Password)
                     objAccount.Password = objPassword.EncryptPassword()
                     objAccount.PasswordChangeDate = Now
                     objAccount.RegistrationDate = Now
