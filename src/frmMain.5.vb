@@ -98,6 +98,7 @@ Partial Public Class frmMain
         Dim sp As New frmSplashScreen
         sp.Show()   'show your splash screen
         sp.Update() 'update in case main code takes too long
+        Application.DoEvents() 'let the splash paint before the wait (Mono draws it only from its paint messages)
         ' This sleep blocks the UI thread for two seconds, so nothing else in the load runs until
         ' the splash closes.
         System.Threading.Thread.Sleep(2000) 'close sp after 2000ms = 2 seconds
