@@ -36,7 +36,10 @@ Partial Public Class frmMain
             objReports.Write_Audit_Trail(sbarPanCRNumber.Text, sbarPanUserID.Text, "Technical Support", "Selected Technical Support" & sbarPanUserID.Text)
             objReports = Nothing
 
-            ofrmReportErrors.ShowDialog()
+            ' A saved report goes to support through the program's support mail.
+            If ofrmReportErrors.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                SendEmailToSupport("TradEConnect Error Report", ofrmReportErrors.Report)
+            End If
 
         Catch exError As Exception
             Me.Cursor = System.Windows.Forms.Cursors.Default

@@ -435,9 +435,10 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Does nothing when no account is loaded. The account is reloaded by user ID so the e-mail
     ''' carries the current record. Every failure is swallowed, and the confirmation box appears
-    ''' only after Send succeeds.
+    ''' only after Send succeeds. Technical Support's error report goes the same way under its own
+    ''' subject, its text after the account's details.
     ''' </summary>
-    Private Sub SendEmailToSupport()
+    Private Sub SendEmailToSupport(Optional ByVal strSubject As String = "TradEConnect Live Support Started", Optional ByVal strReport As String = "")
         Dim message As New System.Net.Mail.MailMessage
         Dim CompanyName As String
         Dim strCRNumber As String
@@ -482,12 +483,12 @@ Partial Public Class frmMain
                         .IsBodyHtml = False
                         .To.Add("helpdesk@vendor.example")
                         .From = New System.Net.Mail.MailAddress("customer@vendor.example")
-                        .Subject = "TradEConnect Live Support Started Customer ID : " & GetClientId().ToString
+                        .Subject = strSubject & " Customer ID : " & GetClientId().ToString
                         ' {0} is the line break, and {1} to {10} follow the argument order.
                         ' The client ID is read from the registry again here, as it is for the
                         ' subject.
                         strBody = String.Format("Sub : {1}{0} ---------- {2}{0} CRNumber : {3}{0} Company Name : {4}{0} User Name : {5}{0} User ID : {6}{0} MailBox ID : {7}{0} TelephoneNumber : {8}{0} ------------{9}{0} Live Support Customer ID : {10}{0}", ControlChars.NewLine, strSub, strEmptyenter, strCRNumber, CompanyName, strCompany_Name, strUserID, strMailboxID, strTelephoneNumber, strEmptyenter, GetClientId().ToString())
-                        .Body = strBody
+                        .Body = strBody & strReport
 
                     End With
 

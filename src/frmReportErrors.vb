@@ -12,6 +12,8 @@ Public Class frmReportErrors
     Private txtDescription As New TextBox With {.Multiline = True, .ScrollBars = ScrollBars.Vertical}
     Private WithEvents btnSave As New Button
     Private WithEvents btnClose As New Button
+    ''' <summary>The text of the saved report, which frmMain sends to support.</summary>
+    Public Report As String = ""
 
     Public Sub New()
         Text = "iTradeConnect - Report Errors"
@@ -55,7 +57,9 @@ Public Class frmReportErrors
 
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
         Try
-            MessageBox.Show("The report was saved as " & SaveReport() & "." & vbCrLf & "Please send it to " & pstrAppCompanyEmail & ".", _
+            Dim strFile As String = SaveReport()
+            Report = File.ReadAllText(strFile)
+            MessageBox.Show("The report was saved as " & strFile & "." & vbCrLf & "It is sent to our Technical Support Team.", _
                 Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
             DialogResult = Windows.Forms.DialogResult.OK
         Catch ex As Exception
