@@ -1,5 +1,6 @@
-' Stands in for the mail server the program sends through (mail.vendor.example:25, Instant Live Support): a loopback
-' SMTP sink that accepts every message and saves it, envelope first, as <folder>/<yyyyMMdd-HHmmss-fff>.eml.
+' Stands in for the mail server the program sends through (mail.vendor.example:25, Instant Live Support and Technical
+' Support's error report): a loopback SMTP sink that accepts every message and saves it, envelope first, as
+' <folder>/<yyyyMMdd-HHmmss-fff>.eml.
 ' Usage: mono MailSink.exe <folder> [port, default 2525]
 Imports System.IO
 Imports System.Net
