@@ -10,8 +10,6 @@ Namespace Global.TradEConnectDC
     ''' Values are bound in order to the parameters @p0, @p1, ... of the SQL text.
     ''' </summary>
     Public Class DBHelper
-        Private Shared ReadOnly mobjEnsureLock As New Object()
-
         Public Shared Function OpenConnection() As IDbConnection
             Dim strType As String = CalnoRixRegReader.getDatabaseType()
             Dim objConn As IDbConnection
@@ -71,15 +69,9 @@ Namespace Global.TradEConnectDC
 
         ''' <summary>
         ''' Creates the SQLite database file from the shipped script Database\tecsystem.sql when the file is missing.
-        ''' Returns False when the database can't be opened. One caller at a time, so that no one reads a half-made file.
+        ''' Returns False when the database can't be opened.
         ''' </summary>
         Public Shared Function EnsureDatabase() As Boolean
-            SyncLock mobjEnsureLock
-                Return EnsureDatabaseFile()
-            End SyncLock
-        End Function
-
-        Private Shared Function EnsureDatabaseFile() As Boolean
             Dim strType As String = CalnoRixRegReader.getDatabaseType()
             If strType = CalnoRixConstant.DatabaseType.SQLite Then
                 Dim strFile As String = CalnoRixRegReader.getDatabaseDirectory() & CalnoRixRegReader.getDatabaseName() & ".db3"

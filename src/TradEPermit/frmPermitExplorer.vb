@@ -35,7 +35,7 @@ Namespace Global.TradEPermit
                 frmDeclaration.MailboxID = DisplayMailboxID
                 frmDeclaration.MessageType = strMessageType
                 frmDeclaration.Bind_Controls()
-                ShowDeclaration(frmDeclaration)
+                frmDeclaration.ShowDialog()
             End Using
             Bind_Controls()
         End Sub
@@ -55,9 +55,6 @@ Namespace Global.TradEPermit
             Bind_Controls()
             Return strJobNumber
         End Function
-
-        ''' <summary>Shows a declaration form modally (tests put a stand-in for the user here).</summary>
-        Public Shared ShowDeclaration As Action(Of frmPermitDeclaration) = Sub(f) f.ShowDialog()
 
         ''' <summary>The UC object of a message, read from the database: XXXDEC/PMT/DCI the declaration, XXXUPD/UPT the update.</summary>
         Public Shared Function LoadDeclaration(ByVal strJobNumber As String, ByVal strCRNumber As String, ByVal strUserID As String, ByVal strMessageType As String) As Object

@@ -70,12 +70,5 @@ Namespace Global.TradEPermit
                 Return CType(dgvList.CurrentRow.DataBoundItem, DataRowView).Row
             End Get
         End Property
-
-        ''' <summary>Chooses the row of a job number (as a click on it does).</summary>
-        Public Sub SelectJob(ByVal strJobNumber As String)
-            For Each objRow As DataGridViewRow In dgvList.Rows
-                If CStr(objRow.Cells("Job_Number").Value) = strJobNumber Then dgvList.CurrentCell = objRow.Cells(0)
-            Next
-        End Sub
     End Class
 End Namespace

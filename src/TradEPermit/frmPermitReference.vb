@@ -47,7 +47,7 @@ Namespace Global.TradEPermit
                 frmUpdate.MailboxID = DisplayMailboxID
                 frmUpdate.MessageType = strMessageType
                 frmUpdate.Bind_Controls()
-                frmPermitExplorer.ShowDeclaration(frmUpdate)
+                frmUpdate.ShowDialog()
             End Using
             Return objUpdate
         End Function

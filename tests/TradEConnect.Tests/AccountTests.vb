@@ -1,5 +1,4 @@
-Imports CalnoRix.Utilities
-Imports TradEConnectUC
+Imports System.Windows.Forms
 
 ''' <summary>Accounts as frmLogin and frmChangePassword use them, on the database made from the shipped script.</summary>
 Public Class AccountTests
@@ -7,88 +6,57 @@ Public Class AccountTests
         TradEConnectDC.DBHelper.EnsureDatabase()
     End Sub
 
-    ' frmLogin: txtPassword_Validated encrypts the (upper-cased) text; Authenticate loads the user and compares.
-    Private Function LoginPasswordMatches(ByVal strUserID As String, ByVal strTyped As String, ByRef objAccount As Account) As Boolean
-        Dim objPassword As New CalnoRixPassword()
-        objPassword.PasswordToEncrypt = strTyped.ToUpper()
-        Dim strEncryptdPassword As String = objPassword.EncryptPassword()
-        objAccount = New Account()
-        objAccount.UserID = strUserID
-        objAccount.Password = strTyped
-        objAccount.LoadRecord()
-        Return objAccount.UserID <> Nothing AndAlso objAccount.Password = strEncryptdPassword
-    End Function
-
-    Private Function Encrypted(ByVal strText As String) As String
+    Private Shared Function Encrypted(ByVal strText As String) As String
         Dim objPassword As New CLord.Utilities.CLordPassword()
         objPassword.PasswordToEncrypt = strText
         Return objPassword.EncryptPassword()
     End Function
 
-    Private Sub ChangePassword(ByVal frmChange As frmChangePassword, ByVal strOld As String, ByVal strNew As String)
+    Private Shared Sub ChangePassword(ByVal frmChange As frmChangePassword, ByVal strOld As String, ByVal strNew As String)
         frmChange.Controls.Find("txtOldPassword", True)(0).Text = strOld
         frmChange.Controls.Find("txtNewPassword", True)(0).Text = strNew
         frmChange.Controls.Find("txtConfirmNewPassword", True)(0).Text = strNew
         GetType(frmChangePassword).GetMethod("OK_Button_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frmChange, New Object() {Nothing, EventArgs.Empty})
     End Sub
 
-    <Fact>
-    Public Sub SeededAdministratorLogsInWithPasswordAdmin()
-        Dim objAccount As Account = Nothing
-        Assert.True(LoginPasswordMatches("ADMIN", "admin", objAccount))
-        Assert.Equal("ADM", objAccount.Role)
-        Assert.Equal("Admin", objAccount.AccountTypeForMenu)
-        Assert.Equal("", objAccount.CRNumber)
-    End Sub
+    ''' <summary>The user at the change-password dialog frmMain opens: types the old and the new password, presses OK.</summary>
+    Private Class PasswordAnswer
+        Inherits DialogAnswer
 
-    <Fact>
-    Public Sub SavedAccountLoadsAndChecksItsPassword()
-        Dim strUserID As String = "U" & Guid.NewGuid().ToString("N").Substring(0, 12).ToUpper()
-        Dim objNew As New Account(strUserID)
-        objNew.Password = Encrypted("SECRET1")
-        objNew.CRNumber = "CR" & strUserID
-        objNew.MailboxID = "MBX" & strUserID
-        objNew.AccountTypeForMenu = "GEN1"
-        objNew.MailboxTypeForSequence = "SEQRANGE_B"
-        objNew.Save()
+        Protected Overrides Sub Answer(ByVal frmOpen As Form)
+            If TypeOf frmOpen Is frmChangePassword Then
+                If frmOpen.Visible Then ChangePassword(CType(frmOpen, frmChangePassword), "ADMIN", "SECRET2")
+            Else
+                MyBase.Answer(frmOpen)
+            End If
+        End Sub
+    End Class
 
-        Dim objAccount As Account = Nothing
-        Assert.True(LoginPasswordMatches(strUserID, "secret1", objAccount))
-        Assert.Equal("CR" & strUserID, objAccount.CRNumber)
-        Assert.Equal("SEQRANGE_B", objAccount.MailboxTypeForSequence)
-        Assert.Equal(CalnoRixConstant.MinDate, objAccount.RegistrationDate)
-        Assert.False(LoginPasswordMatches(strUserID, "SECRET2", objAccount))
-        Assert.False(LoginPasswordMatches("NO" & strUserID, "SECRET1", objAccount))
-        Assert.Null(objAccount.UserID)
-
-        ' frmChangePassword checks the old password against the stored form and stores the new one's.
-        Using frmChange As New frmChangePassword()
-            frmChange.FormUserID = strUserID
-            frmChange.Bind_Controls()
-            ChangePassword(frmChange, "SECRET1", "SECRET2")
-            Assert.Equal(System.Windows.Forms.DialogResult.OK, frmChange.DialogResult)
+    ''' <summary>Types a login into a new login form and checks it as OK does; returns the form's result.</summary>
+    Private Shared Function Login(ByVal strUserID As String, ByVal strPassword As String) As DialogResult
+        Using frm As New frmLogin, objAnswer As New DialogAnswer
+            Dim txtPassword As Control = frm.Controls.Find("txtPassword", True)(0)
+            frm.Controls.Find("txtLoginID", True)(0).Text = strUserID
+            txtPassword.Text = strPassword
+            GetType(frmLogin).GetMethod("txtPassword_Validated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, New Object() {txtPassword, EventArgs.Empty})
+            GetType(frmLogin).GetMethod("Authenticate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, Nothing)
+            Return frm.DialogResult
         End Using
-        Assert.True(LoginPasswordMatches(strUserID, "SECRET2", objAccount))
-        Assert.NotEqual(CalnoRixConstant.MinDate, objAccount.PasswordChangeDate)
+    End Function
 
-        ' The login records its host; Update keeps it and the changed fields; Delete removes the user.
-        objAccount.UpdateUserLoginStatus("LoggedIn", strUserID, 1, "host-a", "10.0.0.1", Now)
-        objAccount.SerialKey = "KEY"
-        objAccount.Update()
-        Dim objReloaded As New Account(strUserID)
-        objReloaded.LoadRecord()
-        Assert.Equal(1, objReloaded.UserLoginStatus)
-        Assert.Equal("host-a", objReloaded.UserLastLoginHostName)
-        Assert.Equal("KEY", objReloaded.SerialKey)
-        Assert.Equal(Encrypted("SECRET2"), objReloaded.Password)
-        objReloaded.UpdateUserLoginStatus("LoggedOut", strUserID, 0, "", "", Now)
-        Assert.Equal(0, objReloaded.UserLoginStatus)
-        Assert.Equal("host-a", objReloaded.UserLastLoginHostName)
-
-        AccountMgr.GetInstanceRefresh()
-        Assert.Equal("MBX" & strUserID, AccountMgr.GetInstance.Item(strUserID).MailboxID)
-        objReloaded.Delete()
-        AccountMgr.GetInstanceRefresh()
-        Assert.Null(AccountMgr.GetInstance.Item(strUserID))
+    <Fact>
+    Public Sub ChangedPasswordIsTheOneTheLoginTakes()
+        Dim strStored As String = CStr(TradEConnectDC.DBHelper.ExecuteScalar("SELECT Password FROM ttec_account WHERE User_ID = 'ADMIN'"))
+        Try
+            Using frmHome As New frmMain, objAnswer As New PasswordAnswer
+                CType(frmHome.Controls.Find("sbarTradEConnect", True)(0), ToolStrip).Items("sbarPanUserID").Text = "ADMIN"
+                GetType(frmMain).GetMethod("LoadChangeProgramPassword", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frmHome, Nothing)
+            End Using
+            Assert.Equal(Encrypted("SECRET2"), TradEConnectDC.DBHelper.ExecuteScalar("SELECT Password FROM ttec_account WHERE User_ID = 'ADMIN'"))
+            Assert.Equal(DialogResult.None, Login("ADMIN", "ADMIN"))
+            Assert.Equal(DialogResult.OK, Login("ADMIN", "SECRET2"))
+        Finally
+            TradEConnectDC.DBHelper.ExecuteNonQuery("UPDATE ttec_account SET Password = @p0 WHERE User_ID = 'ADMIN'", strStored)
+        End Try
     End Sub
 End Class

@@ -13,6 +13,15 @@ Public Class ArchiveRestoreTests
         Return CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM " & strTable & " WHERE Job_Number = @p0 AND CR_Number = @p1", strJob, strCR))
     End Function
 
+    Private Shared Function Refused(ByVal frmRestore As frmRetsore, ByVal strFile As String) As Boolean
+        Try
+            frmRestore.RestoreArchive(strFile)
+        Catch ex As CalnoRixException
+            Return True
+        End Try
+        Return False
+    End Function
+
     Public Sub New()
         DBHelper.EnsureDatabase()
     End Sub
@@ -25,14 +34,18 @@ Public Class ArchiveRestoreTests
         AddDeclaration("OLD1", strCR, #1/1/2000#)
         AddDeclaration("NEW1", strCR, Now)
 
-        Dim frmArchive As New frmArchive With {.DisplayCRNumber = strCR, .DisplayUserID = "U1"}
+        Dim frmArchive As New frmArchive
+        frmArchive.DisplayCRNumber = strCR
+        frmArchive.DisplayUserID = "U1"
         Assert.Equal(1, frmArchive.ArchiveDeclarations(#1/1/2001#, strFolder, strFile))
         Assert.True(File.Exists(strFile))
         Assert.Equal(0, Rows("ttec_ted_trade_net_message", "OLD1", strCR) + Rows("ttec_ted_header", "OLD1", strCR))
         Assert.Equal(2, Rows("ttec_ted_trade_net_message", "NEW1", strCR) + Rows("ttec_ted_header", "NEW1", strCR))
         Assert.Equal(1, CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM ttec_audit_trail WHERE CRNumber = @p0 AND Module_Name = 'Archive'", strCR)))
 
-        Dim frmRestore As New frmRetsore With {.DisplayCRNumber = strCR, .DisplayUserID = "U1"}
+        Dim frmRestore As New frmRetsore
+        frmRestore.DisplayCRNumber = strCR
+        frmRestore.DisplayUserID = "U1"
         Assert.Equal(1, frmRestore.RestoreArchive(strFile))
         Assert.Equal(1, Rows("ttec_ted_header", "OLD1", strCR))
         Assert.Equal(#1/1/2000#, CDate(DBHelper.ExecuteScalar("SELECT Date_Created FROM ttec_ted_trade_net_message WHERE Job_Number = 'OLD1' AND CR_Number = @p0", strCR)))
@@ -51,7 +64,7 @@ Public Class ArchiveRestoreTests
         dsOther.WriteXml(strOther, XmlWriteMode.WriteSchema)
 
         Dim frmRestore As New frmRetsore
-        Assert.Throws(Of CalnoRixException)(Function() frmRestore.RestoreArchive(strText))
-        Assert.Throws(Of CalnoRixException)(Function() frmRestore.RestoreArchive(strOther))
+        Assert.True(Refused(frmRestore, strText))
+        Assert.True(Refused(frmRestore, strOther))
     End Sub
 End Class

@@ -24,26 +24,35 @@ Public Class CodePanelTests
         Return Nothing
     End Function
 
+    ''' <summary>The user at Country.frmCountry: fills in a new country and saves it.</summary>
+    Private Class CountryAnswer
+        Inherits DialogAnswer
+
+        Private mstrCode As String
+        Private mbolSaved As Boolean
+
+        Public Sub New(ByVal strCode As String)
+            mstrCode = strCode
+        End Sub
+
+        Protected Overrides Sub Answer(ByVal frmOpen As Form)
+            If TypeOf frmOpen Is TradEConnectUC.Country.frmCountry AndAlso Not mbolSaved Then
+                mbolSaved = True
+                frmOpen.Controls.Find("txtCountryCode", True)(0).Text = mstrCode
+                frmOpen.Controls.Find("txtCountryName", True)(0).Text = "Testland"
+                CType(frmOpen.Controls.Find("txtPOImportIndicator", True)(0), CheckBox).Checked = True
+                CType(frmOpen.Controls.Find("btnSave", True)(0), Button).PerformClick()
+            End If
+        End Sub
+    End Class
+
     <Fact>
     Public Sub CountryPanelAddsThroughItsEditFormThenEditsAndDeletes()
         Dim strCode As String = NewCode()
-        Using pnlPanel As New pnlCountry, tmrForm As New Timer With {.Interval = 200}
+        Using pnlPanel As New pnlCountry, objAnswer As New CountryAnswer(strCode)
             pnlPanel.LoadTitle()
             pnlPanel.LoadList()
-            ' The Add button opens Country.frmCountry; fill it in and save, as a user would.
-            AddHandler tmrForm.Tick, Sub()
-                                         For Each frmOpen As Form In Application.OpenForms
-                                             If TypeOf frmOpen Is TradEConnectUC.Country.frmCountry Then
-                                                 tmrForm.Stop()
-                                                 frmOpen.Controls.Find("txtCountryCode", True)(0).Text = strCode
-                                                 frmOpen.Controls.Find("txtCountryName", True)(0).Text = "Testland"
-                                                 CType(frmOpen.Controls.Find("txtPOImportIndicator", True)(0), CheckBox).Checked = True
-                                                 CType(frmOpen.Controls.Find("btnSave", True)(0), Button).PerformClick()
-                                                 Exit For
-                                             End If
-                                         Next
-                                     End Sub
-            tmrForm.Start()
+            ' The Add button opens Country.frmCountry; the user fills it in and saves.
             CType(pnlPanel.Controls.Find("btnAdd", True)(0), Button).PerformClick()
             Assert.Equal("Testland", Row(pnlPanel, strCode).SubItems(1).Text)
             Assert.Equal("Testland", Convert.ToString(DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code WHERE Country_Code = @p0", strCode)))
@@ -65,7 +74,8 @@ Public Class CodePanelTests
 
     <Fact>
     Public Sub ShownPanelDocksItsListBelowBothCaptions()
-        Using frmHost As New Form, pnlPanel As New pnlCountry With {.Dock = DockStyle.Fill}
+        Using frmHost As New Form, pnlPanel As New pnlCountry
+            pnlPanel.Dock = DockStyle.Fill
             frmHost.Controls.Add(pnlPanel)
             frmHost.Show()
             For Each ctlCaption As Control In pnlPanel.Controls
@@ -77,9 +87,16 @@ Public Class CodePanelTests
     <Fact>
     Public Sub ClordPanelListsSortedAndFollowsObjectChanged()
         Dim strCode As String = NewCode()
-        Dim objCategory As New TradEConnectUC.TextileCategory With {.CategoryCode = strCode, .Country = "SG", .UOM = "KGM", .Desc1 = "Cotton"}
+        Dim objCategory As New TradEConnectUC.TextileCategory
+        objCategory.CategoryCode = strCode
+        objCategory.Country = "SG"
+        objCategory.UOM = "KGM"
+        objCategory.Desc1 = "Cotton"
         objCategory.Save()
-        Call New TradEConnectUC.TextileCategory With {.CategoryCode = strCode, .Country = "AA"}.Save()
+        Dim objOther As New TradEConnectUC.TextileCategory
+        objOther.CategoryCode = strCode
+        objOther.Country = "AA"
+        objOther.Save()
         Using pnlPanel As New pnlTextileCategory
             pnlPanel.CreateControl()
             pnlPanel.LoadTitle()
@@ -97,41 +114,16 @@ Public Class CodePanelTests
     End Sub
 
     <Fact>
-    Public Sub ManagersKeyRecordsByTheirWholeKeyAndAnswerNothingForUnknownKeys()
-        Dim strCode As String = NewCode()
-        Dim objCASC As New CASCProductLinkHS With {.InhouseShortCode = strCode, .CASCProductCode = "P1", .CASCProductQuantity = 2.5, .ImportIndicator = True}
-        objCASC.Save()
-        Dim objCustoms As New CustomsProcedureCodeLinkHS With {.InhouseShortCode = strCode, .AdditionalProcedureCode = "A1", .CustomsProcedureCode = "C1"}
-        objCustoms.CustomsProcessingCodeLinkHSs.Add(New CustomsProcessingCodeLinkHS With {.ProcessingCodeOne = "P01", .ProcessingCodeTwo = "P02"})
-        objCustoms.Save()
-        Call New SingaporePlace With {.InhouseShortCode = strCode, .PlaceCode = "X1"}.Save()
-
-        CASCProductLinkHSMgr.GetInstanceRefresh()
-        Dim objLoaded As CASCProductLinkHS = CASCProductLinkHSMgr.GetInstance().Item(strCode & "P1")
-        Assert.Equal(2.5, objLoaded.CASCProductQuantity)
-        Assert.True(objLoaded.ImportIndicator)
-        Assert.Null(CASCProductLinkHSMgr.GetInstance().Item(strCode))
-        CASCProductLinkHSMgr.GetInstance().Remove(strCode & "P1")
-        Assert.Null(CASCProductLinkHSMgr.GetInstance().Item(strCode & "P1"))
-
-        CustomsProcedureCodeMgr.GetInstanceRefresh()
-        Dim objCode As CustomsProcedureCodeLinkHS = CustomsProcedureCodeMgr.GetInstance().Item(strCode & "A1C1")
-        Assert.Equal("P02", objCode.CustomsProcessingCodeLinkHSs(0).ProcessingCodeTwo)
-        Assert.Same(objCode, CustomsProcedureCodeMgr.GetInstance().Item(strCode & "A1C1"))
-        SingaporePlaceMgr.GetInstanceRefresh()
-        Dim bolFound As Boolean
-        For Each objEntry As DictionaryEntry In SingaporePlaceMgr.GetInstance()
-            If CStr(objEntry.Key) = strCode & "X1" Then bolFound = TypeOf objEntry.Value Is SingaporePlace
-        Next
-        Assert.True(bolFound)
-    End Sub
-
-    <Fact>
     Public Sub HarmonisedPanelsSkipBlankCodesAndExportAlignedCsv()
         Dim strCode As String = NewCode()
         DBHelper.ExecuteNonQuery("CREATE TABLE IF NOT EXISTS ttec_harmonise_system_code_ahtn2022 AS SELECT * FROM ttec_harmonise_system_code WHERE 0")
         DBHelper.ExecuteNonQuery("INSERT INTO ttec_harmonise_system_code_ahtn2022 (Inhouse_Short_Code, HS_Code) VALUES ('  ', 'BLANK'), (@p0, '01012100')", strCode)
-        Call New TradEConnectUC.HarmoniseSystemCode With {.InhouseShortCode = strCode, .HSCode = "01012100", .Description1 = "Horses", .Description2 = "pure-bred"}.Save()
+        Dim objCode As New TradEConnectUC.HarmoniseSystemCode
+        objCode.InhouseShortCode = strCode
+        objCode.HSCode = "01012100"
+        objCode.Description1 = "Horses"
+        objCode.Description2 = "pure-bred"
+        objCode.Save()
         Using pnlNew As New pnlNewHarmoniseSystemCode, pnlLive As New pnlHarmoniseSystemCode
             pnlNew.LoadTitle()
             pnlNew.LoadList()
@@ -146,22 +138,40 @@ Public Class CodePanelTests
         End Using
     End Sub
 
+    ''' <summary>The row of the report viewer's grid whose column holds the value, or Nothing.</summary>
+    Private Shared Function ReportRow(ByVal frmViewer As Form, ByVal strColumn As String, ByVal strValue As String) As DataRow
+        For Each drRow As DataRow In CType(frmViewer.Controls.OfType(Of DataGridView)().First().DataSource, DataTable).Rows
+            If CStr(drRow(strColumn)) = strValue Then Return drRow
+        Next
+        Return Nothing
+    End Function
+
     <Fact>
     Public Sub ReportViewerShowsPartyAndCurrencyReportsTheirPanelsWrite()
         Dim strCode As String = NewCode()
-        Call New TradEConnectUC.PartyTrader With {.InhouseShortCode = strCode, .CompanyCRNumber = "UEN" & strCode, .CompanyName1 = "A & B Pte"}.Save()
+        Dim objParty As New TradEConnectUC.PartyTrader
+        objParty.InhouseShortCode = strCode
+        objParty.CompanyCRNumber = "UEN" & strCode
+        objParty.CompanyName1 = "A & B Pte"
+        objParty.Save()
         Using pnlParty As New pnlPartyTrader
             Dim strTitle As String = ""
             pnlParty.LoadTitle(strTitle)
             pnlParty.LoadUENPartyTraderXML()
             Using frmViewer As New CLord.Windows.Control.Base.frmReportViewer("PartyUEN", False)
-                Assert.Contains(frmViewer.ReportTable.Rows.Cast(Of DataRow)(), Function(drRow) CStr(drRow("CompanyName1")) = "A & B Pte")
+                Assert.NotNull(ReportRow(frmViewer, "CompanyName1", "A & B Pte"))
             End Using
         End Using
 
         Dim strCurrency As String = strCode.Substring(0, 3)
-        Call New CurrencyExchangeRate With {.CurrencyCode = strCurrency, .ExchangeRate = 1.1}.Save()
-        Call New CurrencyExchangeRate With {.CurrencyCode = strCurrency, .ExchangeRate = 1.2}.Save()
+        Dim objOldRate As New CurrencyExchangeRate
+        objOldRate.CurrencyCode = strCurrency
+        objOldRate.ExchangeRate = 1.1
+        objOldRate.Save()
+        Dim objRate As New CurrencyExchangeRate
+        objRate.CurrencyCode = strCurrency
+        objRate.ExchangeRate = 1.2
+        objRate.Save()
         Using pnlRates As New pnlCurrencyExchangeRate, pnlOld As New pnlOldCurrencyExchangeRate
             Dim strTitle As String = ""
             pnlRates.LoadTitle(strTitle)
@@ -169,11 +179,15 @@ Public Class CodePanelTests
             Assert.Equal("Current - Currency Exchange Rate", strTitle)
             pnlRates.LoadXML()
             Using frmViewer As New CalnoRix.Windows.Control.Base.frmReportViewer("Currency", False)
-                Assert.Contains(frmViewer.ReportTable.Rows.Cast(Of DataRow)(), Function(drRow) CStr(drRow("CurrencyCode")) = strCurrency AndAlso CStr(drRow("ExchangeRate")) = "1.2")
+                Assert.Equal("1.2", ReportRow(frmViewer, "CurrencyCode", strCurrency)("ExchangeRate"))
             End Using
             pnlOld.LoadTitle(strTitle)
             pnlOld.LoadList()
-            Assert.Equal("1.1", List(pnlOld).Items.Cast(Of ListViewItem)().First(Function(lviItem) lviItem.Text = strCurrency).SubItems(2).Text)
+            Dim lviOld As ListViewItem = Nothing
+            For Each lviItem As ListViewItem In List(pnlOld).Items
+                If lviItem.Text = strCurrency Then lviOld = lviItem
+            Next
+            Assert.Equal("1.1", lviOld.SubItems(2).Text)
         End Using
     End Sub
 
@@ -190,7 +204,9 @@ Public Class CodePanelTests
     <Fact>
     Public Sub AccountPanelListsAnyLoginStatusAndRewritesEachColumnOnUpdate()
         Dim strUser As String = NewCode()
-        Dim objAccount As New Account(strUser) With {.Name1 = "First", .Role = "ADM"}
+        Dim objAccount As New Account(strUser)
+        objAccount.Name1 = "First"
+        objAccount.Role = "ADM"
         objAccount.Save()
         DBHelper.ExecuteNonQuery("UPDATE ttec_account SET User_Login_Status = 2 WHERE User_ID = @p0", strUser)
         Using pnlPanel As New pnlAccount

@@ -15,7 +15,11 @@ Public Class CodeUpdatesLiveTests
         Dim intPort As Integer = CType(objPort.LocalEndpoint, IPEndPoint).Port
         objPort.Stop()
         Dim strExe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "WebHost", "bin", "Debug", "net48", "WebHost.exe"))
-        Dim objHost As Process = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ """ & CodeUpdatesTests.DataFile("") & """ " & intPort) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        Dim objStart As New ProcessStartInfo("mono", """" & strExe & """ """ & CodeUpdatesTests.DataFile("") & """ " & intPort)
+        objStart.UseShellExecute = False
+        objStart.RedirectStandardOutput = True
+        objStart.RedirectStandardError = True
+        Dim objHost As Process = Process.Start(objStart)
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & intPort)
         For intTry As Integer = 1 To 50
             Try

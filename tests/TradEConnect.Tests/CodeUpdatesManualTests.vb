@@ -47,7 +47,10 @@ Public Class CodeUpdatesManualTests
                 strParams.Add("@p" & intIndex)
             Next
             objValues.Add("old")
-            If strTextColumn.Contains(",") Then strParams.Add("@p" & objValues.Count) : objValues.Add("old")
+            If strTextColumn.Contains(",") Then
+                strParams.Add("@p" & objValues.Count)
+                objValues.Add("old")
+            End If
             DBHelper.ExecuteNonQuery("INSERT INTO " & strTable & " (" & strKeyColumns & "," & strTextColumn & ") VALUES (" & String.Join(",", strParams) & ")", objValues.ToArray())
         Next
         strTextColumn = strTextColumn.Split(","c)(0)

@@ -15,14 +15,36 @@ Public Class CodeUpdatesStagedTests
         {"ttec_singapore_place_code", "Inhouse_Short_Code,Place_Code", "T800000{0},RP00{0}", "Place_Description", ""}}
 
     Private Shared Function Where(ByVal strKeyColumns As String) As String
-        Dim strColumns() As String = strKeyColumns.Split(","c)
-        Return " WHERE " & String.Join(" AND ", strColumns.Select(Function(strColumn, intIndex) strColumn & " = @p" & intIndex))
+        Dim strParts As New List(Of String)
+        For Each strColumn As String In strKeyColumns.Split(","c)
+            strParts.Add(strColumn & " = @p" & strParts.Count)
+        Next
+        Return " WHERE " & String.Join(" AND ", strParts)
+    End Function
+
+    Private Shared Function KeyValues(ByVal intTable As Integer, ByVal intRow As Integer) As Object()
+        Return String.Format(marrTables(intTable, 2), intRow).Split(","c)
     End Function
 
     Private Shared Function Insert(ByVal strTable As String, ByVal strColumns As List(Of String), ByVal objValues As List(Of Object)) As Integer
+        Dim strParams As New List(Of String)
+        For intIndex As Integer = 0 To strColumns.Count - 1
+            strParams.Add("@p" & intIndex)
+        Next
         Return DBHelper.ExecuteNonQuery("INSERT INTO " & strTable & " (" & String.Join(",", strColumns) & ") VALUES (" & _
-            String.Join(",", strColumns.Select(Function(strColumn, intIndex) "@p" & intIndex)) & ")", objValues.ToArray())
+            String.Join(",", strParams) & ")", objValues.ToArray())
     End Function
+
+    ''' <summary>Ends the update dialog only when it hangs: it closes itself when its work is done.</summary>
+    Private Class HungDialogEnd
+        Inherits DialogAnswer
+
+        Private mdteEnd As Date = Now.AddSeconds(60)
+
+        Protected Overrides Sub Answer(ByVal frmOpen As Form)
+            If TypeOf frmOpen Is frmTradeNetUpdates AndAlso Now > mdteEnd Then frmOpen.Dispose()
+        End Sub
+    End Class
 
     <Fact>
     Public Sub RowsDueByTodayAreAppliedAndLeaveStagingLaterOnesWait()
@@ -31,19 +53,26 @@ Public Class CodeUpdatesStagedTests
         For intTable As Integer = 0 To marrTables.GetUpperBound(0)
             Dim strTable As String = marrTables(intTable, 0), strKeys As String = marrTables(intTable, 1)
             For intRow As Integer = 1 To 4
-                Dim objKeys() As Object = String.Format(marrTables(intTable, 2), intRow).Split(","c)
+                Dim objKeys() As Object = KeyValues(intTable, intRow)
                 DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & Where(strKeys), objKeys)
                 DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & "_temp" & Where(strKeys), objKeys)
                 Dim strColumns As New List(Of String)(strKeys.Split(","c))
                 Dim objValues As New List(Of Object)(objKeys)
                 For Each strExtra As String In marrTables(intTable, 4).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
-                    strColumns.Add(strExtra) : objValues.Add(1)
+                    strColumns.Add(strExtra)
+                    objValues.Add(1)
                 Next
                 strColumns.Add(marrTables(intTable, 3))
-                If intRow = 2 OrElse intRow = 3 Then Insert(strTable, strColumns, New List(Of Object)(objValues) From {"old"})
+                If intRow = 2 OrElse intRow = 3 Then
+                    Dim objOld As New List(Of Object)(objValues)
+                    objOld.Add("old")
+                    Insert(strTable, strColumns, objOld)
+                End If
                 objValues.Add("Staged " & arrOperations(intRow) & " " & intRow)
                 strColumns.AddRange({"OperationCode", "ReferenceID", "ReleaseDate", "PreviousReleaseDate", "EffectiveDate", "ExpiryDate"})
-                objValues.AddRange({arrOperations(intRow), Guid.NewGuid().ToString("N"), Today, Today, Today.AddDays(If(intRow = 4, 2, -1)), #12/31/9999#})
+                Dim dteEffective As Date = Today.AddDays(-1)
+                If intRow = 4 Then dteEffective = Today.AddDays(2)
+                objValues.AddRange({arrOperations(intRow), Guid.NewGuid().ToString("N"), Today, Today, dteEffective, #12/31/9999#})
                 Insert(strTable & "_temp", strColumns, objValues)
             Next
         Next
@@ -54,25 +83,22 @@ Public Class CodeUpdatesStagedTests
         TradEConnectUC.HarmoniseSystemCodeMgr.GetInstanceRefresh()
         TradEConnectUC.SingaporePlaceMgr.GetInstanceRefresh()
 
-        ' The dialog closes itself when its work is done; the timer only ends a hung one.
-        Using frm As New frmMain, tmrGuard As New Timer With {.Interval = 60000}
-            AddHandler tmrGuard.Tick, Sub() Application.OpenForms.OfType(Of frmTradeNetUpdates).ToList().ForEach(Sub(frmOpen) frmOpen.Dispose())
-            tmrGuard.Start()
+        Using frm As New frmMain, objGuard As New HungDialogEnd
             GetType(frmMain).GetMethod("PerformCuscomUpdateTrxn", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
         End Using
 
         For intTable As Integer = 0 To marrTables.GetUpperBound(0)
             Dim strTable As String = marrTables(intTable, 0), strWhere As String = Where(marrTables(intTable, 1))
             Dim strSelect As String = "SELECT " & marrTables(intTable, 3) & " FROM " & strTable & strWhere
-            Dim objKeys As Func(Of Integer, Object()) = Function(intRow) String.Format(marrTables(intTable, 2), intRow).Split(","c)
-            Assert.Equal("Staged ADD 1", Convert.ToString(DBHelper.ExecuteScalar(strSelect, objKeys(1))).Trim)
-            Assert.Equal("Staged UPD 2", Convert.ToString(DBHelper.ExecuteScalar(strSelect, objKeys(2))).Trim)
-            Assert.Null(DBHelper.ExecuteScalar(strSelect, objKeys(3)))
-            Assert.Null(DBHelper.ExecuteScalar(strSelect, objKeys(4)))
-            For intRow As Integer = 1 To 4
-                Assert.Equal(If(intRow = 4, 1, 0), CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM " & strTable & "_temp" & strWhere, objKeys(intRow))))
+            Assert.Equal("Staged ADD 1", Convert.ToString(DBHelper.ExecuteScalar(strSelect, KeyValues(intTable, 1))).Trim)
+            Assert.Equal("Staged UPD 2", Convert.ToString(DBHelper.ExecuteScalar(strSelect, KeyValues(intTable, 2))).Trim)
+            Assert.Null(DBHelper.ExecuteScalar(strSelect, KeyValues(intTable, 3)))
+            Assert.Null(DBHelper.ExecuteScalar(strSelect, KeyValues(intTable, 4)))
+            For intRow As Integer = 1 To 3
+                Assert.Equal(0, CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM " & strTable & "_temp" & strWhere, KeyValues(intTable, intRow))))
             Next
-            DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & "_temp" & strWhere, objKeys(4))
+            Assert.Equal(1, CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM " & strTable & "_temp" & strWhere, KeyValues(intTable, 4))))
+            DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & "_temp" & strWhere, KeyValues(intTable, 4))
         Next
     End Sub
 End Class

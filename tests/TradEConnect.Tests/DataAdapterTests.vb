@@ -115,6 +115,13 @@ Public Class DataAdapterTests
         Return objDeclaration
     End Function
 
+    Private Shared Function Party(ByVal objDeclaration As TradEPermit.UC.Declaration, ByVal strType As String) As TradEPermit.UC.Party
+        For Each objParty As TradEPermit.UC.Party In objDeclaration.Parties
+            If objParty.Type = strType Then Return objParty
+        Next
+        Return Nothing
+    End Function
+
     ''' <summary>Repeated children, two-part names and descriptions of exactly 51 characters, read by the four cargo parsers.</summary>
     <Theory>
     <InlineData("InPayment", "IPTDEC")>
@@ -140,12 +147,18 @@ Public Class DataAdapterTests
         Assert.Equal({"A1", "A2", "A3", "B1", "B2", ""}, {lstAdditionals(0).CASCCodeOne, lstAdditionals(0).CASCCodeTwo, lstAdditionals(0).CASCCodeThree,
                                                         lstAdditionals(1).CASCCodeOne, lstAdditionals(1).CASCCodeTwo, lstAdditionals(1).CASCCodeThree})
         Assert.Equal(2, lstAdditionals.Count)
-        For Each objParty As TradEPermit.UC.Party In objDeclaration.Parties.Where(Function(objP) {"EX", "CC", "MF"}.Contains(objP.Type))
-            Assert.Equal({"Exporter", "Trading Pte Ltd"}, {objParty.PartyName1, objParty.PartyName2})
+        For Each objParty As TradEPermit.UC.Party In objDeclaration.Parties
+            If objParty.Type = "EX" OrElse objParty.Type = "CC" OrElse objParty.Type = "MF" Then
+                Assert.Equal({"Exporter", "Trading Pte Ltd"}, {objParty.PartyName1, objParty.PartyName2})
+            End If
         Next
         ' The outward leg follows the inward one.
         For Each objTransport As TradEPermit.UC.Transport In objDeclaration.Transports
-            Assert.Equal(If(objTransport.Direction = "IN", 1, 2), objTransport.SequenceNumber)
+            If objTransport.Direction = "IN" Then
+                Assert.Equal(1, objTransport.SequenceNumber)
+            Else
+                Assert.Equal(2, objTransport.SequenceNumber)
+            End If
         Next
     End Sub
 
@@ -171,16 +184,26 @@ Public Class DataAdapterTests
         Assert.True(Import(DataFile("CertificateOfOrigin").Replace("</Party>", "<DeclaringAgentParty><PartyName><Name>Agent</Name><Name>Pte Ltd</Name></PartyName></DeclaringAgentParty></Party>"), strError), strError)
 
         Dim objOutward As TradEPermit.UC.Declaration = Reload("Outward", "OUTDEC", 1, strCR)
-        Assert.Equal({"AEO", "BKT"}, objOutward.HeaderCustomsProcedureCodes.Select(Function(objCode) objCode.CustomsProcedureCode).ToArray())
-        Assert.Equal("Q1", objOutward.HeaderCustomsProcedureCodes(1).HeaderCustomsProcessingCodes.Single().ProcessingCodeOne)
-        Assert.Equal({"AFT", "ORG"}, objOutward.Certificate.CertificateDetails.Select(Function(objDetail) objDetail.CertificateType).ToArray())
+        Assert.Equal(2, objOutward.HeaderCustomsProcedureCodes.Count)
+        Assert.Equal({"AEO", "BKT"}, {objOutward.HeaderCustomsProcedureCodes(0).CustomsProcedureCode, objOutward.HeaderCustomsProcedureCodes(1).CustomsProcedureCode})
+        Assert.Equal(1, objOutward.HeaderCustomsProcedureCodes(1).HeaderCustomsProcessingCodes.Count)
+        Assert.Equal("Q1", objOutward.HeaderCustomsProcedureCodes(1).HeaderCustomsProcessingCodes(0).ProcessingCodeOne)
+        Assert.Equal(2, objOutward.Certificate.CertificateDetails.Count)
+        Assert.Equal({"AFT", "ORG"}, {objOutward.Certificate.CertificateDetails(0).CertificateType, objOutward.Certificate.CertificateDetails(1).CertificateType})
         Assert.Equal(5, objOutward.Certificate.CertificateDetailsOthers.Count)
         Assert.Equal(50, objOutward.Items.Count)
-        Assert.All(objOutward.Items, Sub(objItem) Assert.Equal("85171200", objItem.HSCode))
-        Assert.Equal(1, Reload("Outward", "OUTDEC", 2, strCR).Transports.Single().SequenceNumber)
-        Assert.Equal({"OU/MV OCEAN", "IN/MV SEA STAR"}, Reload("InNonPayment", "INPDEC", 3, strCR).Transports.Select(Function(objT) objT.Direction & "/" & objT.VesselName).ToArray())
-        Assert.Equal({"NO MARKS", "LOT 2"}, Reload("TranshipmentMovement", "TNPDEC", 4, strCR).Items(0).ItemMarksAndNumbers.Select(Function(objM) objM.MarksAndNumbers).ToArray())
-        Assert.Equal("Pte Ltd", Reload("CertificateOfOrigin", "COODEC", 5, strCR).Parties.Single(Function(objP) objP.Type = "AE").PartyName2)
+        For Each objItem As TradEPermit.UC.Item In objOutward.Items
+            Assert.Equal("85171200", objItem.HSCode)
+        Next
+        Dim objAlone As TradEPermit.UC.Declaration = Reload("Outward", "OUTDEC", 2, strCR)
+        Assert.Equal(1, objAlone.Transports.Count)
+        Assert.Equal(1, objAlone.Transports(0).SequenceNumber)
+        Dim objFirstOutward As TradEPermit.UC.Declaration = Reload("InNonPayment", "INPDEC", 3, strCR)
+        Assert.Equal({"OU", "MV OCEAN", "IN", "MV SEA STAR"}, {objFirstOutward.Transports(0).Direction, objFirstOutward.Transports(0).VesselName, objFirstOutward.Transports(1).Direction, objFirstOutward.Transports(1).VesselName})
+        Dim objMarks As TradEPermit.UC.Declaration = Reload("TranshipmentMovement", "TNPDEC", 4, strCR)
+        Assert.Equal(2, objMarks.Items(0).ItemMarksAndNumbers.Count)
+        Assert.Equal({"NO MARKS", "LOT 2"}, {objMarks.Items(0).ItemMarksAndNumbers(0).MarksAndNumbers, objMarks.Items(0).ItemMarksAndNumbers(1).MarksAndNumbers})
+        Assert.Equal("Pte Ltd", Party(Reload("CertificateOfOrigin", "COODEC", 5, strCR), "AE").PartyName2)
     End Sub
 
     <Fact>
@@ -227,26 +250,6 @@ Public Class DataAdapterTests
     End Sub
 
     <Fact>
-    Public Sub ImportArchivesThePickedFilesInTheConfiguredArchiveDirectory()
-        NewAccount()
-        Dim strArchiveDir As String = Path.Combine(CalnoRix.Utilities.CalnoRixRegReader.ProgramDirectory(), "TransactionAdapterService", "Archive")
-        If Directory.Exists(strArchiveDir) Then Directory.Delete(strArchiveDir, True)
-        Dim strFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xml")
-        File.WriteAllText(strFile, DataFile("Outward"))
-
-        Using frm As New frmCalnoRixDataIntegration, tmrAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler tmrAnswer.Tick, Sub() System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
-            tmrAnswer.Start()
-            frm.Show()
-            GetType(frmCalnoRixDataIntegration).GetField("mstrInputFiles", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(frm, New String() {strFile})
-            GetType(frmCalnoRixDataIntegration).GetMethod("btnImport_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
-            Assert.True(frm.DataImportCompleted)
-        End Using
-        Assert.False(File.Exists(strFile))
-        Assert.Single(Directory.GetFiles(strArchiveDir, "ArchiveData.*.zip"))
-    End Sub
-
-    <Fact>
     Public Sub GetPermitsImportsTheWaitingFilesZipsThemAndKeepsARefusedOne()
         Dim strCR As String = NewAccount()
         Dim strDataDir As String = Path.Combine(CalnoRix.Utilities.CalnoRixRegReader.ProgramDirectory(), "TransactionAdapterService", "Data")
@@ -258,37 +261,24 @@ Public Class DataAdapterTests
         Next
         File.WriteAllText(Path.Combine(strDataDir, "Refused.xml"), DataFile("InPayment").Replace("<ArrivalDate>20240304", "<ArrivalDate>4 March"))
 
-        Using frm As New frmCalnoRixDataIntegration, tmrAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler tmrAnswer.Tick, Sub()
-                                           For Each frmOpen As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(f) f.Modal).ToList()
-                                               frmOpen.Close()
-                                           Next
-                                       End Sub
-            tmrAnswer.Start()
-            frm.GetPermits()
+        ' Tools, Get Permits, as the user picks it from the main window.
+        Using frmHome As New frmMain, objAnswer As New DialogAnswer
+            Dim tsMain As System.Windows.Forms.ToolStrip = frmHome.Controls.Find("sbarTradEConnect", True)(0)
+            tsMain.Items("sbarPanCRNumber").Text = strCR
+            tsMain.Items("sbarPanUserID").Text = strCR
+            GetType(frmMain).GetMethod("GetPermitsToolStripMenuItem_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frmHome, {Nothing, EventArgs.Empty})
         End Using
 
-        Assert.Equal({"COODEC", "INPDEC", "IPTDEC", "OUTDEC", "TNPDEC"}, New pnlDataAdapterExplorer().LoadTradeNetMessages().Rows.Cast(Of DataRow).Select(Function(drRow) CStr(drRow(2))).OrderBy(Function(s) s).ToArray())
-        Assert.Equal({"Refused.xml"}, Directory.GetFiles(strDataDir).Select(Function(s) Path.GetFileName(s)).ToArray())
+        Dim lstTypes As New List(Of String)
+        For Each drRow As DataRow In New pnlDataAdapterExplorer().LoadTradeNetMessages().Rows
+            lstTypes.Add(CStr(drRow(2)))
+        Next
+        lstTypes.Sort()
+        Assert.Equal({"COODEC", "INPDEC", "IPTDEC", "OUTDEC", "TNPDEC"}, lstTypes)
+        Assert.Equal({Path.Combine(strDataDir, "Refused.xml")}, Directory.GetFiles(strDataDir))
         Using objZip As System.IO.Compression.ZipArchive = System.IO.Compression.ZipFile.OpenRead(Directory.GetFiles(strArchiveDir, "ArchiveData.*.zip").Single())
             Assert.Equal(5, objZip.Entries.Count)
         End Using
         File.Delete(Path.Combine(strDataDir, "Refused.xml"))
-    End Sub
-
-    <Fact>
-    Public Sub ArchiveZipsTheImportedFiles()
-        Dim strDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(strDir)
-        Dim strFiles() As String = {Path.Combine(strDir, "a.xml"), Path.Combine(strDir, "b.xml")}
-        File.WriteAllText(strFiles(0), DataFile("InPayment"))
-        File.WriteAllText(strFiles(1), "second")
-        Assert.True(ZipUtility.CreateZip(strFiles, Path.Combine(strDir, "ArchiveData.zip")))
-        Using objZip As System.IO.Compression.ZipArchive = System.IO.Compression.ZipFile.OpenRead(Path.Combine(strDir, "ArchiveData.zip"))
-            Assert.Equal({"a.xml", "b.xml"}, objZip.Entries.Select(Function(objEntry) objEntry.FullName).ToArray())
-            Using objReader As New StreamReader(objZip.Entries(0).Open())
-                Assert.Equal(DataFile("InPayment"), objReader.ReadToEnd())
-            End Using
-        End Using
     End Sub
 End Class

@@ -95,13 +95,15 @@ Public Class OnlineServicesTests
         Dim strCode As String = "C" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim strFile As String = Path.Combine(Path.GetTempPath(), strCode & ".csv")
         DBHelper.ExecuteNonQuery("INSERT INTO ttec_country_code (Country_Code, Country_Name) VALUES (@p0, @p1)", strCode, "Test, ""land""")
-        Using frm As New CCN.frmExport With {.DisplayCRNumber = "CR1", .DisplayUserID = "U1"}
+        Using frm As New CCN.frmExport
+            frm.DisplayCRNumber = "CR1"
+            frm.DisplayUserID = "U1"
             frm.Bind_Controls()
             Assert.True(frm.ExportCodeTable("ttec_country_code", strFile) >= 1)
         End Using
         Dim strLines() As String = File.ReadAllLines(strFile)
         Assert.StartsWith("Country_Code,Country_Name,", strLines(0))
-        Assert.Contains(strLines, Function(strLine) strLine.StartsWith(strCode & ",""Test, """"land"""""","))
+        Assert.Contains(strCode & ",""Test, """"land"""""",", File.ReadAllText(strFile))
         File.Delete(strFile)
         DBHelper.ExecuteNonQuery("DELETE FROM ttec_country_code WHERE Country_Code = @p0", strCode)
     End Sub

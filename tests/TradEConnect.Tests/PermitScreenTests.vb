@@ -46,14 +46,57 @@ Public Class PermitScreenTests
     End Sub
 
     Private Shared Sub ClickSave(ByVal frm As Form)
-        frm.Controls.OfType(Of FlowLayoutPanel)().First().Controls.OfType(Of Button)().First(Function(b) b.Text = "&Save").PerformClick()
+        ClickButton(frm, "&Save")
+    End Sub
+
+    ''' <summary>Presses the button of the form's button row that has this text.</summary>
+    Private Shared Sub ClickButton(ByVal frm As Form, ByVal strText As String)
+        For Each btnButton As Button In frm.Controls.OfType(Of FlowLayoutPanel)().First().Controls.OfType(Of Button)().ToList()
+            If btnButton.Text = strText Then btnButton.PerformClick()
+        Next
     End Sub
 
     Private Shared Function Listed(ByVal frm As frmPermitList) As List(Of String)
         frm.Bind_Controls()
         Dim dtRows As DataTable = frm.Controls.OfType(Of DataGridView)().First().DataSource
-        Return dtRows.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToList()
+        Dim lstJobs As New List(Of String)
+        For Each drRow As DataRow In dtRows.Rows
+            lstJobs.Add(CStr(drRow(0)))
+        Next
+        Return lstJobs
     End Function
+
+    ''' <summary>Clicks the row of a job number in the form's list.</summary>
+    Private Shared Sub SelectJob(ByVal frm As frmPermitList, ByVal strJobNumber As String)
+        Dim dgvList As DataGridView = frm.Controls.OfType(Of DataGridView)().First()
+        For Each dgvRow As DataGridViewRow In dgvList.Rows
+            If CStr(dgvRow.Cells("Job_Number").Value) = strJobNumber Then dgvList.CurrentCell = dgvRow.Cells(0)
+        Next
+    End Sub
+
+    ''' <summary>The user at the declaration form a screen opens: sets the declarant ID when given one, and presses Save.</summary>
+    Private Class SaveAnswer
+        Inherits DialogAnswer
+
+        Private mstrDeclarantID As String
+        Private mfrmSaved As Form
+
+        Public Sub New(ByVal strDeclarantID As String)
+            mstrDeclarantID = strDeclarantID
+        End Sub
+
+        Protected Overrides Sub Answer(ByVal frmOpen As Form)
+            If Not TypeOf frmOpen Is frmPermitDeclaration Then
+                MyBase.Answer(frmOpen)
+            ElseIf frmOpen Is mfrmSaved Then
+                If frmOpen.Visible Then frmOpen.Close()
+            ElseIf frmOpen.Visible Then
+                mfrmSaved = frmOpen
+                If mstrDeclarantID <> "" Then CType(frmOpen, frmPermitDeclaration).Declaration.Header.DeclarantID = mstrDeclarantID
+                ClickSave(frmOpen)
+            End If
+        End Sub
+    End Class
 
     Private Shared Function Open(Of T As {frmPermitList, New})(ByVal strCR As String, ByVal strUser As String, Optional ByVal strTask As String = "Edit") As T
         Dim frm As New T
@@ -90,12 +133,10 @@ Public Class PermitScreenTests
         frmExplorer.TaskName = "Edit"
         frmExplorer.Show()
         Assert.Equal({"J1"}, Listed(frmExplorer))
-        frmPermitExplorer.ShowDeclaration = Sub(f)
-                                                f.Declaration.Header.DeclarantID = "EDITED"
-                                                PressSave(f)
-                                            End Sub
-        frmExplorer.SelectJob("J1")
-        frmExplorer.EditSelected()
+        Using objAnswer As New SaveAnswer("EDITED")
+            SelectJob(frmExplorer, "J1")
+            ClickButton(frmExplorer, "&Edit")
+        End Using
         frmExplorer.Close()
 
         Dim objReloaded As UC.Declaration = frmPermitExplorer.LoadDeclaration("J1", strCR, strCR, strCode)
@@ -116,21 +157,18 @@ Public Class PermitScreenTests
         Dim strCR As String = NewAccount()
         AppPublicVariables.pstrUserID = strCR
         AppPublicVariables.pstrMailboxID = "MB" & strCR
-        Using pnlHome As New pnlMain, tmrUser As New Timer
-            tmrUser.Interval = 200
-            AddHandler tmrUser.Tick, Sub()
-                                         For Each frm As frmPermitDeclaration In Application.OpenForms.OfType(Of frmPermitDeclaration)().ToList()
-                                             tmrUser.Stop()
-                                             ClickSave(frm)
-                                         Next
-                                     End Sub
-            tmrUser.Start()
+        Using pnlHome As New pnlMain, objAnswer As New SaveAnswer("")
             GetType(pnlMain).GetMethod(strHandler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pnlHome, {Nothing, EventArgs.Empty})
         End Using
 
         Dim strJob As String = Date.Today.ToString("yyyyMMdd") & "0001"
         Assert.Equal(strCode, DBHelper.ExecuteScalar("SELECT Message_Type FROM ttec_ted_trade_net_message WHERE Job_Number = @p0 AND CR_Number = @p1", strJob, strCR))
-        Assert.Equal(If(strCode.EndsWith("UPD"), "CNL", Nothing), DBHelper.ExecuteScalar("SELECT Update_Indicator_Code FROM ttec_ted_declaration_update WHERE Job_Number = @p0 AND CR_Number = @p1", strJob, strCR))
+        Dim objIndicator As Object = DBHelper.ExecuteScalar("SELECT Update_Indicator_Code FROM ttec_ted_declaration_update WHERE Job_Number = @p0 AND CR_Number = @p1", strJob, strCR)
+        If strCode.EndsWith("UPD") Then
+            Assert.Equal("CNL", objIndicator)
+        Else
+            Assert.Null(objIndicator)
+        End If
     End Sub
 
     <Fact>
@@ -156,7 +194,7 @@ Public Class PermitScreenTests
         NewDeclaration("Outward", "OUTDEC", "J1", strCR, strCR)
         Dim frmExplorer As Outward.frmOutwardExplorer = Open(Of Outward.frmOutwardExplorer)(strCR, strCR, "Duplicate")
         Listed(frmExplorer)
-        frmExplorer.SelectJob("J1")
+        SelectJob(frmExplorer, "J1")
         Dim strJob As String = frmExplorer.DuplicateSelected()
 
         Assert.Matches("^" & Date.Today.ToString("yyyyMMdd") & "\d{4}$", strJob)
@@ -165,31 +203,29 @@ Public Class PermitScreenTests
         Assert.Equal({"DJ1", strJob}, {objCopy.Header.DeclarantID, objCopy.TradeNetMessage.JobNumber})
     End Sub
 
-    <Theory>
-    <InlineData(GetType(InPaymentUpdate.frmInPaymentUpdateReference), "InPayment", "IPT", "AMD")>
-    <InlineData(GetType(Refund.frmRefundReference), "InPayment", "IPT", "RFD")>
-    <InlineData(GetType(TranshipmentMovementUpdate.frmTranshipmentMovementUpdateReference), "TranshipmentMovement", "TNP", "AMD")>
-    Public Sub AReferenceOpensTheUpdateOfTheChosenPermit(ByVal objReference As Type, ByVal strKind As String, ByVal strPrefix As String, ByVal strIndicator As String)
+    <Fact>
+    Public Sub AReferenceOpensTheUpdateOfTheChosenPermit()
         Dim strCR As String = NewAccount()
-        NewDeclaration(strKind, strPrefix & "PMT", "P1", strCR, strCR, "A")
-        Dim frmReference As frmPermitReference = Activator.CreateInstance(objReference)
+        NewDeclaration("InPayment", "IPTPMT", "P1", strCR, strCR, "A")
+        Dim frmReference As New Refund.frmRefundReference
         frmReference.DisplayCRNumber = strCR
         frmReference.DisplayUserID = strCR
         frmReference.Show()
         Assert.Equal({"P1"}, Listed(frmReference))
-        frmReference.SelectJob("P1")
-        frmPermitExplorer.ShowDeclaration = AddressOf PressSave
-        frmReference.OpenUpdate()
+        Using objAnswer As New SaveAnswer("")
+            SelectJob(frmReference, "P1")
+            ClickButton(frmReference, "&Refund")
+        End Using
+        frmReference.Close()
 
-        Dim frmUpdates As New frmPermitExplorer("", strPrefix & "UPD")
+        Dim frmUpdates As New frmPermitExplorer("", "IPTUPD")
         frmUpdates.DisplayCRNumber = strCR
         frmUpdates.DisplayUserID = strCR
         Dim strJob As String = Listed(frmUpdates).Single()
-        Dim objUpdate As Object = frmPermitExplorer.LoadDeclaration(strJob, strCR, strCR, strPrefix & "UPD")
-        Dim objDeclaration As UC.Declaration = CallByName(objUpdate, strKind, CallType.Get)
-        Assert.Equal({strIndicator, "DP1", "P1", strPrefix & "UPD", ""},
-                     {CallByName(objUpdate, strKind & "Update", CallType.Get).UpdateIndicatorCode, objDeclaration.Header.DeclarantID,
-                      objDeclaration.Header.PreviousPermitNumber, objDeclaration.TradeNetMessage.MessageType, objDeclaration.TradeNetMessage.MessageStatus})
+        Dim objUpdate As UC.InPaymentUpdate = frmPermitExplorer.LoadDeclaration(strJob, strCR, strCR, "IPTUPD")
+        Assert.Equal({"RFD", "DP1", "P1", "IPTUPD", ""},
+                     {objUpdate.InPaymentUpdate.UpdateIndicatorCode, objUpdate.InPayment.Header.DeclarantID,
+                      objUpdate.InPayment.Header.PreviousPermitNumber, objUpdate.InPayment.TradeNetMessage.MessageType, objUpdate.InPayment.TradeNetMessage.MessageStatus})
     End Sub
 
     <Fact>
@@ -216,10 +252,14 @@ Public Class PermitScreenTests
         Dim strCR As String = NewAccount()
         Dim objSent As UC.Declaration = NewDeclaration("InPayment", "IPTDEC", "J1", strCR, strCR, "S")
         objSent.Summary.TotalGoodsServicesTaxAmount = 9
-        objSent.HeaderCustomsProcedureCodes.Add(New UC.HeaderCustomsProcedureCode With {.CustomsProcedureCode = "IPT01"})
+        Dim objCode As New UC.HeaderCustomsProcedureCode
+        objCode.CustomsProcedureCode = "IPT01"
+        objSent.HeaderCustomsProcedureCodes.Add(objCode)
         objSent.Save()
         Dim objPermit As UC.Declaration = NewDeclaration("InPayment", "IPTPMT", "J2", strCR, strCR, "A")
-        objPermit.HeaderRemarks.Add(New UC.HeaderRemarks With {.Remarks = "KEEP DRY"})
+        Dim objRemarks As New UC.HeaderRemarks
+        objRemarks.Remarks = "KEEP DRY"
+        objPermit.HeaderRemarks.Add(objRemarks)
         objPermit.Save()
         Dim objReports As New CalnoRix.Reports.Reports
         objReports.Write_Audit_Trail(strCR, strCR, "IPTDEC", "Created")

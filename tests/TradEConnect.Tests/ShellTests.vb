@@ -24,25 +24,29 @@ Public Class ShellTests
         Return obj.GetType().GetField(strName, FLAGS).GetValue(obj)
     End Function
 
-    ''' <summary>Runs job while a timer answers every dialog it opens; returns how many activation-key dialogs it met.</summary>
-    Private Shared Function AnsweringDialogs(ByVal job As Action) As Integer
-        Dim intKeyDialogs As Integer = 0
-        Using tmrAnswer As New Timer With {.Interval = 100}
-            AddHandler tmrAnswer.Tick, Sub()
-                                           For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                               If TypeOf frmOpen Is frmSerialKey Then
-                                                   intKeyDialogs += 1
-                                                   CType(frmOpen, frmSerialKey).SerialKey = "ABCDE-FGHIJ-KLMNO-PQRST-UVWXY"
-                                                   CType(frmOpen.AcceptButton, Button).PerformClick()
-                                               ElseIf frmOpen.Modal Then
-                                                   frmOpen.Close()
-                                               End If
-                                           Next
-                                       End Sub
-            tmrAnswer.Start()
-            job()
+    ''' <summary>The user at the dialogs the login opens: types a key into the activation-key dialog and presses OK, closes the others.</summary>
+    Private Class KeyAnswer
+        Inherits DialogAnswer
+
+        Public KeyDialogs As Integer
+
+        Protected Overrides Sub Answer(ByVal frmOpen As Form)
+            If TypeOf frmOpen Is frmSerialKey Then
+                KeyDialogs += 1
+                CType(frmOpen, frmSerialKey).SerialKey = "ABCDE-FGHIJ-KLMNO-PQRST-UVWXY"
+                CType(frmOpen.AcceptButton, Button).PerformClick()
+            Else
+                MyBase.Answer(frmOpen)
+            End If
+        End Sub
+    End Class
+
+    ''' <summary>Runs a private method of the form while KeyAnswer answers its dialogs; returns how many activation-key dialogs it met.</summary>
+    Private Shared Function AnsweringDialogs(ByVal frm As Form, ByVal strMethod As String) As Integer
+        Using objAnswer As New KeyAnswer
+            CallPrivate(frm, strMethod)
+            Return objAnswer.KeyDialogs
         End Using
-        Return intKeyDialogs
     End Function
 
     Private Shared Function AuditCount(ByVal strColumn As String, ByVal strValue As String, ByVal strModule As String) As Integer
@@ -60,13 +64,13 @@ Public Class ShellTests
         Using frm As New frmLogin
             Dim intBefore As Integer = AuditCount("UserID", "ADMIN", "TradeConnect Login")
             TypeLogin(frm, "ADMIN", "wrong")
-            AnsweringDialogs(Sub() CallPrivate(frm, "Authenticate"))
+            AnsweringDialogs(frm, "Authenticate")
             Assert.Equal(DialogResult.None, frm.DialogResult)
             Assert.Equal(1, Member(frm, "intIncorrectPasswordCount"))
             Assert.Equal(intBefore + 1, AuditCount("UserID", "ADMIN", "TradeConnect Login"))
 
             TypeLogin(frm, "ADMIN", "ADMIN")
-            Assert.Equal(0, AnsweringDialogs(Sub() CallPrivate(frm, "Authenticate")))
+            Assert.Equal(0, AnsweringDialogs(frm, "Authenticate"))
             Assert.Equal(DialogResult.OK, frm.DialogResult)
             Assert.Equal("ADMIN", frm.LoginAccount.UserID)
             Assert.Equal("Admin", AppPublicVariables.pstrAccountType)
@@ -81,11 +85,21 @@ Public Class ShellTests
         Using frm As New frmLogin
             frm.LoginAccount.UserID = strUserID
             frm.LoginAccount.LoadRecord()
-            Assert.Equal(1, AnsweringDialogs(Sub() CallPrivate(frm, "Check_Serial_Key")))
+            Assert.Equal(1, AnsweringDialogs(frm, "Check_Serial_Key"))
             Assert.False(Member(frm, "bolIsSerialKeyOK"))
         End Using
         Assert.Equal("", DBHelper.ExecuteScalar("SELECT Serial_Key FROM ttec_account WHERE User_ID = @p0", strUserID).ToString)
     End Sub
+
+    ''' <summary>The menu item with this caption, searched through the submenus.</summary>
+    Private Shared Function MenuItemOf(ByVal objItems As Menu.MenuItemCollection, ByVal strCaption As String) As MenuItem
+        For Each mnuItem As MenuItem In objItems
+            If mnuItem.Text = strCaption Then Return mnuItem
+            Dim mnuFound As MenuItem = MenuItemOf(mnuItem.MenuItems, strCaption)
+            If mnuFound IsNot Nothing Then Return mnuFound
+        Next
+        Return Nothing
+    End Function
 
     <Fact>
     Public Sub EverySeededMenuItemIsRoutedAndACodeTableItemOpensItsPanel()
@@ -102,13 +116,24 @@ Public Class ShellTests
             Assert.Contains(drLeaf("menu_caption").ToString, lstRouted)
         Next
 
+        ' The administrator's menu as frmMain builds it from the database; Country Code opens its panel.
         Dim strUserID As String = "M" & Guid.NewGuid().ToString("N").Substring(0, 12)
+        AppPublicVariables.pstrAccountType = "Admin"
         Using frm As New frmMain
             CType(Member(frm, "sbarPanUserID"), ToolStripLabel).Text = strUserID
-            objMethod.Invoke(frm, New Object() {New MenuItem("Country Code"), EventArgs.Empty})
+            CallPrivate(frm, "LoadMenus")
+            Dim mnuCountry As MenuItem = MenuItemOf(frm.Menu.MenuItems, "Country Code")
+            Assert.True(mnuCountry.Enabled)
+            mnuCountry.PerformClick()
             Assert.Equal(DockStyle.Fill, CType(Member(frm, "PnlCountry1"), Control).Dock)
         End Using
         Assert.Equal(1, AuditCount("UserID", strUserID, "Country"))
+    End Sub
+
+    Private mbolEventLogCleared As Boolean
+
+    Private Sub EventLogCleared(ByVal sender As Object, ByVal e As EventArgs)
+        mbolEventLogCleared = True
     End Sub
 
     <Fact>
@@ -117,12 +142,11 @@ Public Class ShellTests
         Dim strErrorFile As String = CalnoRixRegReader.getSystemDirectory() & "TradEConnectErrors.xml"
         CalnoRixExceptionEvent.LogNoPrompt(New CalnoRixException("logged"))
         File.WriteAllText(strErrorFile, "<Errors/>")
-        Dim bolCleared As Boolean = False
         Using frm As New frmMain
             CType(Member(frm, "sbarPanUserID"), ToolStripLabel).Text = strUserID
-            AddHandler frm.EventLogCleared, Sub() bolCleared = True
+            AddHandler frm.EventLogCleared, AddressOf EventLogCleared
             CallPrivate(frm, "PurgeEventLogFiles")
-            Assert.True(bolCleared)
+            Assert.True(mbolEventLogCleared)
             Assert.False(File.Exists(CalnoRixRegReader.getSystemDirectory() & CalnoRixExceptionEvent.EVENTLOGFILENAME))
             Assert.False(File.Exists(strErrorFile))
             Assert.Equal(1, AuditCount("UserID", strUserID, "Purge EventLog File"))
@@ -148,7 +172,8 @@ Public Class ShellTests
         End Using
         For Each strTable As String In New String() {"ttec_ted_trade_net_message", "ttec_ted_header"}
             Dim dtLeft As DataTable = DBHelper.GetDataTable("SELECT Job_Number || CR_Number AS k FROM " & strTable & " WHERE CR_Number LIKE @p0 ORDER BY k", strCR & "%")
-            Assert.Equal(New String() {"NEW" & strCR, "OLD" & strCR & "X"}, dtLeft.Rows.Cast(Of DataRow).Select(Function(dr) dr("k").ToString).ToArray())
+            Assert.Equal(2, dtLeft.Rows.Count)
+            Assert.Equal(New String() {"NEW" & strCR, "OLD" & strCR & "X"}, {dtLeft.Rows(0)("k").ToString, dtLeft.Rows(1)("k").ToString})
         Next
         Assert.Equal(1, AuditCount("CRNumber", strCR, "Deletion By Date"))
     End Sub

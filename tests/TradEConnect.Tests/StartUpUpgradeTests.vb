@@ -10,13 +10,13 @@ Public Class StartUpUpgradeTests
     Public Sub UpgradesAddTheirColumnsLoadAndCutOverToAHTN2022AndLeaveTheirMarkers()
         Dim strDir As String = Path.Combine(Path.GetTempPath(), "tecupgrade" & Guid.NewGuid().ToString("N"))
         Dim strSystem As String = Path.Combine(strDir, "System") & Path.DirectorySeparatorChar
-        Dim strConfig As String = Path.Combine(strDir, "TradEConnect.exe.config")
-        Dim strDefaultConfig As String = CalnoRixRegReader.ConfigFile
+        ' The program's settings beside it point its System and Database folders there for this test.
+        Dim strConfig As String = Path.Combine(CalnoRixRegReader.ProgramDirectory(), "TradEConnect.exe.config")
+        Dim strSettings As String = File.ReadAllText(strConfig)
         Directory.CreateDirectory(strSystem)
         Directory.CreateDirectory(Path.Combine(strDir, "Database"))
-        File.WriteAllText(strConfig, File.ReadAllText(strDefaultConfig).Replace("""System\""", """" & strSystem & """").Replace("""Database\""", """" & strDir & "/Database/"""))
         File.Copy(CodeUpdatesTests.DataFile("AllCuscomCodes_AHTN2022.xls"), Path.Combine(strDir, "Database", "AllCuscomCodes_AHTN2022.xls"))
-        CalnoRixRegReader.ConfigFile = strConfig
+        File.WriteAllText(strConfig, strSettings.Replace("""System\""", """" & strSystem & """").Replace("""Database\""", """" & strDir & "/Database/"""))
         Try
             DBHelper.EnsureDatabase()
             ' An older database: the account and header columns are not there yet.
@@ -26,9 +26,7 @@ Public Class StartUpUpgradeTests
             DBHelper.ExecuteNonQuery("ALTER TABLE ttec_ted_header DROP COLUMN Duty_Exemption_Indicator")
             DBHelper.ExecuteNonQuery("INSERT INTO ttec_configuration_code (Company_CR_Number, GST_Rate) VALUES ('UPGRADE1', '7')")
 
-            Using frm As New frmMain, tmrAnswer As New Timer With {.Interval = 200}
-                AddHandler tmrAnswer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(frmOpen) frmOpen.Modal).ToList().ForEach(Sub(frmOpen) frmOpen.Close())
-                tmrAnswer.Start()
+            Using frm As New frmMain, objAnswer As New DialogAnswer
                 For Each strMethod As String In {"AlterUserAccountTable", "AlterUserAccountTable_Oct2018", "PerformAHTN2022UpgradeCutover", "CheckAndUpdateAHTN2022Status", "PerformGSTRateUpdate", "AlterHeaderTable"}
                     GetType(frmMain).GetMethod(strMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
                 Next
@@ -44,17 +42,15 @@ Public Class StartUpUpgradeTests
             DBHelper.GetDataTable("SELECT Duty_Exemption_Indicator FROM ttec_ted_header")
             Assert.Equal("9", DBHelper.ExecuteScalar("SELECT GST_Rate FROM ttec_configuration_code WHERE Company_CR_Number = 'UPGRADE1'"))
 
-            ' The sheets' rows are now the live HS and CASC codes, dates readable as dates; the old tables are kept.
-            Dim dtSheet As DataTable = Nothing
-            fn_DirectFetchExcelFile(CodeUpdatesTests.DataFile("AllCuscomCodes_AHTN2022.xls"), "ttec_harmonise_system_code", dtSheet)
+            ' The sheet's two HS and two CASC rows are now the live codes, dates readable as dates; the old tables are kept.
             Dim dtLive As DataTable = DBHelper.GetDataTable("SELECT Inhouse_Short_Code, EffectiveDate FROM ttec_harmonise_system_code ORDER BY Inhouse_Short_Code")
-            Assert.Equal(dtSheet.Rows.Count, dtLive.Rows.Count)
-            Assert.Equal(dtSheet.Rows(0)("EffectiveDate"), dtLive.Rows(0)("EffectiveDate"))
-            fn_DirectFetchExcelFile(CodeUpdatesTests.DataFile("AllCuscomCodes_AHTN2022.xls"), "ttec_casc_product_code_link_hs", dtSheet)
-            Assert.Equal(CLng(dtSheet.Rows.Count), DBHelper.ExecuteScalar("SELECT COUNT(*) FROM ttec_casc_product_code_link_hs"))
+            Assert.Equal(2, dtLive.Rows.Count)
+            Assert.Equal("T9220001", dtLive.Rows(0)("Inhouse_Short_Code"))
+            Assert.Equal(#6/19/2022#, dtLive.Rows(0)("EffectiveDate"))
+            Assert.Equal(2L, DBHelper.ExecuteScalar("SELECT COUNT(*) FROM ttec_casc_product_code_link_hs"))
             DBHelper.GetDataTable("SELECT * FROM ttec_harmonise_system_code_ahtn2017")
         Finally
-            CalnoRixRegReader.ConfigFile = strDefaultConfig
+            File.WriteAllText(strConfig, strSettings)
         End Try
     End Sub
 End Class

@@ -12,8 +12,8 @@ Namespace Global.CalnoRix.Utilities
         Public Shared isUsingDBExtPath As Boolean = False
         Public Shared DBExtPath As String = ""
 
-        ''' <summary>The config file read; by default the program's own TradEConnect.exe.config.</summary>
-        Public Shared ConfigFile As String = Path.Combine(ProgramDirectory(), "TradEConnect.exe.config")
+        ''' <summary>The config file read: the program's own TradEConnect.exe.config.</summary>
+        Private Shared ReadOnly ConfigFile As String = Path.Combine(ProgramDirectory(), "TradEConnect.exe.config")
 
         Public Shared Function ProgramDirectory() As String
             Return Path.GetDirectoryName(GetType(CalnoRixRegReader).Assembly.Location)

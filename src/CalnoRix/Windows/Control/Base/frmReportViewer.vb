@@ -47,13 +47,6 @@ Namespace Global.CalnoRix.Windows.Control.Base
             Controls.Add(pnlButtons)
         End Sub
 
-        ''' <summary>The rows shown: one per record element of the report's XML file.</summary>
-        Public ReadOnly Property ReportTable() As DataTable
-            Get
-                Return mdtReport
-            End Get
-        End Property
-
         Private Sub LoadReport(ByVal strFile As String, ByVal strRecord As String)
             Dim xmlReport As New XmlDocument
             xmlReport.Load(CalnoRixRegReader.getDatabaseDirectory() & strFile)
