@@ -43,13 +43,6 @@ Namespace Global.TradEPermit
         Public Property MessageType As String = ""
         Public Property UpdateType As String = ""
 
-        ''' <summary>The object shown and saved by this form.</summary>
-        Public ReadOnly Property Declaration() As Object
-            Get
-                Return mobjDeclaration
-            End Get
-        End Property
-
         Public Sub Bind_Controls()
             Text = Trim(MessageType & " " & UpdateType & " " & RecordType) & " - " & mobjDeclaration.GetType().Name
             tvParts.Nodes.Clear()

@@ -92,7 +92,8 @@ Public Class PermitScreenTests
                 If frmOpen.Visible Then frmOpen.Close()
             ElseIf frmOpen.Visible Then
                 mfrmSaved = frmOpen
-                If mstrDeclarantID <> "" Then CType(frmOpen, frmPermitDeclaration).Declaration.Header.DeclarantID = mstrDeclarantID
+                ' The field grid opens on the whole declaration; its header's declarant ID is typed in there.
+                If mstrDeclarantID <> "" Then frmOpen.Controls.OfType(Of PropertyGrid)().First().SelectedObject.Header.DeclarantID = mstrDeclarantID
                 ClickSave(frmOpen)
             End If
         End Sub
