@@ -95,13 +95,6 @@ Namespace Global.TradEPermit
             End Set
         End Property
 
-        ''' <summary>The object shown and saved by this form.</summary>
-        Public ReadOnly Property Declaration() As Object
-            Get
-                Return mobjDeclaration
-            End Get
-        End Property
-
         Public Sub Bind_Controls()
             Text = Trim(MessageType & " " & UpdateType & " " & RecordType) & " - " & mobjDeclaration.GetType().Name
             tvParts.Nodes.Clear()

@@ -40,7 +40,7 @@ Public Class ReportErrorsTests
         Dim strFolder As String = Path.Combine(Path.GetTempPath(), "mail-" & Guid.NewGuid().ToString("N"))
         Dim strExe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "MailSink", "bin", "Debug", "net48", "MailSink.exe"))
         Dim objSink As Process = Process.Start("mono", """" & strExe & """ """ & strFolder & """ " & intPort)
-        Dim objConfig As New CConfigSettings(CalnoRixRegReader.ConfigFile)
+        Dim objConfig As New CConfigSettings(Path.Combine(CalnoRixRegReader.ProgramDirectory(), "TradEConnect.exe.config"))
         Dim strServer As String = objConfig.ReadSetting("TradEConnect_SMTP_Server", "appSettings")
         Dim strPort As String = objConfig.ReadSetting("TradEConnect_SMTP_Port", "appSettings")
         objConfig.WriteSetting("TradEConnect_SMTP_Server", "localhost", "appSettings")
