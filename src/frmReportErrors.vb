@@ -12,7 +12,7 @@ Public Class frmReportErrors
     Private txtDescription As New TextBox
     Private WithEvents btnSave As New Button
     Private WithEvents btnClose As New Button
-    ''' <summary>The text of the saved report, which frmMain sends to support.</summary>
+    ''' <summary>The text of the last saved report, which frmMain sends to support.</summary>
     Public Report As String = ""
 
     Public Sub New()
@@ -54,7 +54,7 @@ Public Class frmReportErrors
     ''' <summary>Writes the report file and answers its path.</summary>
     Public Function SaveReport() As String
         Dim strFile As String = CalnoRixRegReader.getSystemDirectory & "ErrorReport_" & Now.ToString("yyyyMMddHHmmss") & ".txt"
-        Using objWriter As New StreamWriter(strFile)
+        Using objWriter As New StringWriter
             objWriter.WriteLine("iTradeConnect " & My.Application.Info.Version.ToString & " - error report of " & Now.ToString("yyyy-MM-dd HH:mm:ss"))
             objWriter.WriteLine("User: " & pstrUserID & "  CR Number: " & pstrCRNumber & "  Host: " & pstrUserLastLoginHostName)
             objWriter.WriteLine("Description: " & txtDescription.Text)
@@ -64,14 +64,15 @@ Public Class frmReportErrors
                     objWriter.WriteLine(String.Join(" | ", Array.ConvertAll(Of Object, String)(drError.ItemArray, AddressOf Convert.ToString)))
                 Next
             End If
+            Report = objWriter.ToString()
         End Using
+        File.WriteAllText(strFile, Report)
         Return strFile
     End Function
 
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
         Try
             Dim strFile As String = SaveReport()
-            Report = File.ReadAllText(strFile)
             MessageBox.Show("The report was saved as " & strFile & "." & vbCrLf & "It is sent to our Technical Support Team.", _
                 Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
             DialogResult = Windows.Forms.DialogResult.OK

@@ -223,35 +223,38 @@ Public Class CodePanelTests
             Assert.Equal("user@example.com", lviRow.SubItems(8).Text)
         End Using
     End Sub
-    Private mstrKeys() As String
 
-    ''' <summary>Types the new key (pairs of field, value) into the open edit form and saves it.</summary>
-    Private Sub SaveEditForm(ByVal sender As Object, ByVal e As EventArgs)
-        For Each frmOpen As Form In Application.OpenForms
-            If TypeOf frmOpen Is CalnoRix.Windows.Control.Base.frmCodeMaintenance Then
-                CType(sender, Timer).Stop()
+    ''' <summary>The user at a code table's edit form: types the new key (pairs of field, value) and saves it once.</summary>
+    Private Class NewKeyAnswer
+        Inherits DialogAnswer
+
+        Private mstrKeys() As String
+        Private mbolSaved As Boolean
+
+        Public Sub New(ByVal strKeys() As String)
+            mstrKeys = strKeys
+        End Sub
+
+        Protected Overrides Sub Answer(ByVal frmOpen As Form)
+            If TypeOf frmOpen Is CalnoRix.Windows.Control.Base.frmCodeMaintenance AndAlso Not mbolSaved Then
+                mbolSaved = True
                 For intIndex As Integer = 0 To mstrKeys.Length - 1 Step 2
                     frmOpen.Controls.Find("txt" & mstrKeys(intIndex), True)(0).Text = mstrKeys(intIndex + 1)
                 Next
                 CType(frmOpen.Controls.Find("btnSave", True)(0), Button).PerformClick()
-                Exit For
             End If
-        Next
-    End Sub
+        End Sub
+    End Class
 
     ''' <summary>Lists the panel, selects the row and clicks Duplicate; the edit form gets the new key and is saved.</summary>
-    Private Sub Duplicate(ByVal pnlPanel As Object, ByVal strTag As String, ByVal ParamArray strKeys() As String)
-        Dim tmrForm As New Timer
-        mstrKeys = strKeys
-        tmrForm.Interval = 200
-        AddHandler tmrForm.Tick, AddressOf SaveEditForm
+    Private Shared Sub Duplicate(ByVal pnlPanel As Object, ByVal strTag As String, ByVal ParamArray strKeys() As String)
         pnlPanel.CreateControl()
         pnlPanel.LoadTitle()
         pnlPanel.LoadList()
         Row(pnlPanel, strTag).Selected = True
-        tmrForm.Start()
-        CType(pnlPanel.Controls.Find("btnDuplicate", True)(0), Button).PerformClick()
-        tmrForm.Dispose()
+        Using objAnswer As New NewKeyAnswer(strKeys)
+            CType(pnlPanel.Controls.Find("btnDuplicate", True)(0), Button).PerformClick()
+        End Using
     End Sub
 
     <Fact>

@@ -8,19 +8,18 @@ Imports TradEConnectDC
 ''' <summary>Live code updates: the files come from stubs/WebHost, reached as the program's proxy (what http_proxy does).</summary>
 <Collection("Forms")>
 Public Class CodeUpdatesLiveTests
-    ''' <summary>Starts stubs/WebHost on a free port serving its site folder and makes it the web proxy.</summary>
-    Friend Shared Function StartWebHost() As Process
+    ''' <summary>Starts the stand-in stubs/<name> on a free port with its folder, and waits until it answers there.</summary>
+    Friend Shared Function StartStandIn(ByVal strName As String, ByVal strFolder As String, ByRef intPort As Integer) As Process
         Dim objPort As New TcpListener(IPAddress.Loopback, 0)
         objPort.Start()
-        Dim intPort As Integer = CType(objPort.LocalEndpoint, IPEndPoint).Port
+        intPort = CType(objPort.LocalEndpoint, IPEndPoint).Port
         objPort.Stop()
-        Dim strExe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "WebHost", "bin", "Debug", "net48", "WebHost.exe"))
-        Dim objStart As New ProcessStartInfo("mono", """" & strExe & """ """ & CodeUpdatesTests.SiteFolder() & """ " & intPort)
+        Dim strExe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", strName, "bin", "Debug", "net48", strName & ".exe"))
+        Dim objStart As New ProcessStartInfo("mono", """" & strExe & """ """ & strFolder & """ " & intPort)
         objStart.UseShellExecute = False
         objStart.RedirectStandardOutput = True
         objStart.RedirectStandardError = True
-        Dim objHost As Process = Process.Start(objStart)
-        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & intPort)
+        Dim objProcess As Process = Process.Start(objStart)
         For intTry As Integer = 1 To 50
             Try
                 Using objClient As New TcpClient("127.0.0.1", intPort)
@@ -30,6 +29,14 @@ Public Class CodeUpdatesLiveTests
                 Threading.Thread.Sleep(100)
             End Try
         Next
+        Return objProcess
+    End Function
+
+    ''' <summary>Starts stubs/WebHost serving its site folder and makes it the web proxy.</summary>
+    Friend Shared Function StartWebHost() As Process
+        Dim intPort As Integer
+        Dim objHost As Process = StartStandIn("WebHost", CodeUpdatesTests.SiteFolder(), intPort)
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & intPort)
         Return objHost
     End Function
 

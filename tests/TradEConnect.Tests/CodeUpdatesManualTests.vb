@@ -5,7 +5,7 @@ Imports TradEConnectDC
 ''' <summary>Manual code updates: one sheet per code table, with an ADD, an UPD and a DEL row (keys numbered 1, 2, 3).</summary>
 <Collection("Forms")>
 Public Class CodeUpdatesManualTests
-    Private Shared Function KeyWhere(ByVal strKeyColumns As String) As String
+    Friend Shared Function KeyWhere(ByVal strKeyColumns As String) As String
         Dim strParts As New List(Of String)
         For Each strColumn As String In strKeyColumns.Split(","c)
             strParts.Add(strColumn & " = @p" & strParts.Count)

@@ -14,14 +14,6 @@ Public Class CodeUpdatesStagedTests
         {"ttec_harmonise_system_code", "Inhouse_Short_Code", "T800000{0}", "Description_1", "HS_Code,Duty_Rate_1_Full,Duty_Rate_2_Excise,Duty_Rate_3,Other_Tax_Rate,Preferential_Rate"},
         {"ttec_singapore_place_code", "Inhouse_Short_Code,Place_Code", "T800000{0},RP00{0}", "Place_Description", ""}}
 
-    Private Shared Function Where(ByVal strKeyColumns As String) As String
-        Dim strParts As New List(Of String)
-        For Each strColumn As String In strKeyColumns.Split(","c)
-            strParts.Add(strColumn & " = @p" & strParts.Count)
-        Next
-        Return " WHERE " & String.Join(" AND ", strParts)
-    End Function
-
     Private Shared Function KeyValues(ByVal intTable As Integer, ByVal intRow As Integer) As Object()
         Return String.Format(marrTables(intTable, 2), intRow).Split(","c)
     End Function
@@ -54,8 +46,8 @@ Public Class CodeUpdatesStagedTests
             Dim strTable As String = marrTables(intTable, 0), strKeys As String = marrTables(intTable, 1)
             For intRow As Integer = 1 To 4
                 Dim objKeys() As Object = KeyValues(intTable, intRow)
-                DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & Where(strKeys), objKeys)
-                DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & "_temp" & Where(strKeys), objKeys)
+                DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & CodeUpdatesManualTests.KeyWhere(strKeys), objKeys)
+                DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & "_temp" & CodeUpdatesManualTests.KeyWhere(strKeys), objKeys)
                 Dim strColumns As New List(Of String)(strKeys.Split(","c))
                 Dim objValues As New List(Of Object)(objKeys)
                 For Each strExtra As String In marrTables(intTable, 4).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
@@ -88,7 +80,7 @@ Public Class CodeUpdatesStagedTests
         End Using
 
         For intTable As Integer = 0 To marrTables.GetUpperBound(0)
-            Dim strTable As String = marrTables(intTable, 0), strWhere As String = Where(marrTables(intTable, 1))
+            Dim strTable As String = marrTables(intTable, 0), strWhere As String = CodeUpdatesManualTests.KeyWhere(marrTables(intTable, 1))
             Dim strSelect As String = "SELECT " & marrTables(intTable, 3) & " FROM " & strTable & strWhere
             Assert.Equal("Staged ADD 1", Convert.ToString(DBHelper.ExecuteScalar(strSelect, KeyValues(intTable, 1))).Trim)
             Assert.Equal("Staged UPD 2", Convert.ToString(DBHelper.ExecuteScalar(strSelect, KeyValues(intTable, 2))).Trim)
