@@ -6,7 +6,7 @@ dotnet build TradEConnect.sln -c Debug -v q -nologo
 runner=$(find "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48" -name xunit.console.exe | head -n 1)
 mkdir -p tests/results
 set +e
-MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" \
+MONO_IOMAP=all timeout 1800 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" \
   tests/TradEConnect.Tests/bin/Debug/net48/TradEConnect.Tests.dll -noshadow -xml tests/results/results.xml
 rc=$?
 set -e
