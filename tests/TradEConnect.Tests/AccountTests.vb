@@ -25,7 +25,7 @@ Public Class AccountTests
 
         Protected Overrides Sub Answer(ByVal frmOpen As Form)
             If TypeOf frmOpen Is frmChangePassword Then
-                If frmOpen.Visible Then ChangePassword(CType(frmOpen, frmChangePassword), "ADMIN", "SECRET2")
+                ChangePassword(CType(frmOpen, frmChangePassword), "ADMIN", "SECRET2")
             Else
                 MyBase.Answer(frmOpen)
             End If

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 
 ''' <summary>
-''' The user in front of the dialogs a job opens: while it lives, a timer passes each open form to Answer, which closes
+''' The user in front of the dialogs a job opens: while it lives, a timer passes each open form, once it is shown, to Answer, which closes
 ''' a modal one. A test that must fill in a dialog first overrides Answer.
 ''' </summary>
 Friend Class DialogAnswer
@@ -20,7 +20,7 @@ Friend Class DialogAnswer
 
     Private Sub tmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrAnswer.Tick
         For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
-            Answer(frmOpen)
+            If frmOpen.Visible Then Answer(frmOpen)
         Next
     End Sub
 

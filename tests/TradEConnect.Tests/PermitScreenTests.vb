@@ -89,8 +89,8 @@ Public Class PermitScreenTests
             If Not TypeOf frmOpen Is frmPermitDeclaration Then
                 MyBase.Answer(frmOpen)
             ElseIf frmOpen Is mfrmSaved Then
-                If frmOpen.Visible Then frmOpen.Close()
-            ElseIf frmOpen.Visible Then
+                frmOpen.Close()
+            Else
                 mfrmSaved = frmOpen
                 ' The field grid opens on the whole declaration; its header's declarant ID is typed in there.
                 If mstrDeclarantID <> "" Then frmOpen.Controls.OfType(Of PropertyGrid)().First().SelectedObject.Header.DeclarantID = mstrDeclarantID
