@@ -124,6 +124,7 @@ Public Class CConfigSettings
             ' getConfigFilePath returns the path set at construction, so the file that was read is
             ' the one overwritten. The save runs on every call, even when nothing changed.
             XMLDoc.Save(getConfigFilePath)
+            Return True
         Catch ex As Exception
             Throw
         End Try
