@@ -125,6 +125,7 @@ Public Class PnlPartyTraderUEN
         Dim mfrmReportsViewer As New CalnoRix.Windows.Control.Base.frmReportViewer("Party", False)
         mfrmReportsViewer.WindowState = FormWindowState.Maximized
         mfrmReportsViewer.ShowDialog()
+        mfrmReportsViewer.Dispose()
         mfrmReportsViewer = Nothing
     End Sub
 
@@ -289,6 +290,7 @@ Public Class PnlPartyTraderUEN
             Me.lvList.Focus()
             Me.PaneCaption2.Caption = "Party/Trader Profile |" & StrDup(99, " ") & "Total Record Found : " & mobjPartyTraderMgr.Count()
         Catch appException As Exception
+            mobjProgressBar.Visible = False
             MessageBox.Show("TradEConnect Error: " + appException.Message + ". Error has been logged", "UEN Party Trader Code Panel")
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(appException)
@@ -312,7 +314,7 @@ Public Class PnlPartyTraderUEN
         ' The cbc, cac and other prefixes are declared on the root so that the cbc: child elements
         ' below resolve. InboundMessage and PartyTrader fall in the default namespace.
         ' instanceIdentifier is always 0.
-        strXML.Append("<?xml version=""1.0"" encoding=""UTF-8""?><NewTradenetDeclaration xmlns=""urn:crimsonlogic:tn:schema:xsd:NewTradenetDeclaration"" xmlns:cbc=""urn:crimsonlogic:tn:schema:xsd:CommonBasicComponents-2"" xmlns:cac=""urn:crimsonlogic:tn:schema:xsd:CommonAggregateComponents-2"" xmlns:inp=""urn:crimsonlogic:tn:schema:xsd:InNonPayment"" xmlns:ipt=""urn:crimsonlogic:tn:schema:xsd:InPayment"" xmlns:out=""urn:crimsonlogic:tn:schema:xsd:OutwardDeclaration"" xmlns:tnp=""urn:crimsonlogic:tn:schema:xsd:TranshipmentMovement"" xmlns:coo=""urn:crimsonlogic:tn:schema:xsd:CertificateOfOrigin"" dateTime=""" & DateTime.Now.Year & DateTime.Now.Month & DateTime.Now.Day & DateTime.Now.Hour & DateTime.Now.Minute & """ instanceIdentifier=""" & 0 & """>")
+        strXML.Append("<?xml version=""1.0"" encoding=""UTF-8""?><NewTradenetDeclaration xmlns=""urn:crimsonlogic:tn:schema:xsd:NewTradenetDeclaration"" xmlns:cbc=""urn:crimsonlogic:tn:schema:xsd:CommonBasicComponents-2"" xmlns:cac=""urn:crimsonlogic:tn:schema:xsd:CommonAggregateComponents-2"" xmlns:inp=""urn:crimsonlogic:tn:schema:xsd:InNonPayment"" xmlns:ipt=""urn:crimsonlogic:tn:schema:xsd:InPayment"" xmlns:out=""urn:crimsonlogic:tn:schema:xsd:OutwardDeclaration"" xmlns:tnp=""urn:crimsonlogic:tn:schema:xsd:TranshipmentMovement"" xmlns:coo=""urn:crimsonlogic:tn:schema:xsd:CertificateOfOrigin"" dateTime=""" & DateTime.Now.ToString("yyyyMMddHHmm", System.Globalization.CultureInfo.InvariantCulture) & """ instanceIdentifier=""" & 0 & """>")
         strXML.Append("<InboundMessage>")
         Dim strTranslate As String
         Dim objSw As System.IO.StreamWriter
@@ -377,7 +379,7 @@ Public Class PnlPartyTraderUEN
 
                 lvItemLead(cntLoop1).Tag = mobjPartyTrader.InhouseShortCode
                 lvItemLead(cntLoop1).SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.CompanyCRNumber)))
-                strXML.Append("<cbc:CompanyCRNumber>" & mobjPartyTrader.CompanyCRNumber & "</cbc:CompanyCRNumber>")
+                strXML.Append("<cbc:CompanyCRNumber>" & System.Security.SecurityElement.Escape(CStr(mobjPartyTrader.CompanyCRNumber)) & "</cbc:CompanyCRNumber>")
                 lvItemLead(cntLoop1).SubItems.Insert(2, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.CompanyName1)))
                 ' Len returns 0 for Nothing as well as for an empty string, so a missing value
                 ' still writes an empty element instead of throwing. Every PartyTrader element
@@ -477,7 +479,7 @@ Public Class PnlPartyTraderUEN
                 lvItemLead(cntLoop1).SubItems.Insert(20, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.SupplierImporterRelationship)))
                 lvItemLead(cntLoop1).SubItems.Insert(21, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.SupplierManufacturerCode)))
                 lvItemLead(cntLoop1).SubItems.Insert(22, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.ContactPersonTitle)))
-                strXML.Append("<cbc:ContactPersonTitle>" & mobjPartyTrader.ContactPersonTitle & "</cbc:ContactPersonTitle>")
+                strXML.Append("<cbc:ContactPersonTitle>" & System.Security.SecurityElement.Escape(CStr(mobjPartyTrader.ContactPersonTitle)) & "</cbc:ContactPersonTitle>")
                 lvItemLead(cntLoop1).SubItems.Insert(23, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.ContactPersonName1)))
                 If Len(mobjPartyTrader.ContactPersonName1) > 0 Then
                     strTranslate = mobjPartyTrader.ContactPersonName1.Replace("&", "&amp;").Trim
@@ -515,19 +517,19 @@ Public Class PnlPartyTraderUEN
                     strXML.Append("<cbc:ContactPersonName3></cbc:ContactPersonName3>")
                 End If
                 lvItemLead(cntLoop1).SubItems.Insert(26, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.ContactPersonNationality)))
-                strXML.Append("<cbc:ContactPersonNationality>" & mobjPartyTrader.ContactPersonNationality & "</cbc:ContactPersonNationality>")
+                strXML.Append("<cbc:ContactPersonNationality>" & System.Security.SecurityElement.Escape(CStr(mobjPartyTrader.ContactPersonNationality)) & "</cbc:ContactPersonNationality>")
                 lvItemLead(cntLoop1).SubItems.Insert(27, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.ContactPersonICNumber)))
-                strXML.Append("<cbc:ContactPersonICNumber>" & mobjPartyTrader.ContactPersonICNumber & "</cbc:ContactPersonICNumber>")
+                strXML.Append("<cbc:ContactPersonICNumber>" & System.Security.SecurityElement.Escape(CStr(mobjPartyTrader.ContactPersonICNumber)) & "</cbc:ContactPersonICNumber>")
                 lvItemLead(cntLoop1).SubItems.Insert(28, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.ContactPersonTelephoneNumber)))
-                strXML.Append("<cbc:ContactPersonTelephoneNumber>" & mobjPartyTrader.ContactPersonTelephoneNumber & "</cbc:ContactPersonTelephoneNumber>")
+                strXML.Append("<cbc:ContactPersonTelephoneNumber>" & System.Security.SecurityElement.Escape(CStr(mobjPartyTrader.ContactPersonTelephoneNumber)) & "</cbc:ContactPersonTelephoneNumber>")
                 lvItemLead(cntLoop1).SubItems.Insert(29, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.ContactPersonHandphoneNumber)))
-                strXML.Append("<cbc:ContactPersonHandphoneNumber>" & mobjPartyTrader.ContactPersonHandphoneNumber & "</cbc:ContactPersonHandphoneNumber>")
+                strXML.Append("<cbc:ContactPersonHandphoneNumber>" & System.Security.SecurityElement.Escape(CStr(mobjPartyTrader.ContactPersonHandphoneNumber)) & "</cbc:ContactPersonHandphoneNumber>")
                 lvItemLead(cntLoop1).SubItems.Insert(30, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.ContactPersonFaxNumber)))
-                strXML.Append("<cbc:ContactPersonFaxNumber>" & mobjPartyTrader.ContactPersonFaxNumber & "</cbc:ContactPersonFaxNumber>")
+                strXML.Append("<cbc:ContactPersonFaxNumber>" & System.Security.SecurityElement.Escape(CStr(mobjPartyTrader.ContactPersonFaxNumber)) & "</cbc:ContactPersonFaxNumber>")
                 lvItemLead(cntLoop1).SubItems.Insert(31, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.ContactPersonMailbox)))
-                strXML.Append("<cbc:ContactPersonMailbox>" & mobjPartyTrader.ContactPersonMailbox & "</cbc:ContactPersonMailbox>")
+                strXML.Append("<cbc:ContactPersonMailbox>" & System.Security.SecurityElement.Escape(CStr(mobjPartyTrader.ContactPersonMailbox)) & "</cbc:ContactPersonMailbox>")
                 lvItemLead(cntLoop1).SubItems.Insert(32, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.ContactPersonEmail)))
-                strXML.Append("<cbc:ContactPersonEmail>" & mobjPartyTrader.ContactPersonEmail & "</cbc:ContactPersonEmail>")
+                strXML.Append("<cbc:ContactPersonEmail>" & System.Security.SecurityElement.Escape(CStr(mobjPartyTrader.ContactPersonEmail)) & "</cbc:ContactPersonEmail>")
                 lvItemLead(cntLoop1).SubItems.Insert(33, New ListViewItem.ListViewSubItem(Nothing, CStr(mobjPartyTrader.Remarks)))
                 cntLoop1 += 1
 
@@ -675,7 +677,7 @@ Public Class PnlPartyTraderUEN
     ''' Keeps lvList and the manager in step with an edited object. Add puts the object in the
     ''' manager first and then appends a row. Update rewrites the first row whose Tag matches. Any
     ''' other change only refreshes the caption. Failures, including one from the manager's Add, are
-    ''' neither shown nor logged; they only set mbolItemExisted.
+    ''' shown and logged, and they set mbolItemExisted.
     ''' </summary>
     Public Sub ObjectHasChange(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs)
         Try
@@ -770,6 +772,11 @@ Public Class PnlPartyTraderUEN
             Me.PaneCaption2.Caption = "Party/Trader Profile |" & StrDup(99, " ") & "Total Record Found : " & mobjPartyTraderMgr.Count()
         Catch appException As Exception
             Me.mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " + appException.Message + ". Error has been logged", "Party Trader Code Panel")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
+                CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(appException)
+            End If
+            TradEConnectDC.ErrorDatabase.LogException(appException)
         End Try
     End Sub
 
