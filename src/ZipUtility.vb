@@ -19,41 +19,47 @@ Public Class ZipUtility
             Dim Length As Integer
             ' Create the ZIP file
             JZOS = New ZipOutputStream(New FileOutputStream(ZipFileName, False))
+            Try
 
-            ' Set
-            sBuff = New SByte(1023) {}
+                ' Set
+                sBuff = New SByte(1023) {}
 
-            ' Compress the files
-            For Each FileName In FileNames
-                ' Check whether file exists
-                If DoesFileExist(FileName) Then
-                    ' Add ZIP entry to output stream.
-                    JZE = New ZipEntry((New System.IO.FileInfo(FileName).Name))
-                    JZE.setMethod(ZipEntry.DEFLATED)
-                    ' Entry names drop the folder, so two files with the same name make
-                    ' putNextEntry throw.
-                    JZOS.putNextEntry(JZE)
+                ' Compress the files
+                For Each FileName In FileNames
+                    ' Check whether file exists
+                    If DoesFileExist(FileName) Then
+                        ' Add ZIP entry to output stream.
+                        JZE = New ZipEntry((New System.IO.FileInfo(FileName).Name))
+                        JZE.setMethod(ZipEntry.DEFLATED)
+                        ' Entry names drop the folder, so two files with the same name make
+                        ' putNextEntry throw.
+                        JZOS.putNextEntry(JZE)
 
-                    ' Define input stream
-                    JFIS = New FileInputStream(FileName)
+                        ' Define input stream
+                        JFIS = New FileInputStream(FileName)
+                        Try
 
-                    ' Input -> Output
-                    Length = 0
-                    Length = JFIS.read(sBuff, 0, sBuff.Length)
-                    ' Java read returns -1 at end of file, which ends the loop.
-                    Do While (Length > 0)
-                        JZOS.write(sBuff, 0, Length)
-                        Length = JFIS.read(sBuff, 0, sBuff.Length)
-                    Loop
-                    JFIS.close()
+                            ' Input -> Output
+                            Length = 0
+                            Length = JFIS.read(sBuff, 0, sBuff.Length)
+                            ' Java read returns -1 at end of file, which ends the loop.
+                            Do While (Length > 0)
+                                JZOS.write(sBuff, 0, Length)
+                                Length = JFIS.read(sBuff, 0, sBuff.Length)
+                            Loop
+                        Finally
+                            JFIS.close()
+                        End Try
 
-                    ' Complete the entry
-                    JZOS.closeEntry()
-                End If
-            Next
+                        ' Complete the entry
+                        JZOS.closeEntry()
+                    End If
+                Next
 
-            ' Complete the ZIP file
-            JZOS.close()
+            Finally
+                ' Complete the ZIP file
+                JZOS.close()
+            End Try
             ReturnValue = True
         Catch ex As Exception
             Throw ex
