@@ -34,7 +34,7 @@ Public Class frmChangePassword
 
             txtOldPassword.Focus()
         Catch ex As Exception
-            Exit Try
+            Throw
         Finally
         End Try
     End Sub
