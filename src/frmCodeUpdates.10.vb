@@ -52,12 +52,13 @@ Partial Public Class frmCodeUpdates
                                 ' than ADD, UPD or DEL leaves the row without effect.
                                 Select Case Trim(ds.Tables(0).Rows(Cnt)("OperationCode").ToString)
                                     Case "ADD"
+                                        Dim objOldSingaporePlace As SingaporePlace = Nothing
                                         If Not objSingaporePlace Is Nothing Then
                                             ' ADD replaces rather than duplicates. A stored record
                                             ' whose short code and place code both match the row
                                             ' is deleted and then rebuilt from the row.
                                             If objSingaporePlace.InhouseShortCode = Convert.ToString(ds.Tables(0).Rows(Cnt)("Inhouse_Short_Code")).Trim And objSingaporePlace.PlaceCode = Convert.ToString(ds.Tables(0).Rows(Cnt)("Place_Code")).Trim Then
-                                                objSingaporePlace.Delete()
+                                                objOldSingaporePlace = objSingaporePlace
                                                 objSingaporePlace = New SingaporePlace()
                                             End If
                                         Else
@@ -87,24 +88,24 @@ Partial Public Class frmCodeUpdates
                                             ' end up as one stored value. Any other value goes
                                             ' through Convert.ToDateTime. The same rule is used
                                             ' for every date field below.
-                                            If .Item("ReleaseDate") = #12:00:00 AM# Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                            If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = #12:00:00 AM# Or .Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
                                                 objSingaporePlace.ReleaseDate = CalnoRixConstant.MinDate
                                             Else
                                                 objSingaporePlace.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                             End If
                                             objSingaporePlace.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                            If .Item("PreviousReleaseDate") = #12:00:00 AM# Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                            If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = #12:00:00 AM# Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
                                                 objSingaporePlace.PreviousReleaseDate = CalnoRixConstant.MinDate
                                             Else
                                                 objSingaporePlace.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
                                             End If
                                             objSingaporePlace.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
-                                            If .Item("EffectiveDate") = #12:00:00 AM# Or .Item("EffectiveDate") = CalnoRixConstant.MinDate Then
+                                            If IsDBNull(.Item("EffectiveDate")) OrElse (.Item("EffectiveDate") = #12:00:00 AM# Or .Item("EffectiveDate") = CalnoRixConstant.MinDate) Then
                                                 objSingaporePlace.EffectiveDate = CalnoRixConstant.MinDate
                                             Else
                                                 objSingaporePlace.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                             End If
-                                            If .Item("ExpiryDate") = #12:00:00 AM# Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                            If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = #12:00:00 AM# Or .Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
                                                 objSingaporePlace.ExpiryDate = CalnoRixConstant.MinDate
                                             Else
                                                 objSingaporePlace.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -112,6 +113,9 @@ Partial Public Class frmCodeUpdates
                                         End With
                                         ' Save is used for the new or replaced record. UPD uses
                                         ' Update instead.
+                                        If Not objOldSingaporePlace Is Nothing Then
+                                            objOldSingaporePlace.Delete()
+                                        End If
                                         objSingaporePlace.Save()
                                     ' UPD changes only a record the lookup found with a
                                     ' non-Nothing InhouseShortCode. A row for an unknown code is
@@ -143,24 +147,24 @@ Partial Public Class frmCodeUpdates
                                                         objSingaporePlace.PlaceCategory = Convert.ToString(.Item("Place_Category")).Trim
                                                     End If
                                                     objSingaporePlace.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber"))
-                                                    If .Item("ReleaseDate") = #12:00:00 AM# Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                                    If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = #12:00:00 AM# Or .Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
                                                         objSingaporePlace.ReleaseDate = CalnoRixConstant.MinDate
                                                     Else
                                                         objSingaporePlace.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                                     End If
                                                     objSingaporePlace.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                                    If .Item("PreviousReleaseDate") = #12:00:00 AM# Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = #12:00:00 AM# Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
                                                         objSingaporePlace.PreviousReleaseDate = CalnoRixConstant.MinDate
                                                     Else
                                                         objSingaporePlace.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
                                                     End If
                                                     objSingaporePlace.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
-                                                    If .Item("EffectiveDate") = #12:00:00 AM# Or .Item("EffectiveDate") = CalnoRixConstant.MinDate Then
+                                                    If IsDBNull(.Item("EffectiveDate")) OrElse (.Item("EffectiveDate") = #12:00:00 AM# Or .Item("EffectiveDate") = CalnoRixConstant.MinDate) Then
                                                         objSingaporePlace.EffectiveDate = CalnoRixConstant.MinDate
                                                     Else
                                                         objSingaporePlace.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                                     End If
-                                                    If .Item("ExpiryDate") = #12:00:00 AM# Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                                    If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = #12:00:00 AM# Or .Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
                                                         objSingaporePlace.ExpiryDate = CalnoRixConstant.MinDate
                                                     Else
                                                         objSingaporePlace.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -186,12 +190,15 @@ Partial Public Class frmCodeUpdates
 
                 End If
             End If
+            Return True
         Catch ex As Exception
             ' Only a user in the Windows Administrator role gets the exception logged, and no
-            ' prompt is shown. For any other user the exception is swallowed with no trace.
+            ' prompt is shown. Every failure goes to the error database and False is returned.
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CalnoRixExceptionEvent.LogNoPrompt(ex)
             End If
+            TradEConnectDC.ErrorDatabase.LogException(ex)
+            Return False
         End Try
     End Function
 
@@ -228,11 +235,12 @@ Partial Public Class frmCodeUpdates
                                     ' DEL leave the row without effect.
                                     Select Case Trim(ds.Tables(0).Rows(Cnt)("OperationCode").ToString)
                                         Case "ADD"
+                                            Dim objOldCustomsProcedureCodeLinkHS As CustomsProcedureCodeLinkHS = Nothing
                                             If Not objCustomsProcedureCodeLinkHS Is Nothing Then
                                                 ' ADD deletes the stored record and starts a fresh
                                                 ' one only when all three keys match the row.
                                                 If objCustomsProcedureCodeLinkHS.InhouseShortCode = Convert.ToString(ds.Tables(0).Rows(Cnt)("Inhouse_Short_Code")).Trim And objCustomsProcedureCodeLinkHS.AdditionalProcedureCode = Convert.ToString(ds.Tables(0).Rows(Cnt)("AdditionalProcedureCode")).Trim And objCustomsProcedureCodeLinkHS.CustomsProcedureCode = Convert.ToString(ds.Tables(0).Rows(Cnt)("CustomsProcedureCode")).Trim Then
-                                                    objCustomsProcedureCodeLinkHS.Delete()
+                                                    objOldCustomsProcedureCodeLinkHS = objCustomsProcedureCodeLinkHS
                                                     objCustomsProcedureCodeLinkHS = New CustomsProcedureCodeLinkHS
                                                 End If
                                             Else
@@ -250,24 +258,24 @@ Partial Public Class frmCodeUpdates
                                                 ' The date rule is the same as for places: the
                                                 ' default date or MinDate becomes MinDate, and
                                                 ' anything else is converted.
-                                                If .Item("ReleaseDate") = #12:00:00 AM# Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                                If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = #12:00:00 AM# Or .Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
                                                     objCustomsProcedureCodeLinkHS.ReleaseDate = CalnoRixConstant.MinDate
                                                 Else
                                                     objCustomsProcedureCodeLinkHS.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                                 End If
                                                 objCustomsProcedureCodeLinkHS.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                                If .Item("PreviousReleaseDate") = #12:00:00 AM# Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                                If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = #12:00:00 AM# Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
                                                     objCustomsProcedureCodeLinkHS.PreviousReleaseDate = CalnoRixConstant.MinDate
                                                 Else
                                                     objCustomsProcedureCodeLinkHS.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
                                                 End If
                                                 objCustomsProcedureCodeLinkHS.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
-                                                If .Item("EffectiveDate") = #12:00:00 AM# Or .Item("EffectiveDate") = CalnoRixConstant.MinDate Then
+                                                If IsDBNull(.Item("EffectiveDate")) OrElse (.Item("EffectiveDate") = #12:00:00 AM# Or .Item("EffectiveDate") = CalnoRixConstant.MinDate) Then
                                                     objCustomsProcedureCodeLinkHS.EffectiveDate = CalnoRixConstant.MinDate
                                                 Else
                                                     objCustomsProcedureCodeLinkHS.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                                 End If
-                                                If .Item("ExpiryDate") = #12:00:00 AM# Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                                If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = #12:00:00 AM# Or .Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
                                                     objCustomsProcedureCodeLinkHS.ExpiryDate = CalnoRixConstant.MinDate
                                                 Else
                                                     objCustomsProcedureCodeLinkHS.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -275,6 +283,9 @@ Partial Public Class frmCodeUpdates
                                             End With
                                             ' Save is used for the new or replaced record. UPD
                                             ' calls Update with its keys instead.
+                                            If Not objOldCustomsProcedureCodeLinkHS Is Nothing Then
+                                                objOldCustomsProcedureCodeLinkHS.Delete()
+                                            End If
                                             objCustomsProcedureCodeLinkHS.Save()
                                         Case "UPD"
                                             If Not objCustomsProcedureCodeLinkHS Is Nothing Then
@@ -290,24 +301,24 @@ Partial Public Class frmCodeUpdates
                                                             objCustomsProcedureCodeLinkHS.Description = Convert.ToString(.Item("Description")).Trim
                                                         End If
                                                         objCustomsProcedureCodeLinkHS.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber"))
-                                                        If .Item("ReleaseDate") = #12:00:00 AM# Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                                        If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = #12:00:00 AM# Or .Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
                                                             objCustomsProcedureCodeLinkHS.ReleaseDate = CalnoRixConstant.MinDate
                                                         Else
                                                             objCustomsProcedureCodeLinkHS.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                                         End If
                                                         objCustomsProcedureCodeLinkHS.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                                        If .Item("PreviousReleaseDate") = #12:00:00 AM# Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                                        If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = #12:00:00 AM# Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
                                                             objCustomsProcedureCodeLinkHS.PreviousReleaseDate = CalnoRixConstant.MinDate
                                                         Else
                                                             objCustomsProcedureCodeLinkHS.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
                                                         End If
                                                         objCustomsProcedureCodeLinkHS.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
-                                                        If .Item("EffectiveDate") = #12:00:00 AM# Or .Item("EffectiveDate") = CalnoRixConstant.MinDate Then
+                                                        If IsDBNull(.Item("EffectiveDate")) OrElse (.Item("EffectiveDate") = #12:00:00 AM# Or .Item("EffectiveDate") = CalnoRixConstant.MinDate) Then
                                                             objCustomsProcedureCodeLinkHS.EffectiveDate = CalnoRixConstant.MinDate
                                                         Else
                                                             objCustomsProcedureCodeLinkHS.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                                         End If
-                                                        If .Item("ExpiryDate") = #12:00:00 AM# Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                                        If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = #12:00:00 AM# Or .Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
                                                             objCustomsProcedureCodeLinkHS.ExpiryDate = CalnoRixConstant.MinDate
                                                         Else
                                                             objCustomsProcedureCodeLinkHS.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -333,11 +344,15 @@ Partial Public Class frmCodeUpdates
 
                 End If
             End If
+            Return True
         Catch ex As Exception
-            ' Logging follows the same rule as for places: administrators only, with no prompt.
+            ' Logging follows the same rule as for places: administrators only, with no prompt,
+            ' and the error database for everyone.
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CalnoRixExceptionEvent.LogNoPrompt(ex)
             End If
+            TradEConnectDC.ErrorDatabase.LogException(ex)
+            Return False
         End Try
     End Function
 
