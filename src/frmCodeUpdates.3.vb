@@ -51,6 +51,7 @@ Partial Public Class frmCodeUpdates
 
             _DataTable.AcceptChanges()
 
+            If ADT_Table Is Nothing Then ADT_Table = New DataTable
             ADT_Table.Clear()
             ADT_Table.Merge(_DataTable)
 
