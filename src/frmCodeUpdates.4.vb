@@ -48,10 +48,10 @@ Partial Public Class frmCodeUpdates
                             ImportHSCodes(dtImportTable2, sqlConnection, trans2)
                         Case "PortCode"
                             fn_RemoveDuplicateDataTable(dtImportTable, "Port Code", dtImportTable2)
-                            ImportPortCodes(dtImportTable, sqlConnection, trans2)
+                            ImportPortCodes(dtImportTable2, sqlConnection, trans2)
                         Case "SGPlaceCode"
                             fn_RemoveDuplicateDataTable(dtImportTable, "Place Code", dtImportTable2)
-                            ImportSGPlaceCode(dtImportTable, sqlConnection, trans2)
+                            ImportSGPlaceCode(dtImportTable2, sqlConnection, trans2)
                     End Select
                     sqlConnection.Close()
                 Catch ex As SqlException
@@ -118,7 +118,7 @@ Partial Public Class frmCodeUpdates
                             ' Sorting and string comparison on this copy use invariant culture, so
                             ' the result does not depend on the user's regional settings.
                             dtImportTable3.Locale = CultureInfo.InvariantCulture
-                            dtImportTable3.Merge(dtImportTable)
+                            dtImportTable3.Merge(dtImportTable2)
                             dtImportTable3.DefaultView.Sort = "Country Code ASC"
                             dtImportTable3.AcceptChanges()
                             Dim TradESQLComm As New SQLiteCommand("DELETE FROM ttec_country_code", trans.Connection)
@@ -166,7 +166,7 @@ Partial Public Class frmCodeUpdates
                             fn_RemoveDuplicateDataTable(dtImportTable, "HS Code", dtImportTable2)
                             Dim dtImportTable3 As New DataTable
                             dtImportTable3.Locale = CultureInfo.InvariantCulture
-                            dtImportTable3.Merge(dtImportTable)
+                            dtImportTable3.Merge(dtImportTable2)
                             dtImportTable3.DefaultView.Sort = "HS Code ASC"
                             dtImportTable3.AcceptChanges()
                             Dim TradESQLComm As New SQLiteCommand("DELETE FROM TTEC_HARMONISE_SYSTEM_CODE", trans.Connection)
@@ -202,13 +202,13 @@ Partial Public Class frmCodeUpdates
                             fn_RemoveDuplicateDataTable(dtImportTable, "Port Code", dtImportTable2)
                             Dim dtImportTable3 As New DataTable
                             dtImportTable3.Locale = CultureInfo.InvariantCulture
-                            dtImportTable3.Merge(dtImportTable)
+                            dtImportTable3.Merge(dtImportTable2)
                             dtImportTable3.DefaultView.Sort = "Port Code ASC"
                             dtImportTable3.AcceptChanges()
                             Dim TradESQLComm As New SQLiteCommand("DELETE FROM ttec_international_port_code", trans.Connection)
                             TradESQLComm.ExecuteNonQuery()
                             For Each dr As DataRow In dtImportTable3.Rows
-                                TradESQLComm.CommandText = "INSERT INTO ttec_international_port_code(Port_Code,Port_Name,PO_Import_Indicator,PO_Export_Indicator,PO_Both_Indicator,PO_Description,Time_Stamp)" & _
+                                TradESQLComm.CommandText = "INSERT INTO ttec_international_port_code(Port_Code,Port_Name,PO_Import_Indicator,PO_Export_Indicator,PO_Both_Indicator,PO_Description,Time_Stamp,ReleaseNumber,ReleaseDate,PreviousReleaseNumber,PreviousReleaseDate,ReferenceID,EffectiveDate,ExpiryDate)" & _
                                                                "VALUES (@p0,@p1,@p2,@p3,@p4,@p1,'" & Date.Now.ToString("yyyy-MM-dd HH:mm:ss") & "'" & _
                                                                ",@p7,@p8,@p9,@p10,@p11,@p12,@p13" & _
                                                                ")"
