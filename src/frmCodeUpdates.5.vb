@@ -1,5 +1,6 @@
 Imports System.Data
 Imports System.Data.SqlClient
+Imports CalnoRix.Utilities
 Imports System.ComponentModel
 Imports System.Globalization
 
@@ -81,7 +82,7 @@ Partial Public Class frmCodeUpdates
             Next
             cmd = Nothing
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -98,9 +99,8 @@ Partial Public Class frmCodeUpdates
         cmd.ExecuteNonQuery()
         cmd = Nothing
 
-        ' SELECT * fills the six listed columns by position, so the live table's columns must
-        ' match these six in this order.
-        cmd = New SqlCommand("INSERT INTO #TmpCASCCode ([Inhouse_Short_Code],[CASC_Product_Code],[CASC_Product_Quantity],[CASC_Product_UOM],[Time_Stamp],[Description_1]) SELECT * FROM ttec_casc_product_code_link_hs WHERE CASC_Product_Code = 'MISC'", destConnection)
+        ' The six listed columns are copied by name from the live table.
+        cmd = New SqlCommand("INSERT INTO #TmpCASCCode ([Inhouse_Short_Code],[CASC_Product_Code],[CASC_Product_Quantity],[CASC_Product_UOM],[Time_Stamp],[Description_1]) SELECT [Inhouse_Short_Code],[CASC_Product_Code],[CASC_Product_Quantity],[CASC_Product_UOM],[Time_Stamp],[Description_1] FROM ttec_casc_product_code_link_hs WHERE CASC_Product_Code = 'MISC'", destConnection)
         cmd.Transaction = trans
         cmd.ExecuteNonQuery()
         cmd = Nothing
@@ -165,12 +165,12 @@ Partial Public Class frmCodeUpdates
             cmdTrunHS1.Parameters.AddWithValue("@TP_Control_Departement", "")
             cmdTrunHS1.Parameters.AddWithValue("@TP_CD_Description", "")
             cmdTrunHS1.Parameters.AddWithValue("@ReleaseNumber", "")
-            cmdTrunHS1.Parameters.AddWithValue("@ReleaseDate", Date.MinValue)
+            cmdTrunHS1.Parameters.AddWithValue("@ReleaseDate", CalnoRixConstant.MinDate)
             cmdTrunHS1.Parameters.AddWithValue("@PreviousReleaseNumber", "")
-            cmdTrunHS1.Parameters.AddWithValue("@PreviousReleaseDate", Date.MinValue)
+            cmdTrunHS1.Parameters.AddWithValue("@PreviousReleaseDate", CalnoRixConstant.MinDate)
             cmdTrunHS1.Parameters.AddWithValue("@ReferenceID", dr.Item("ReferenceId"))
-            cmdTrunHS1.Parameters.AddWithValue("@EffectiveDate", Date.MinValue)
-            cmdTrunHS1.Parameters.AddWithValue("@ExpiryDate", Date.MinValue)
+            cmdTrunHS1.Parameters.AddWithValue("@EffectiveDate", CalnoRixConstant.MinDate)
+            cmdTrunHS1.Parameters.AddWithValue("@ExpiryDate", CalnoRixConstant.MinDate)
             ' Same cancellation rule as UpdateProductCodes: the transaction is rolled back and the
             ' connection closed, and the caller must not commit.
             If UpdateWorker.CancellationPending = True Then
@@ -307,9 +307,13 @@ Partial Public Class frmCodeUpdates
                             cmd.Parameters(columnIndex).Value = CDec(myRow(columnIndex))
                         Case Else
                             ' Blank cells in all other columns are sent as empty strings, not
-                            ' NULL.
+                            ' NULL, except the four date columns, where they are sent as NULL.
                             If myRow(columnIndex).ToString = System.DBNull.Value.ToString Then
-                                cmd.Parameters(columnIndex).Value = String.Empty
+                                If columnIndex = 33 OrElse columnIndex = 35 OrElse columnIndex = 44 OrElse columnIndex = 45 Then
+                                    cmd.Parameters(columnIndex).Value = DBNull.Value
+                                Else
+                                    cmd.Parameters(columnIndex).Value = String.Empty
+                                End If
                             Else
                                 cmd.Parameters(columnIndex).Value = myRow(columnIndex)
                             End If
@@ -442,7 +446,11 @@ Partial Public Class frmCodeUpdates
                         cmd.Parameters(columnIndex).Value = CDec(myRow(columnIndex))
                     Case Else
                         If myRow(columnIndex).ToString = System.DBNull.Value.ToString Then
-                            cmd.Parameters(columnIndex).Value = String.Empty
+                            If columnIndex = 33 OrElse columnIndex = 35 OrElse columnIndex = 44 OrElse columnIndex = 45 Then
+                                cmd.Parameters(columnIndex).Value = DBNull.Value
+                            Else
+                                cmd.Parameters(columnIndex).Value = String.Empty
+                            End If
                         Else
                             cmd.Parameters(columnIndex).Value = myRow(columnIndex)
                         End If
