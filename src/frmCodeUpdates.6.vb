@@ -13,8 +13,8 @@ Partial Public Class frmCodeUpdates
 
     ''' <summary>
     ''' This fills ttec_country_code from a two-column sheet: code in column 0, name in column 1.
-    ''' The three indicators are always "0" and the description repeats the name. Any exception ends
-    ''' the method without a signal and leaves the transaction for the caller.
+    ''' The three indicators are always "0" and the description repeats the name. Any exception is
+    ''' passed on to the caller, which still holds the transaction.
     ''' </summary>
     Public Sub UpdateCountryCodes(ByVal DtExcelTable As Data.DataTable, ByVal destConnection As System.Data.SqlClient.SqlConnection, ByVal trans As System.Data.SqlClient.SqlTransaction)
         Try
@@ -90,7 +90,7 @@ Partial Public Class frmCodeUpdates
             importCommand = Nothing
 
         Catch ex As Exception
-
+            Throw
 
         End Try
 
@@ -234,7 +234,7 @@ Partial Public Class frmCodeUpdates
 
     ''' <summary>
     ''' This is the port-code version of UpdateCountryCodes with the same two-column mapping. Errors
-    ''' are likewise ended inside the method.
+    ''' are likewise passed on to the caller.
     ''' </summary>
     Private Sub UpdatePortCodes(ByVal DtExcelTable As Data.DataTable, ByVal destConnection As System.Data.SqlClient.SqlConnection, ByVal trans As System.Data.SqlClient.SqlTransaction)
         Try
@@ -296,6 +296,7 @@ Partial Public Class frmCodeUpdates
             importCommand = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
@@ -476,7 +477,8 @@ Partial Public Class frmCodeUpdates
                     With ocmd
                         .Connection = oConn
                         ' Each statement gets 120 seconds. If one statement fails, the statements
-                        ' after it in this block do not run.
+                        ' after it in this block do not run, except that recovery is set back to
+                        ' FULL once it has been set to SIMPLE.
                         .CommandTimeout = 120
                         ' The order matters here. First the data file is shrunk to leave 10
                         ' percent free space. Then recovery is set to SIMPLE so the log can be
@@ -492,20 +494,23 @@ Partial Public Class frmCodeUpdates
                         .CommandText = "ALTER DATABASE [" & strSafeDatabaseName & "] SET RECOVERY SIMPLE;"
                         .ExecuteNonQuery()
                     End With
-                    With ocmd
-                        .Connection = oConn
-                        .CommandTimeout = 120
-                        ' The log file is addressed by its fixed logical name. This step only
-                        ' reaches the log if the database's log file carries that name.
-                        .CommandText = "DBCC SHRINKFILE ([TECSYSTEM_LOG], 0)"
-                        .ExecuteNonQuery()
-                    End With
-                    With ocmd
-                        .Connection = oConn
-                        .CommandTimeout = 120
-                        .CommandText = "ALTER DATABASE [" & strSafeDatabaseName & "] SET RECOVERY FULL;"
-                        .ExecuteNonQuery()
-                    End With
+                    Try
+                        With ocmd
+                            .Connection = oConn
+                            .CommandTimeout = 120
+                            ' The log file is addressed by its fixed logical name. This step only
+                            ' reaches the log if the database's log file carries that name.
+                            .CommandText = "DBCC SHRINKFILE ([TECSYSTEM_LOG], 0)"
+                            .ExecuteNonQuery()
+                        End With
+                    Finally
+                        With ocmd
+                            .Connection = oConn
+                            .CommandTimeout = 120
+                            .CommandText = "ALTER DATABASE [" & strSafeDatabaseName & "] SET RECOVERY FULL;"
+                            .ExecuteNonQuery()
+                        End With
+                    End Try
 
                     ocmd.Dispose()
                     oConn.Dispose()
@@ -557,7 +562,7 @@ Partial Public Class frmCodeUpdates
         If File.Exists(mstrDatabasePath + "AllProductCode.xls") = True Then
             FInfo = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath + "AllProductCode.xls")
             Dim strResult As String = FormatFileSize(FInfo.Length)
-            If strResult.ToString = "0" Then
+            If FInfo.Length = 0 Then
             Else
                 btnUpdate.Enabled = False
                 lblDownload.Text = ""
@@ -577,7 +582,7 @@ Partial Public Class frmCodeUpdates
         If File.Exists(mstrDatabasePath + "CountryPortCode.xls") = True Then
             FInfo = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath + "CountryPortCode.xls")
             Dim strResult As String = FormatFileSize(FInfo.Length)
-            If strResult.ToString = "0" Then
+            If FInfo.Length = 0 Then
             Else
                 btnUpdate.Enabled = False
                 lblDownload.Text = ""
