@@ -32,32 +32,32 @@ Partial Public Class frmCodeUpdates
                 ' DataSet.Tables.Add throws if the table already belongs to another DataSet, so
                 ' LDT_Table must be free of any DataSet when passed in.
                 LDS_Initiate.Tables.Add(LDT_Table)
-                PerformUpdateCASCCode(LDS_Initiate)
+                fn_PerformExecuteOperation = PerformUpdateCASCCode(LDS_Initiate)
             Case "CountryCode"
                 fn_RemoveDuplicateDataTable(LDT_Table, "Country_Code", LDT_Temp)
                 ' LDT_Temp starts empty, so it is only as full as fn_RemoveDuplicateDataTable
                 ' leaves it.
                 LDS_Initiate.Tables.Add(LDT_Temp)
-                PerformUpdateCountryCode(LDS_Initiate)
+                fn_PerformExecuteOperation = PerformUpdateCountryCode(LDS_Initiate)
             Case "PortCode"
                 fn_RemoveDuplicateDataTable(LDT_Table, "Port_Code", LDT_Temp)
                 LDS_Initiate.Tables.Add(LDT_Temp)
-                PerformUpdateInternationalPort(LDS_Initiate)
+                fn_PerformExecuteOperation = PerformUpdateInternationalPort(LDS_Initiate)
             Case "HSCode"
                 LDT_Table.DefaultView.Sort = "HS_Code ASC"
                 LDT_Table.AcceptChanges()
                 LDS_Initiate.Tables.Add(LDT_Table)
-                PerformUpdateHSCode(LDS_Initiate)
+                fn_PerformExecuteOperation = PerformUpdateHSCode(LDS_Initiate)
             Case "CustomsProcedureCode"
                 LDT_Table.DefaultView.Sort = "Inhouse_Short_Code ASC"
                 LDT_Table.AcceptChanges()
                 LDS_Initiate.Tables.Add(LDT_Table)
-                PerformUpdateCustomsProcedureCode(LDS_Initiate)
+                fn_PerformExecuteOperation = PerformUpdateCustomsProcedureCode(LDS_Initiate)
             Case "SGPlaceCode"
                 LDT_Table.DefaultView.Sort = "Place_Code ASC"
                 LDT_Table.AcceptChanges()
                 LDS_Initiate.Tables.Add(LDT_Table)
-                PerformUpdateSingaporePlace(LDS_Initiate)
+                fn_PerformExecuteOperation = PerformUpdateSingaporePlace(LDS_Initiate)
             Case Else
 
         End Select
@@ -100,12 +100,13 @@ Partial Public Class frmCodeUpdates
                                 End If
                                 Select Case Trim(ds.Tables(0).Rows(intCounter).Item("OperationCode").ToString)
                                     Case "ADD"
+                                        Dim objOldCASCProductLinkHS As TradEConnectUC.CASCProductLinkHS = Nothing
                                         If Not objCASCProductLinkHS Is Nothing Then
                                             ' When both codes match, ADD deletes the stored record
                                             ' and saves a fresh one, so a repeated ADD replaces
                                             ' the record instead of duplicating it.
                                             If objCASCProductLinkHS.InhouseShortCode = Convert.ToString(ds.Tables(0).Rows(intCounter).Item("Inhouse_Short_Code")).Trim And objCASCProductLinkHS.CASCProductCode = Convert.ToString(ds.Tables(0).Rows(intCounter).Item("CASC_Product_Code")).Trim Then
-                                                objCASCProductLinkHS.Delete()
+                                                objOldCASCProductLinkHS = objCASCProductLinkHS
                                                 objCASCProductLinkHS = New TradEConnectUC.CASCProductLinkHS()
                                             End If
                                         Else
@@ -146,29 +147,32 @@ Partial Public Class frmCodeUpdates
                                             ' Both DateTime.MinValue and MinDate are stored as
                                             ' MinDate, so "no date" has a single stored form. The
                                             ' same rule applies to every date field below.
-                                            If .Item("ReleaseDate") = CDate(System.DateTime.MinValue) Or .Item("ReleaseDate") = CDate(MinDate) Then
+                                            If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = CDate(System.DateTime.MinValue) OrElse .Item("ReleaseDate") = CDate(MinDate) Then
                                                 objCASCProductLinkHS.ReleaseDate = CDate(MinDate)
                                             Else
                                                 objCASCProductLinkHS.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                             End If
                                             objCASCProductLinkHS.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                            If .Item("PreviousReleaseDate") = CDate(System.DateTime.MinValue) Or .Item("PreviousReleaseDate") = CDate(MinDate) Then
+                                            If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = CDate(System.DateTime.MinValue) OrElse .Item("PreviousReleaseDate") = CDate(MinDate) Then
                                                 objCASCProductLinkHS.PreviousReleaseDate = CDate(MinDate)
                                             Else
                                                 objCASCProductLinkHS.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
                                             End If
                                             objCASCProductLinkHS.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
-                                            If .Item("EffectiveDate") = CDate(System.DateTime.MinValue) Or .Item("EffectiveDate") = CDate(MinDate) Then
+                                            If IsDBNull(.Item("EffectiveDate")) OrElse .Item("EffectiveDate") = CDate(System.DateTime.MinValue) OrElse .Item("EffectiveDate") = CDate(MinDate) Then
                                                 objCASCProductLinkHS.EffectiveDate = CDate(MinDate)
                                             Else
                                                 objCASCProductLinkHS.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                             End If
-                                            If .Item("ExpiryDate") = CDate(System.DateTime.MinValue) Or .Item("ExpiryDate") = CDate(MinDate) Then
+                                            If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = CDate(System.DateTime.MinValue) OrElse .Item("ExpiryDate") = CDate(MinDate) Then
                                                 objCASCProductLinkHS.ExpiryDate = CDate(MinDate)
                                             Else
                                                 objCASCProductLinkHS.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
                                             End If
                                         End With
+                                        If Not objOldCASCProductLinkHS Is Nothing Then
+                                            objOldCASCProductLinkHS.Delete()
+                                        End If
                                         objCASCProductLinkHS.Save()
 
                                     ' UPD changes only a record that was found by both codes.
@@ -226,24 +230,24 @@ Partial Public Class frmCodeUpdates
                                                         objCASCProductLinkHS.TPCDDescription = Convert.ToString(.Item("TP_CD_Description")).Trim
                                                     End If
                                                     objCASCProductLinkHS.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber")).Trim
-                                                    If .Item("ReleaseDate") = CDate(System.DateTime.MinValue) Or .Item("ReleaseDate") = CDate(MinDate) Then
+                                                    If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = CDate(System.DateTime.MinValue) OrElse .Item("ReleaseDate") = CDate(MinDate) Then
                                                         objCASCProductLinkHS.ReleaseDate = CDate(MinDate)
                                                     Else
                                                         objCASCProductLinkHS.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                                     End If
                                                     objCASCProductLinkHS.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                                    If .Item("PreviousReleaseDate") = CDate(System.DateTime.MinValue) Or .Item("PreviousReleaseDate") = CDate(MinDate) Then
+                                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = CDate(System.DateTime.MinValue) OrElse .Item("PreviousReleaseDate") = CDate(MinDate) Then
                                                         objCASCProductLinkHS.PreviousReleaseDate = CDate(MinDate)
                                                     Else
                                                         objCASCProductLinkHS.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
                                                     End If
                                                     objCASCProductLinkHS.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
-                                                    If .Item("EffectiveDate") = CDate(System.DateTime.MinValue) Or .Item("EffectiveDate") = CDate(MinDate) Then
+                                                    If IsDBNull(.Item("EffectiveDate")) OrElse .Item("EffectiveDate") = CDate(System.DateTime.MinValue) OrElse .Item("EffectiveDate") = CDate(MinDate) Then
                                                         objCASCProductLinkHS.EffectiveDate = CDate(MinDate)
                                                     Else
                                                         objCASCProductLinkHS.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                                     End If
-                                                    If .Item("ExpiryDate") = CDate(System.DateTime.MinValue) Or .Item("ExpiryDate") = CDate(MinDate) Then
+                                                    If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = CDate(System.DateTime.MinValue) OrElse .Item("ExpiryDate") = CDate(MinDate) Then
                                                         objCASCProductLinkHS.ExpiryDate = CDate(MinDate)
                                                     Else
                                                         objCASCProductLinkHS.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -267,13 +271,16 @@ Partial Public Class frmCodeUpdates
                     Next
                 End If
             End If
+            PerformUpdateCASCCode = True
 
         Catch ex As Exception
-            ' Only users in the Administrator role get the exception logged. For everyone else the
-            ' failure is swallowed with no message, and the rows already applied stay applied.
+            ' Only users in the Administrator role get the exception logged; every failure goes to
+            ' the error database and False is returned. The rows already applied stay applied.
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
             End If
+            TradEConnectDC.ErrorDatabase.LogException(ex)
+            PerformUpdateCASCCode = False
         End Try
 
     End Function
