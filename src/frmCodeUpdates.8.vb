@@ -35,6 +35,7 @@ Partial Public Class frmCodeUpdates
                         ' than ADD, UPD or DEL leaves the record untouched.
                         Select Case Trim(ds.Tables(0).Rows(i).Item("OperationCode").ToString)
                             Case "ADD"
+                                Dim oDobjectOld As TradEConnectUC.Country = Nothing
                                 If oDobject IsNot Nothing Then
 
                                     ' ADD acts as a replace. An existing record with the same code
@@ -43,7 +44,7 @@ Partial Public Class frmCodeUpdates
                                     ' that differs only in letter case is reused and overwritten
                                     ' instead of being deleted.
                                     If oDobject.CountryCode = Convert.ToString(ds.Tables(0).Rows(i).Item("Country_Code")).Trim Then
-                                        oDobject.Delete()
+                                        oDobjectOld = oDobject
                                         oDobject = New TradEConnectUC.Country
 
                                     End If
@@ -86,7 +87,7 @@ Partial Public Class frmCodeUpdates
                                     ' Both DateTime.MinValue and CalnoRixConstant.MinDate mean "no
                                     ' date" and are stored as CalnoRixConstant.MinDate, so later
                                     ' code only has to test for that one sentinel.
-                                    If .Item("ReleaseDate") = DateTime.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = DateTime.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
 
                                         oDobject.ReleaseDate = CalnoRixConstant.MinDate
                                     Else
@@ -96,7 +97,7 @@ Partial Public Class frmCodeUpdates
 
                                     oDobject.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
 
-                                    If .Item("PreviousReleaseDate") = DateTime.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = DateTime.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
 
                                         oDobject.PreviousReleaseDate = CalnoRixConstant.MinDate
                                     Else
@@ -106,7 +107,7 @@ Partial Public Class frmCodeUpdates
 
                                     oDobject.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
 
-                                    If .Item("EffectiveDate") = DateTime.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("EffectiveDate")) OrElse (.Item("EffectiveDate") = DateTime.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate) Then
 
                                         oDobject.EffectiveDate = CalnoRixConstant.MinDate
                                     Else
@@ -114,7 +115,7 @@ Partial Public Class frmCodeUpdates
                                         oDobject.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                     End If
 
-                                    If .Item("ExpiryDate") = DateTime.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = DateTime.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
 
                                         oDobject.ExpiryDate = CalnoRixConstant.MinDate
                                     Else
@@ -126,6 +127,9 @@ Partial Public Class frmCodeUpdates
 
                                 ' Save is used for ADD and Update for UPD. Every ADD path reaches
                                 ' this line with a new or reused object.
+                                If oDobjectOld IsNot Nothing Then
+                                    oDobjectOld.Delete()
+                                End If
                                 oDobject.Save()
 
                             ' UPD never creates a record. A code with no local match is ignored.
@@ -175,7 +179,7 @@ Partial Public Class frmCodeUpdates
                                         ' As in ADD, the release number is not trimmed.
                                         oDobject.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber"))
 
-                                        If .Item("ReleaseDate") = DateTime.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = DateTime.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
 
                                             oDobject.ReleaseDate = CalnoRixConstant.MinDate
                                         Else
@@ -186,7 +190,7 @@ Partial Public Class frmCodeUpdates
 
                                         oDobject.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
 
-                                        If .Item("PreviousReleaseDate") = DateTime.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = DateTime.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
 
                                             oDobject.PreviousReleaseDate = CalnoRixConstant.MinDate
                                         Else
@@ -196,7 +200,7 @@ Partial Public Class frmCodeUpdates
 
                                         oDobject.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
 
-                                        If .Item("EffectiveDate") = DateTime.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("EffectiveDate")) OrElse (.Item("EffectiveDate") = DateTime.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate) Then
 
                                             oDobject.EffectiveDate = CalnoRixConstant.MinDate
                                         Else
@@ -204,7 +208,7 @@ Partial Public Class frmCodeUpdates
                                             oDobject.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                         End If
 
-                                        If .Item("ExpiryDate") = DateTime.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = DateTime.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
 
                                             oDobject.ExpiryDate = CalnoRixConstant.MinDate
                                         Else
@@ -232,15 +236,17 @@ Partial Public Class frmCodeUpdates
 
             End If
 
+            Return True
         Catch ex As Exception
             ' Exceptions end processing of the rest of the batch and are not rethrown. They are
-            ' logged only when the Windows user is in the Administrators role; for other users
-            ' nothing is recorded.
+            ' logged only when the Windows user is in the Administrators role; every failure goes
+            ' to the error database.
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
 
                 Call CalnoRixExceptionEvent.LogNoPrompt(ex)
 
             End If
+            TradEConnectDC.ErrorDatabase.LogException(ex)
         End Try
         Return False
 
@@ -274,13 +280,14 @@ Partial Public Class frmCodeUpdates
                         ' ignored.
                         Select Case Trim(ds.Tables(0).Rows(i).Item("OperationCode").ToString)
                             Case "ADD"
+                                Dim oDobjectPortOld As TradEConnectUC.InternationalPort = Nothing
                                 If oDobjectPort IsNot Nothing Then
 
                                     ' ADD replaces a port with the same code by deleting it and
                                     ' building a new object from the row. A stored code that
                                     ' differs only in case is reused instead.
                                     If oDobjectPort.PortCode = Convert.ToString(ds.Tables(0).Rows(i).Item("Port_Code")).Trim Then
-                                        oDobjectPort.Delete()
+                                        oDobjectPortOld = oDobjectPort
                                         oDobjectPort = New TradEConnectUC.InternationalPort
 
                                     End If
@@ -320,7 +327,7 @@ Partial Public Class frmCodeUpdates
                                     ' DateTime.MinValue and CalnoRixConstant.MinDate are both
                                     ' stored as CalnoRixConstant.MinDate, the single "no date"
                                     ' value.
-                                    If .Item("ReleaseDate") = DateTime.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = DateTime.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
 
                                         oDobjectPort.ReleaseDate = CalnoRixConstant.MinDate
                                     Else
@@ -330,7 +337,7 @@ Partial Public Class frmCodeUpdates
 
                                     oDobjectPort.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
 
-                                    If .Item("PreviousReleaseDate") = DateTime.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = DateTime.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
 
                                         oDobjectPort.PreviousReleaseDate = CalnoRixConstant.MinDate
                                     Else
@@ -340,7 +347,7 @@ Partial Public Class frmCodeUpdates
 
                                     oDobjectPort.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
 
-                                    If .Item("EffectiveDate") = DateTime.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("EffectiveDate")) OrElse (.Item("EffectiveDate") = DateTime.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate) Then
 
                                         oDobjectPort.EffectiveDate = CalnoRixConstant.MinDate
                                     Else
@@ -348,7 +355,7 @@ Partial Public Class frmCodeUpdates
                                         oDobjectPort.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                     End If
 
-                                    If .Item("ExpiryDate") = DateTime.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = DateTime.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
 
                                         oDobjectPort.ExpiryDate = CalnoRixConstant.MinDate
                                     Else
@@ -358,6 +365,9 @@ Partial Public Class frmCodeUpdates
 
                                 End With
 
+                                If oDobjectPortOld IsNot Nothing Then
+                                    oDobjectPortOld.Delete()
+                                End If
                                 oDobjectPort.Save()
 
                             ' UPD changes only ports that already exist locally.
@@ -401,7 +411,7 @@ Partial Public Class frmCodeUpdates
 
                                         oDobjectPort.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber"))
 
-                                        If .Item("ReleaseDate") = DateTime.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = DateTime.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
 
                                             oDobjectPort.ReleaseDate = CalnoRixConstant.MinDate
                                         Else
@@ -412,7 +422,7 @@ Partial Public Class frmCodeUpdates
 
                                         oDobjectPort.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
 
-                                        If .Item("PreviousReleaseDate") = DateTime.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = DateTime.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
 
                                             oDobjectPort.PreviousReleaseDate = CalnoRixConstant.MinDate
                                         Else
@@ -422,7 +432,7 @@ Partial Public Class frmCodeUpdates
 
                                         oDobjectPort.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
 
-                                        If .Item("EffectiveDate") = DateTime.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("EffectiveDate")) OrElse (.Item("EffectiveDate") = DateTime.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate) Then
 
                                             oDobjectPort.EffectiveDate = CalnoRixConstant.MinDate
                                         Else
@@ -430,7 +440,7 @@ Partial Public Class frmCodeUpdates
                                             oDobjectPort.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                         End If
 
-                                        If .Item("ExpiryDate") = DateTime.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = DateTime.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
 
                                             oDobjectPort.ExpiryDate = CalnoRixConstant.MinDate
                                         Else
@@ -458,14 +468,16 @@ Partial Public Class frmCodeUpdates
 
             End If
 
+            Return True
         Catch ex As Exception
             ' Errors end the batch without being rethrown and are logged only for users in the
-            ' Administrators role.
+            ' Administrators role; every failure goes to the error database.
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
 
                 Call CalnoRixExceptionEvent.LogNoPrompt(ex)
 
             End If
+            TradEConnectDC.ErrorDatabase.LogException(ex)
         End Try
         Return False
 
