@@ -24,6 +24,7 @@ Partial Public Class frmCodeUpdates
                         Dim hsc As New TradEConnectUC.HarmoniseSystemCode
 
                         Dim hscm As TradEConnectUC.HarmoniseSystemCodeMgr = TradEConnectUC.HarmoniseSystemCodeMgr.GetInstance
+                        Dim oldHsc As TradEConnectUC.HarmoniseSystemCode = Nothing
 
                         ' Rows with a blank or null short code or HS code are skipped for every
                         ' operation, DEL included. Convert.ToString turns DBNull into an empty
@@ -49,7 +50,7 @@ Partial Public Class frmCodeUpdates
                                 ' overwritten below before Save.
                                 If hsc IsNot Nothing Then
                                     If hsc.InhouseShortCode = Convert.ToString(ds.Tables(0).Rows(index).Item("Inhouse_Short_Code")).Trim Then
-                                        hsc.Delete()
+                                        oldHsc = hsc
                                         hsc = New TradEConnectUC.HarmoniseSystemCode
                                     End If
                                 Else
@@ -152,7 +153,7 @@ Partial Public Class frmCodeUpdates
                                     ' Both Date.MinValue and MinDate are stored as MinDate, so an
                                     ' unset date always ends up as the same value. Every date
                                     ' below uses the same mapping.
-                                    If .Item("ReleaseDate") = Date.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate() Then
+                                    If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = Date.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate()) Then
                                         hsc.ReleaseDate = CalnoRixConstant.MinDate()
                                     Else
                                         hsc.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
@@ -160,20 +161,20 @@ Partial Public Class frmCodeUpdates
                                     ' PreviousReleaseNumber and ReferenceID are trimmed; the other
                                     ' text fields are stored as received.
                                     hsc.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                    If .Item("PreviousReleaseDate") = Date.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate() Then
+                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = Date.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate()) Then
                                         hsc.PreviousReleaseDate = CalnoRixConstant.MinDate()
                                     Else
                                         hsc.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
                                     End If
                                     hsc.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
 
-                                    If .Item("EffectiveDate") = Date.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate() Then
+                                    If IsDBNull(.Item("EffectiveDate")) OrElse (.Item("EffectiveDate") = Date.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate()) Then
                                         hsc.EffectiveDate = CalnoRixConstant.MinDate()
                                     Else
                                         hsc.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                     End If
 
-                                    If .Item("ExpiryDate") = Date.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate() Then
+                                    If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = Date.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate()) Then
                                         hsc.ExpiryDate = CalnoRixConstant.MinDate()
                                     Else
                                         hsc.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -183,6 +184,7 @@ Partial Public Class frmCodeUpdates
 
                                 ' Save runs once per row, so each ADD is persisted before the next
                                 ' row is read.
+                                If oldHsc IsNot Nothing Then oldHsc.Delete()
                                 hsc.Save()
                             ElseIf value_ = "UPD" Then
                                 ' UPD never creates a record. An unknown code, or a loaded record
@@ -350,7 +352,7 @@ Partial Public Class frmCodeUpdates
                                             ' Dates do not keep their stored value when empty.
                                             ' Date.MinValue or MinDate resets the stored date to
                                             ' MinDate.
-                                            If .Item("ReleaseDate") = Date.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate() Then
+                                            If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = Date.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate()) Then
                                                 hsc.ReleaseDate = CalnoRixConstant.MinDate()
                                             Else
                                                 hsc.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
@@ -358,19 +360,19 @@ Partial Public Class frmCodeUpdates
                                             ' Always overwritten and trimmed, so a blank value
                                             ' clears it. ReferenceID below behaves the same way.
                                             hsc.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                            If .Item("PreviousReleaseDate") = Date.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate() Then
+                                            If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = Date.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate()) Then
                                                 hsc.PreviousReleaseDate = CalnoRixConstant.MinDate()
                                             Else
                                                 hsc.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
                                             End If
                                             hsc.ReferenceID = Convert.ToString(.Item("ReferenceID")).Trim
 
-                                            If .Item("EffectiveDate") = Date.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate() Then
+                                            If IsDBNull(.Item("EffectiveDate")) OrElse (.Item("EffectiveDate") = Date.MinValue Or .Item("EffectiveDate") = CalnoRixConstant.MinDate()) Then
                                                 hsc.EffectiveDate = CalnoRixConstant.MinDate()
                                             Else
                                                 hsc.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                             End If
-                                            If .Item("ExpiryDate") = Date.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate() Then
+                                            If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = Date.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate()) Then
                                                 hsc.ExpiryDate = CalnoRixConstant.MinDate()
                                             Else
                                                 hsc.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -394,11 +396,14 @@ Partial Public Class frmCodeUpdates
 
 
             End If
+            Return True
         Catch ex As Exception
-            ' The exception is logged only for users in the Administrator role and is never
-            ' rethrown. For everyone else the failure is silent. Either way, the rows after the
-            ' failing one are not processed.
+            ' The exception is logged only for users in the Administrator role, goes to the error
+            ' database for everyone, and is never rethrown. The rows after the failing one are not
+            ' processed.
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ex)
+            TradEConnectDC.ErrorDatabase.LogException(ex)
+            Return False
         End Try
     End Function
 
