@@ -373,7 +373,7 @@ Partial Class frmCodeUpdates
         ' shows "1.5 KB of 3KB".
         lblStatusinfo.Text = "Downloaded  : " & Math.Round(position / 1024, 2) & _
                              " KB of " & Math.Round(length / 1024, 2) & _
-                             "KB (" & TradeEProgressBar.Value & "%)"
+                             "KB (" & percent & "%)"
         ' ProgressBar.Value throws ArgumentOutOfRangeException outside Minimum..Maximum (0 to 100
         ' by default), so percent must stay in that range.
         TradeEProgressBar.Value = percent
