@@ -115,7 +115,7 @@ Partial Class frmDBBackup
         Me.SaveFiledlg.DefaultExt = "*.BAK"
         Me.SaveFiledlg.DereferenceLinks = False
         Me.SaveFiledlg.FileName = "TECSYSTEM_FULL_BACKUP"
-        Me.SaveFiledlg.Filter = "BAK files (*.BAK)|*.BAK|All files (*.*)|*.*)"
+        Me.SaveFiledlg.Filter = "BAK files (*.BAK)|*.BAK|All files (*.*)|*.*"
         Me.SaveFiledlg.InitialDirectory = "C:\"
         Me.SaveFiledlg.RestoreDirectory = True
         '
