@@ -151,7 +151,7 @@ Public Class frmLogin
                 Me.txtLoginID.Text = ""
                 Me.txtLoginID.Focus()
                 MessageBox.Show(objException.Message, "TradEConnect Login", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            ElseIf Me.mobjAccount.Password = strEncryptdPassword Or pbolIsTS Then
+            ElseIf Me.mobjAccount.Password = strEncryptdPassword Then
                 pstrCRNumber = Me.mobjAccount.CRNumber
                 pstrUserID = Me.mobjAccount.UserID
                 pstrMailboxID = Me.mobjAccount.MailboxID
@@ -194,7 +194,7 @@ Public Class frmLogin
                             ElseIf Me.mobjAccount.UserLoginStatus = 1 Then
                                 Dim objTimeSpan As TimeSpan = Date.Parse(Now.ToString()).Subtract(Date.Parse(Me.mobjAccount.UserLastLoginDateTime.ToString()))
 
-                                If objTimeSpan.Minutes >= 5 And objTimeSpan.Minutes <= 10 Then
+                                If objTimeSpan.TotalMinutes >= 5 And objTimeSpan.TotalMinutes <= 10 Then
                                     Me.mobjAccount.UpdateUserLoginStatus("LoggedIn", Me.mobjAccount.UserID, 1, pstrUserLastLoginHostName, pstrUserLastLoginHostIP, Now)
                                 Else
                                     If Trim(Me.mobjAccount.UserLastLoginHostIP) = Trim(pstrUserLastLoginHostIP) Or Trim(Me.mobjAccount.UserLastLoginHostName) = Trim(pstrUserLastLoginHostName) Or Trim(Me.mobjAccount.UserLastLoginHostIP) = "" Or Trim(Me.mobjAccount.UserLastLoginHostName) = "" Then
