@@ -449,6 +449,7 @@ Partial Public Class frmMain
             End If
             ErrorDatabase.LogException(ex)
         Finally
+            frm.Dispose()
             frm = Nothing
             FlushMemory()
         End Try
@@ -477,6 +478,7 @@ Partial Public Class frmMain
             End If
             ErrorDatabase.LogException(ex)
         Finally
+            frm.Dispose()
             frm = Nothing
             FlushMemory()
         End Try
@@ -505,6 +507,7 @@ Partial Public Class frmMain
             End If
             ErrorDatabase.LogException(ex)
         Finally
+            frm.Dispose()
             frm = Nothing
             FlushMemory()
         End Try
@@ -535,6 +538,7 @@ Partial Public Class frmMain
             End If
             ErrorDatabase.LogException(ex)
         Finally
+            frm.Dispose()
             frm = Nothing
             FlushMemory()
         End Try
@@ -602,11 +606,15 @@ Partial Public Class frmMain
             ' The receive form takes the user ID before the CR number, while the send form below
             ' takes the CR number first. Keep each order as it stands when editing either call.
             Dim frmMHXRecv As New CalnoRixCommunication.MHXRecv(sbarPanUserID.Text, sbarPanCRNumber.Text, mobjRecipientMailbox.PrimaryRecipientMailbox, sbarPanMailboxID.Text)
-            Dim objReports As New CalnoRix.Reports.Reports
-            objReports.Write_Audit_Trail(sbarPanCRNumber.Text, sbarPanUserID.Text, "Communication - In-Tray", "Selected Load Communication - In-Tray")
-            objReports = Nothing
+            Try
+                Dim objReports As New CalnoRix.Reports.Reports
+                objReports.Write_Audit_Trail(sbarPanCRNumber.Text, sbarPanUserID.Text, "Communication - In-Tray", "Selected Load Communication - In-Tray")
+                objReports = Nothing
 
-            frmMHXRecv.ShowDialog()
+                frmMHXRecv.ShowDialog()
+            Finally
+                frmMHXRecv.Dispose()
+            End Try
             frmMHXRecv = Nothing
 
         Catch ex As Exception
@@ -641,6 +649,7 @@ Partial Public Class frmMain
             objReports = Nothing
 
             frmMHXSend.ShowDialog()
+            frmMHXSend.Dispose()
             frmMHXSend = Nothing
         Catch ex As Exception
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -686,6 +695,8 @@ Partial Public Class frmMain
                 ' Neither started process is waited on. Both run on their own after this method
                 ' returns, and nothing here checks whether they succeeded.
                 Dim N As Process = Process.Start(mstrCommunicationPath & "MHXWin.exe")
+                If P IsNot Nothing Then P.Dispose()
+                If N IsNot Nothing Then N.Dispose()
 
             Else
                 Dim frmMHXChangePassword As New CalnoRixCommunication.MHXChangePassword(sbarPanMailboxID.Text)
