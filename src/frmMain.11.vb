@@ -103,6 +103,7 @@ Partial Public Class frmMain
                 ' WaitForExit runs on the UI thread, so the main window does not respond while the
                 ' account screen is open.
                 prc.WaitForExit()
+                prc.Close()
             End If
         Catch exError As Exception
             Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -446,6 +447,10 @@ Partial Public Class frmMain
             Else
                 oSequenceNumber.PermitSequenceDate = Date.Now.Date
                 nSequenceNo = oSequenceNumber.PermitStartSequence
+            End If
+            If nSequenceNo > oSequenceNumber.PermitEndSequence Then
+                oException = New CalnoRixException("No job number left today in the sequence number range assigned to this account.  Please check Account Configuration.")
+                Throw oException
             End If
 
             strFormatDateNow = StringFormatDateNow()
