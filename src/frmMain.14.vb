@@ -51,12 +51,12 @@ Partial Public Class frmMain
                     pSQLCmd = Nothing
 
                 Catch ex As SqlException
-                    pSQLTransaction.Rollback()
+                    If pSQLTransaction IsNot Nothing Then pSQLTransaction.Rollback()
                     pSQLTransaction = Nothing
                     mySqlConnection.Close()
                     Throw ex
                 Catch ex As Exception
-                    pSQLTransaction.Rollback()
+                    If pSQLTransaction IsNot Nothing Then pSQLTransaction.Rollback()
                     pSQLTransaction = Nothing
                     mySqlConnection.Close()
                     Throw ex
@@ -140,14 +140,14 @@ Partial Public Class frmMain
                     mySqlConnection.Close()
 
                 Catch ex As SqlException
-                    pSQLTransaction.Rollback()
+                    If pSQLTransaction IsNot Nothing Then pSQLTransaction.Rollback()
                     pSQLTransaction = Nothing
                     mySqlConnection.Close()
                     ' The error is rethrown before the marker is created, so a failed script is
                     ' retried at the next start.
                     Throw ex
                 Catch ex As Exception
-                    pSQLTransaction.Rollback()
+                    If pSQLTransaction IsNot Nothing Then pSQLTransaction.Rollback()
                     pSQLTransaction = Nothing
                     mySqlConnection.Close()
                     Throw ex
@@ -162,7 +162,7 @@ Partial Public Class frmMain
         End Select
         ' The marker is written for any database type, including SQLite, where nothing runs, so
         ' this upgrade is never attempted again on that machine.
-        File.Create(getSystemDirectory() & "_IncreaseColLenCodeMaintainence.txt")
+        File.Create(getSystemDirectory() & "_IncreaseColLenCodeMaintainence.txt").Close()
 
     End Sub
 
@@ -228,12 +228,12 @@ Partial Public Class frmMain
                     mySqlConnection.Close()
 
                 Catch ex As SqlException
-                    pSQLTransaction.Rollback()
+                    If pSQLTransaction IsNot Nothing Then pSQLTransaction.Rollback()
                     pSQLTransaction = Nothing
                     mySqlConnection.Close()
                     Throw ex
                 Catch ex As Exception
-                    pSQLTransaction.Rollback()
+                    If pSQLTransaction IsNot Nothing Then pSQLTransaction.Rollback()
                     pSQLTransaction = Nothing
                     mySqlConnection.Close()
                     Throw ex
@@ -292,7 +292,7 @@ Partial Public Class frmMain
                     mySqlConnection.Close()
                     Throw ex
                 Catch ex As Exception
-                    pSQLTransaction.Rollback()
+                    If pSQLTransaction IsNot Nothing Then pSQLTransaction.Rollback()
                     pSQLTransaction = Nothing
                     mySqlConnection.Close()
                     Throw ex
@@ -305,7 +305,7 @@ Partial Public Class frmMain
         End Select
 
         ' Reached only when the script committed, because errors are rethrown above.
-        File.Create(getSystemDirectory() & "_NewCPCCodesMarch2013.txt")
+        File.Create(getSystemDirectory() & "_NewCPCCodesMarch2013.txt").Close()
 
     End Sub
 
@@ -484,7 +484,7 @@ Partial Public Class frmMain
         ' On SQL Server, any failure is rethrown before this point, so the marker means both the
         ' column and the timestamps are in place.
         If bolUpgraded = True Then
-            File.Create(getSystemDirectory() & "AlterUserAccountTable_Oct2018.txt")
+            File.Create(getSystemDirectory() & "AlterUserAccountTable_Oct2018.txt").Close()
         End If
 
     End Sub
@@ -541,7 +541,8 @@ Partial Public Class frmMain
 
                 Catch ex As Exception
                 Finally
-
+                    mySqlConnection.Close()
+                    mySqlConnection.Dispose()
                 End Try
 
             Case "SQLite"
@@ -595,7 +596,7 @@ Partial Public Class frmMain
         End Select
 
         If bolUpgraded = True Then
-            File.Create(getSystemDirectory() & "AlterUserAccountTable4.1.txt")
+            File.Create(getSystemDirectory() & "AlterUserAccountTable4.1.txt").Close()
         End If
 
     End Sub
@@ -637,7 +638,8 @@ Partial Public Class frmMain
 
                 Catch ex As Exception
                 Finally
-
+                    mySqlConnection.Close()
+                    mySqlConnection.Dispose()
                 End Try
 
             Case "SQLite"
@@ -676,7 +678,7 @@ Partial Public Class frmMain
         End Select
 
         If bolUpgraded = True Then
-            File.Create(getSystemDirectory() & "AlterHeaderTable4.1.txt")
+            File.Create(getSystemDirectory() & "AlterHeaderTable4.1.txt").Close()
         End If
 
     End Sub
@@ -738,12 +740,12 @@ Partial Public Class frmMain
                         mySqlConnection.Close()
 
                     Catch ex As SqlException
-                        pSQLTransaction.Rollback()
+                        If pSQLTransaction IsNot Nothing Then pSQLTransaction.Rollback()
                         pSQLTransaction = Nothing
                         mySqlConnection.Close()
                         Throw ex
                     Catch ex As Exception
-                        pSQLTransaction.Rollback()
+                        If pSQLTransaction IsNot Nothing Then pSQLTransaction.Rollback()
                         pSQLTransaction = Nothing
                         mySqlConnection.Close()
                         Throw ex
@@ -795,7 +797,7 @@ Partial Public Class frmMain
                         mySqlConnection.Close()
                         Throw ex
                     Catch ex As Exception
-                        pSQLTransaction.Rollback()
+                        If pSQLTransaction IsNot Nothing Then pSQLTransaction.Rollback()
                         pSQLTransaction = Nothing
                         mySqlConnection.Close()
                         Throw ex
@@ -811,7 +813,7 @@ Partial Public Class frmMain
 
             ' This line is only reached when the whole file has committed. Errors are caught below
             ' without a marker, so the update is retried at the next start.
-            File.Create(getSystemDirectory() & "UpdateExciseDutyFeb2012.txt")
+            File.Create(getSystemDirectory() & "UpdateExciseDutyFeb2012.txt").Close()
 
         Catch ex As Exception
 
