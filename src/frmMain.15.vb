@@ -88,12 +88,12 @@ Partial Public Class frmMain
                         lComm = Nothing
                         lConn.Close()
                     Catch sqlEx As SqlException
-                        lTran.Rollback()
+                        If Not lTran Is Nothing Then lTran.Rollback()
                         lTran = Nothing
                         lConn.Close()
                         Throw sqlEx
                     Catch ex As Exception
-                        lTran.Rollback()
+                        If Not lTran Is Nothing Then lTran.Rollback()
                         lTran = Nothing
                         lConn.Close()
                         Throw ex
@@ -143,12 +143,12 @@ Partial Public Class frmMain
                         lComm = Nothing
                         lConn.Close()
                     Catch sqlEx As SqlException
-                        lTran.Rollback()
+                        If Not lTran Is Nothing Then lTran.Rollback()
                         lTran = Nothing
                         lConn.Close()
                         Throw sqlEx
                     Catch ex As Exception
-                        lTran.Rollback()
+                        If Not lTran Is Nothing Then lTran.Rollback()
                         lTran = Nothing
                         lConn.Close()
                         Throw ex
@@ -159,7 +159,7 @@ Partial Public Class frmMain
             ' The marker is written only after the branch finishes without throwing. If the
             ' database type matches neither case, nothing runs but the marker is still written. If
             ' the .sql file is absent, no marker is written and the check repeats on the next run.
-            System.IO.File.Create(getSystemDirectory() & "_NewCPCCodeScheme7000Aug2020.txt")
+            System.IO.File.Create(getSystemDirectory() & "_NewCPCCodeScheme7000Aug2020.txt").Close()
         End If
     End Sub
 #End Region
@@ -255,6 +255,9 @@ Partial Public Class frmMain
                     Comm.Dispose()
 
                 Catch ex As Exception
+                    Conn.Close()
+                    Adp.Dispose()
+                    Comm.Dispose()
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         LogNoPrompt(ex)
                     End If
@@ -291,6 +294,9 @@ Partial Public Class frmMain
                     Comm.Dispose()
 
                 Catch ex As Exception
+                    Conn.Close()
+                    Adp.Dispose()
+                    Comm.Dispose()
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         LogNoPrompt(ex)
                     End If
@@ -343,6 +349,9 @@ Partial Public Class frmMain
                     Comm.Dispose()
 
                 Catch ex As Exception
+                    Conn.Close()
+                    Adp.Dispose()
+                    Comm.Dispose()
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         LogNoPrompt(ex)
                     End If
@@ -379,6 +388,9 @@ Partial Public Class frmMain
                     Comm.Dispose()
 
                 Catch ex As Exception
+                    Conn.Close()
+                    Adp.Dispose()
+                    Comm.Dispose()
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         LogNoPrompt(ex)
                     End If
@@ -484,7 +496,7 @@ Partial Public Class frmMain
                 If System.IO.File.Exists(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls") Then
                     Dim FileOne As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls")
                     Dim FileSize As String = FormatFileSize(FileOne.Length)
-                    If FileSize.ToString <> "0" Then
+                    If FileOne.Length <> 0 Then
                         'get data from excel and check if sheet hs exists
                         '--ttec_harmonise_system_code 3602
                         fn_DirectFetchExcelFile(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls", "ttec_harmonise_system_code", dtSource)
@@ -496,7 +508,7 @@ Partial Public Class frmMain
                                 ' conversion fails, the result stays False but the CASC step below
                                 ' still runs.
                                 If Not System.IO.File.Exists(getSystemDirectory() & "AHTN2022HSCodeUpdate.txt") Then
-                                    System.IO.File.Create(getSystemDirectory() & "AHTN2022HSCodeUpdate.txt")
+                                    System.IO.File.Create(getSystemDirectory() & "AHTN2022HSCodeUpdate.txt").Close()
                                 End If
                             End If
                         Else
@@ -520,14 +532,14 @@ Partial Public Class frmMain
                 If System.IO.File.Exists(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls") Then
                     Dim FileOne As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls")
                     Dim FileSize As String = FormatFileSize(FileOne.Length)
-                    If FileSize.ToString <> "0" Then
+                    If FileOne.Length <> 0 Then
                         'get data from excel and check if sheet exists
                         fn_DirectFetchExcelFile(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls", "ttec_casc_product_code_link_hs", dtSource)
 
                         If dtSource.Rows.Count > 0 Then
                             If ConvertExcelToDataTableAHTN2022(dtSource, "CASCProductCode") Then
                                 If Not System.IO.File.Exists(getSystemDirectory() & "AHTN2022CASCProductCodeUpdate.txt") Then
-                                    System.IO.File.Create(getSystemDirectory() & "AHTN2022CASCProductCodeUpdate.txt")
+                                    System.IO.File.Create(getSystemDirectory() & "AHTN2022CASCProductCodeUpdate.txt").Close()
                                 End If
                                 ' This returns True only when the CASC step succeeds in this call
                                 ' or was already marked done. A failed CASC conversion keeps the
