@@ -42,14 +42,20 @@ Partial Public Class frmMain
                             dtTable.AcceptChanges()
                             bolExcelDataTableSet = ImportAHTN2022HSCodes(dtTable, destConnection, trans)
                     End Select
-                    trans.Commit()
+                    If bolExcelDataTableSet Then
+                        trans.Commit()
+                    Else
+                        trans.Rollback()
+                    End If
                     trans = Nothing
                     destConnection.Close()
                     ' The SQL Server path returns the import's own result, but the SQLite path
                     ' always returns True once it commits.
                     Return bolExcelDataTableSet
                 Catch ex As SqlClient.SqlException
-                    trans.Rollback()
+                    If trans IsNot Nothing Then
+                        trans.Rollback()
+                    End If
                     trans = Nothing
                     destConnection.Close()
                     MessageBox.Show("TradEConnect Error at AHTN 2022 Code Updates: " & ex.Message & ". Error has been logged", "AHTN 2022 Code Updates")
@@ -62,7 +68,9 @@ Partial Public Class frmMain
                 Catch ex As Exception
                     ' Any non-SQL failure is rolled back without a message, and the function
                     ' returns False.
-                    trans.Rollback()
+                    If trans IsNot Nothing Then
+                        trans.Rollback()
+                    End If
                     trans = Nothing
                     destConnection.Close()
                 End Try
@@ -145,7 +153,9 @@ Partial Public Class frmMain
                 Catch ex As SQLite.SQLiteException
                     ' Rollback removes the delete as well, so a failed load leaves the previous
                     ' table intact.
-                    trans.Rollback()
+                    If trans IsNot Nothing Then
+                        trans.Rollback()
+                    End If
                     trans = Nothing
                     destConnection.Close()
                     MessageBox.Show("TradEConnect Error at AHTN 2022 Code Updates: " & ex.Message & ". Error has been logged", "AHTN 2022 Code Updates")
@@ -154,7 +164,9 @@ Partial Public Class frmMain
                     End If
                     ErrorDatabase.LogException(ex)
                 Catch ex As Exception
-                    trans.Rollback()
+                    If trans IsNot Nothing Then
+                        trans.Rollback()
+                    End If
                     trans = Nothing
                     destConnection.Close()
                 End Try
@@ -229,15 +241,20 @@ Partial Public Class frmMain
                                 destCommand.Parameters(i).Value = Trim(rows(i))
                             End If
                         Case "2"
-                            ' Any cell that does not convert to Decimal or Date throws. Because of
-                            ' the empty Catch, the function then returns False.
+                            ' Any cell that does not convert to Decimal or Date throws. The Catch
+                            ' logs it, and the function then returns False.
                             destCommand.Parameters(i).Value = CDec(Trim(rows(i)))
                         ' Option Strict is off, so these string labels compare as integers: "04"
-                        ' matches column 4. The sheet's Time_Stamp therefore replaces the
-                        ' DateTime.Now bound at setup, and columns 4, 16, 18, 20 and 21 must parse
+                        ' matches column 4. The sheet's Time_Stamp is skipped so the DateTime.Now
+                        ' bound at setup is kept. Columns 16, 18, 20 and 21 must be empty or parse
                         ' as dates.
-                        Case "04", "16", "18", "20", "21"
-                            destCommand.Parameters(i).Value = CDate(Trim(rows(i)))
+                        Case "04"
+                        Case "16", "18", "20", "21"
+                            If Trim(rows(i).ToString) = String.Empty Then
+                                destCommand.Parameters(i).Value = DBNull.Value
+                            Else
+                                destCommand.Parameters(i).Value = CDate(Trim(rows(i)))
+                            End If
                         Case Else
                             If rows(i).ToString = DBNull.Value.ToString Then
                                 destCommand.Parameters(i).Value = String.Empty
@@ -251,6 +268,8 @@ Partial Public Class frmMain
             destCommand = Nothing
             Return True
         Catch ex As Exception
+            ErrorDatabase.LogException(ex)
+            Return False
         End Try
 
     End Function
