@@ -153,14 +153,27 @@ Partial Public Class frmMain
                             Else
                                 destCmd.Parameters(k).Value = Trim(row(k))
                             End If
-                        ' Position 27 is Time_Stamp, so the Date.Now given when the parameter
-                        ' was added is replaced by the sheet's own value on every row.
+                        ' Position 27 is Time_Stamp. It is skipped, so the Date.Now given when
+                        ' the parameter was added is kept.
                         ' Positions 33, 35, 44 and 45 are the release, previous release,
-                        ' effective and expiry dates. An empty cell here throws, because CDate
-                        ' cannot convert an empty string.
-                        Case "27", "33", "35", "44", "45"
-                            destCmd.Parameters(k).Value = CDate(Trim(row(k)))
-                        ' Every other position, including Other_Tax_Rate at 28, is sent as
+                        ' effective and expiry dates. An empty cell is sent as a database NULL,
+                        ' because CDate cannot convert an empty string.
+                        Case "27"
+                        Case "33", "35", "44", "45"
+                            If Trim(row(k).ToString) = String.Empty Then
+                                destCmd.Parameters(k).Value = DBNull.Value
+                            Else
+                                destCmd.Parameters(k).Value = CDate(Trim(row(k)))
+                            End If
+                        ' Position 28 is Other_Tax_Rate. An empty cell is sent as a database
+                        ' NULL, because an empty string cannot convert to a decimal.
+                        Case "28"
+                            If Trim(row(k).ToString) = String.Empty Then
+                                destCmd.Parameters(k).Value = DBNull.Value
+                            Else
+                                destCmd.Parameters(k).Value = Trim(row(k))
+                            End If
+                        ' Every other position is sent as
                         ' trimmed text. A null cell becomes an empty string rather than a
                         ' database NULL, so column defaults such as the indicator zeros are
                         ' not applied.
@@ -186,7 +199,8 @@ Partial Public Class frmMain
             destCmd = Nothing
             Return True
         Catch ex As Exception
-
+            TradEConnectDC.ErrorDatabase.LogException(ex)
+            Return False
         End Try
     End Function
 
@@ -203,6 +217,7 @@ Partial Public Class frmMain
             Dim isCreated As Boolean
             Dim sqlConnection As SqlConnection
             Dim sqlCmd As SqlCommand
+            Dim sqlTrans As SqlTransaction
             Dim Query As String
             Select Case database
                 Case "SQLEXPRESS"
@@ -211,8 +226,12 @@ Partial Public Class frmMain
                     sqlCmd = New SqlCommand
                     Try
                         sqlConnection.Open()
+                        ' Both tables are created in one transaction. If either CREATE fails,
+                        ' disposing the connection rolls back both, so the next run starts clean.
+                        sqlTrans = sqlConnection.BeginTransaction()
                         With sqlCmd
                             .Connection = sqlConnection
+                            .Transaction = sqlTrans
                             .CommandTimeout = 120
                             Query = "CREATE TABLE [ttec_casc_product_code_link_hs_ahtn2022](" &
                             "[Inhouse_Short_Code] [varchar](10) NOT NULL," &
@@ -247,14 +266,15 @@ Partial Public Class frmMain
                             retVal = .ExecuteNonQuery
                         End With
                         ' ExecuteNonQuery returns -1 for a DDL statement, so -1 here means the
-                        ' CREATE ran. isCreated is set by either table, so it stays True even
-                        ' if the second CREATE throws.
+                        ' CREATE ran. isCreated is set by either table, and the Catch clears it
+                        ' if either CREATE throws.
                         If retVal = -1 Then
                             isCreated = True
                         End If
                         sqlCmd = New SqlCommand
                         With sqlCmd
                             .Connection = sqlConnection
+                            .Transaction = sqlTrans
                             .CommandTimeout = 120
                             Query = "CREATE TABLE [ttec_harmonise_system_code_ahtn2022](" &
                             "[Inhouse_Short_Code] [varchar](10) NOT NULL," &
@@ -314,25 +334,32 @@ Partial Public Class frmMain
                         If retVal = -1 Then
                             isCreated = True
                         End If
+                        sqlTrans.Commit()
                         sqlConnection.Close()
                         sqlCmd.Dispose()
                     Catch ex As Exception
                         ' Errors are written to the log only when the user runs as
                         ' administrator. For everyone else the failure is silent, and
                         ' isCreated alone reports the outcome.
+                        isCreated = False
                         If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                             CalnoRixExceptionEvent.LogNoPrompt(ex)
                         End If
+                    Finally
+                        sqlConnection.Dispose()
                     End Try
                 Case "SQLite"
                     Dim sqLiteConnection As SQLiteConnection
                     Dim connString As String = CalnoRixRegReader.getConnString(database, "")
                     sqLiteConnection = New SQLiteConnection(connString)
                     Dim sqlCommand As New SQLiteCommand
+                    Dim sqLiteTrans As SQLiteTransaction
                     Try
                         sqLiteConnection.Open()
+                        sqLiteTrans = sqLiteConnection.BeginTransaction()
                         With sqlCommand
                             .Connection = sqLiteConnection
+                            .Transaction = sqLiteTrans
                             .CommandTimeout = 120
                             ' SQLite uses type affinity and ignores the declared length.
                             ' CHAR(10) does not cap the stored text, and a CHAR without a
@@ -371,6 +398,7 @@ Partial Public Class frmMain
                         sqlCommand = New SQLiteCommand
                         With sqlCommand
                             .Connection = sqLiteConnection
+                            .Transaction = sqLiteTrans
                             .CommandTimeout = 120
                             .CommandText = "CREATE TABLE [ttec_harmonise_system_code_ahtn2022] " &
                 "([Inhouse_Short_Code] CHAR(10) NOT NULL, " &
@@ -423,12 +451,16 @@ Partial Public Class frmMain
                         End With
                         ' SQLite's DDL returns 0, not -1: reaching this line means both CREATEs ran.
                         isCreated = True
+                        sqLiteTrans.Commit()
                         sqLiteConnection.Close()
                         sqlCommand.Dispose()
                     Catch ex As Exception
+                        isCreated = False
                         If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                             CalnoRixExceptionEvent.LogNoPrompt(ex)
                         End If
+                    Finally
+                        sqLiteConnection.Dispose()
                     End Try
             End Select
 
@@ -436,7 +468,7 @@ Partial Public Class frmMain
             ' The marker's content is never read; only its existence matters. It is written
             ' only when isCreated is True, so a failed run is retried the next time.
             If isCreated Then
-                File.Create(CalnoRixRegReader.getSystemDirectory() & "AHTN2022CreateTables.txt")
+                File.Create(CalnoRixRegReader.getSystemDirectory() & "AHTN2022CreateTables.txt").Dispose()
             End If
             Return isCreated
         End If
@@ -460,10 +492,15 @@ Partial Public Class frmMain
                         Dim connection As String = CalnoRixRegReader.getConnString(database, "")
                         Dim sqlConnection As New SqlConnection(connection)
                         Dim sqlCmd As New SqlCommand
+                        Dim sqlTrans As SqlTransaction
                         Try
                             sqlConnection.Open()
+                            ' The four renames share one transaction. If one fails, disposing the
+                            ' connection rolls back the others, so no table is left half-switched.
+                            sqlTrans = sqlConnection.BeginTransaction()
                             With sqlCmd
                                 .Connection = sqlConnection
+                                .Transaction = sqlTrans
                                 .CommandTimeout = 120
                                 ' The old table is renamed first so that its name is free.
                                 ' Renaming the 2022 table to ttec_harmonise_system_code before
@@ -476,6 +513,7 @@ Partial Public Class frmMain
                             sqlCmd = New SqlCommand
                             With sqlCmd
                                 .Connection = sqlConnection
+                                .Transaction = sqlTrans
                                 .CommandTimeout = 120
                                 ' sp_rename changes only the table name, so the constraints
                                 ' keep names ending in _ahtn2022. A new 2022 table created
@@ -489,6 +527,7 @@ Partial Public Class frmMain
                             sqlCmd = New SqlCommand
                             With sqlCmd
                                 .Connection = sqlConnection
+                                .Transaction = sqlTrans
                                 .CommandTimeout = 120
                                 ' The link table follows the same order: the old table is
                                 ' moved aside first, then the 2022 table takes the live name.
@@ -500,27 +539,35 @@ Partial Public Class frmMain
                             sqlCmd = New SqlCommand
                             With sqlCmd
                                 .Connection = sqlConnection
+                                .Transaction = sqlTrans
                                 .CommandTimeout = 120
                                 Query = "EXEC sp_rename" & _
                             " 'ttec_casc_product_code_link_hs_ahtn2022', 'ttec_casc_product_code_link_hs'"
                                 .CommandText = Query
                                 .ExecuteNonQuery()
                             End With
+                            sqlTrans.Commit()
                             sqlConnection.Close()
                             sqlCmd.Dispose()
                         Catch ex As Exception
                             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                                 CalnoRixExceptionEvent.LogNoPrompt(ex)
                             End If
+                            Return False
+                        Finally
+                            sqlConnection.Dispose()
                         End Try
                     Case "SQLite"
                         Dim connString As String = CalnoRixRegReader.getConnString(database, "")
                         Dim sqLiteConnection As New SQLiteConnection(connString)
                         Dim sqlCommand As New SQLiteCommand
+                        Dim sqLiteTrans As SQLiteTransaction
                         Try
                             sqLiteConnection.Open()
+                            sqLiteTrans = sqLiteConnection.BeginTransaction()
                             With sqlCommand
                                 .Connection = sqLiteConnection
+                                .Transaction = sqLiteTrans
                                 .CommandTimeout = 120
                                 ' SQLite renames one table per ALTER TABLE, so the four
                                 ' renames run as separate commands in the same order as on SQL
@@ -532,6 +579,7 @@ Partial Public Class frmMain
                             sqlCommand = New SQLiteCommand
                             With sqlCommand
                                 .Connection = sqLiteConnection
+                                .Transaction = sqLiteTrans
                                 .CommandTimeout = 120
                                 Query = "ALTER TABLE ttec_harmonise_system_code_ahtn2022 RENAME TO ttec_harmonise_system_code"
                                 .CommandText = Query
@@ -540,6 +588,7 @@ Partial Public Class frmMain
                             sqlCommand = New SQLiteCommand
                             With sqlCommand
                                 .Connection = sqLiteConnection
+                                .Transaction = sqLiteTrans
                                 .CommandTimeout = 120
                                 Query = "ALTER TABLE ttec_casc_product_code_link_hs RENAME TO ttec_casc_product_code_link_hs_ahtn2017"
                                 .CommandText = Query
@@ -548,24 +597,29 @@ Partial Public Class frmMain
                             sqlCommand = New SQLiteCommand
                             With sqlCommand
                                 .Connection = sqLiteConnection
+                                .Transaction = sqLiteTrans
                                 .CommandTimeout = 120
                                 Query = "ALTER TABLE ttec_casc_product_code_link_hs_ahtn2022 RENAME TO ttec_casc_product_code_link_hs"
                                 .CommandText = Query
                                 .ExecuteNonQuery()
                             End With
 
+                            sqLiteTrans.Commit()
                             sqLiteConnection.Close()
                             sqlCommand.Dispose()
                         Catch ex As Exception
                             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                                 CalnoRixExceptionEvent.LogNoPrompt(ex)
                             End If
+                            Return False
+                        Finally
+                            sqLiteConnection.Dispose()
                         End Try
                 End Select
 
                 ' The marker is written whenever this line is reached, because the inner Catch
-                ' blocks swallow rename errors. Once it exists, the swap is never tried again.
-                File.Create(CalnoRixRegReader.getSystemDirectory() & "AHTN2022BigBangCutOver.txt")
+                ' blocks return False on rename errors. Once it exists, the swap is never tried again.
+                File.Create(CalnoRixRegReader.getSystemDirectory() & "AHTN2022BigBangCutOver.txt").Dispose()
                 Return True
             End If
         Catch ex As Exception
