@@ -77,6 +77,11 @@ Partial Public Class frmMain
                     If transaction IsNot Nothing Then transaction.Rollback()
                     transaction = Nothing
                     destConnection.Close()
+                    MessageBox.Show("TradEConnect Error at AHTN Code Updates: " & generalEx.Message & ". Error has been logged")
+                    If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) = True Then
+                        CalnoRixExceptionEvent.LogNoPrompt(generalEx)
+                    End If
+                    TradEConnectDC.ErrorDatabase.LogException(generalEx)
                 End Try
             Case "SQLite"
                 ConnectionString = CalnoRixRegReader.getConnString(tmpDatabaseType, "")
@@ -188,6 +193,11 @@ Partial Public Class frmMain
                     If trans IsNot Nothing Then trans.Rollback()
                     trans = Nothing
                     DestConnection1.Close()
+                    MessageBox.Show("TradEConnect Error at AHTN Code Updates: " & generalEx.Message & ". Error has been logged")
+                    If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) = True Then
+                        CalnoRixExceptionEvent.LogNoPrompt(generalEx)
+                    End If
+                    TradEConnectDC.ErrorDatabase.LogException(generalEx)
                 End Try
         End Select
     End Function
@@ -260,9 +270,15 @@ Partial Public Class frmMain
                     Case Is = "2"
                         cmd.Parameters.Item(ColumnIndex).Value = CType(row(ColumnIndex), Decimal)
                     Case Else
-                        ' A null cell is stored as an empty string rather than NULL.
+                        ' A null cell is stored as an empty string rather than NULL, except in the
+                        ' release, previous release, effective and expiry date columns, where it is
+                        ' stored as NULL.
                         If row(ColumnIndex).ToString = DBNull.Value.ToString Then
-                            cmd.Parameters.Item(ColumnIndex).Value = String.Empty
+                            If ColumnIndex = 16 OrElse ColumnIndex = 18 OrElse ColumnIndex = 20 OrElse ColumnIndex = 21 Then
+                                cmd.Parameters.Item(ColumnIndex).Value = DBNull.Value
+                            Else
+                                cmd.Parameters.Item(ColumnIndex).Value = String.Empty
+                            End If
                         Else
                             cmd.Parameters.Item(ColumnIndex).Value = row(ColumnIndex)
                         End If
