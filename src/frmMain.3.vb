@@ -118,9 +118,9 @@ Partial Public Class frmMain
 
                 unCpath = share("Name")
 
-                ' VB literals have no escapes, so the prefix holds four backslashes and the
-                ' separator two.
-                unCpath = "\\\\" + machineIp + "\\" + unCpath
+                ' VB literals have no escapes, so the prefix holds two backslashes and the
+                ' separator one.
+                unCpath = "\\" + machineIp + "\" + unCpath
                 Return unCpath
             Next
         End If
