@@ -40,6 +40,7 @@ Partial Public Class frmMain
                     ' Writes the program-relative folder back, so a moved portable install is
                     ' re-pointed on each call.
                     objConfiguration.Update()
+                    Return True
                 End If
         End Select
     End Function
