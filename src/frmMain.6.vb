@@ -305,6 +305,7 @@ Partial Public Class frmMain
         Me.mnuTradEConnect.MenuItems.Add(mnuNew)
       Next
     Catch ex As Exception
+      MessageBox.Show("TradeConnect Error: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
       If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) = True Then
         Call CalnoRixExceptionEvent.Log(ex)
       End If
@@ -449,6 +450,7 @@ Partial Public Class frmMain
 
       End If
     Catch ex As Exception
+      MessageBox.Show("TradeConnect Error: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
       If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) = True Then
         Call CalnoRixExceptionEvent.Log(ex)
       End If
