@@ -148,7 +148,7 @@ Partial Public Class frmMain
                         End With
                         sqlComd = Nothing
                         sqlConn.Close()
-                        System.IO.File.Create(lng_Connstr + "CreatedPermitCode.txt")
+                        System.IO.File.Create(lng_Connstr + "CreatedPermitCode.txt").Close()
                     Catch sqlExcept
                         strErrorReturn_Msg = ""
                         strErrorReturn_Msg = CalnoRix.Utilities.CalnoRixError.GetXMLMessage("SQLEXPRESS", sqlExcept.Number.ToString)
@@ -166,6 +166,8 @@ Partial Public Class frmMain
                         TradEConnectDC.ErrorDatabase.LogException(sqlExcept)
                     Catch excError As Exception
                         Throw excError
+                    Finally
+                        sqlConn.Close()
                     End Try
                 Case Else
                     MessageBox.Show("Please check configuration.", "Create Table", _
@@ -180,11 +182,11 @@ Partial Public Class frmMain
         Dim str_line As String = ""
         Dim str_db_Type As String = CalnoRix.Utilities.CalnoRixRegReader.getDatabaseType
         Dim str_dbConnString As String
-        Dim sqlConn As SqlClient.SqlConnection
+        Dim sqlConn As SqlClient.SqlConnection = Nothing
         Dim sqlComd As SqlClient.SqlCommand
         Dim sqlDA As SqlClient.SqlDataAdapter
         Dim sqlDS As DataSet
-        Dim sreadFile As IO.StreamReader
+        Dim sreadFile As IO.StreamReader = Nothing
 
         If Not System.IO.File.Exists(lng_Connstr + "UpdatePermitCode.txt") Then
             If Not System.IO.File.Exists(CalnoRix.Utilities.CalnoRixRegReader.getDatabaseDirectory + "New_Permit_Codes.txt") Then
@@ -196,46 +198,53 @@ Partial Public Class frmMain
             End If
             Me.Cursor = Cursors.WaitCursor
             str_Data_File = CalnoRix.Utilities.CalnoRixRegReader.getDatabaseDirectory + "New_Permit_Codes.txt"
-            sreadFile = New IO.StreamReader(str_Data_File)
-            If sreadFile.Peek <> -1 Then
-                str_line = sreadFile.ReadLine
-                If str_line.Length > 39 Then
-                    If str_line.Substring(0, 39).Equals("INSERT INTO ttec_permit_approval_code (") Then
-                        Select Case str_db_Type
-                            Case "SQLEXPRESS"
-                                str_dbConnString = CalnoRix.Utilities.CalnoRixRegReader.getConnString(str_db_Type, "")
-                                sqlConn = New SqlClient.SqlConnection(str_dbConnString)
-                                sqlComd = New SqlClient.SqlCommand
-                                sqlDA = New SqlClient.SqlDataAdapter(sqlComd)
-                                sqlDS = New DataSet()
-                                sqlConn.Open()
-                                With sqlComd
-                                    .Connection = sqlConn
-                                    .CommandTimeout = 120
-                                    .CommandText = "DELETE FROM ttec_permit_approval_code"
-                                    .ExecuteNonQuery()
-                                End With
-                                With sqlComd
-                                    .Connection = sqlConn
-                                    .CommandTimeout = 120
-                                    sreadFile = New IO.StreamReader(str_Data_File)
-                                    While sreadFile.Peek <> -1
-                                        .CommandText = sreadFile.ReadLine
+            Try
+                sreadFile = New IO.StreamReader(str_Data_File)
+                If sreadFile.Peek <> -1 Then
+                    str_line = sreadFile.ReadLine
+                    If str_line.Length > 39 Then
+                        If str_line.Substring(0, 39).Equals("INSERT INTO ttec_permit_approval_code (") Then
+                            Select Case str_db_Type
+                                Case "SQLEXPRESS"
+                                    str_dbConnString = CalnoRix.Utilities.CalnoRixRegReader.getConnString(str_db_Type, "")
+                                    sqlConn = New SqlClient.SqlConnection(str_dbConnString)
+                                    sqlComd = New SqlClient.SqlCommand
+                                    sqlDA = New SqlClient.SqlDataAdapter(sqlComd)
+                                    sqlDS = New DataSet()
+                                    sqlConn.Open()
+                                    With sqlComd
+                                        .Connection = sqlConn
+                                        .CommandTimeout = 120
+                                        .CommandText = "DELETE FROM ttec_permit_approval_code"
                                         .ExecuteNonQuery()
-                                    End While
-                                End With
-                                sreadFile.Close()
-                                sqlDS = Nothing
-                                sqlDA = Nothing
-                            Case Else
-                                MessageBox.Show("Please check configuration.")
-                        End Select
-                        MessageBox.Show("Permit Condition Code updated successfully!", "Permit Condition Code", MessageBoxButtons.OK)
-                        System.IO.File.Create(CalnoRix.Utilities.CalnoRixRegReader.getSystemDirectory + "UpdatePermitCode.txt")
+                                    End With
+                                    With sqlComd
+                                        .Connection = sqlConn
+                                        .CommandTimeout = 120
+                                        sreadFile.Close()
+                                        sreadFile = New IO.StreamReader(str_Data_File)
+                                        While sreadFile.Peek <> -1
+                                            .CommandText = sreadFile.ReadLine
+                                            .ExecuteNonQuery()
+                                        End While
+                                    End With
+                                    sreadFile.Close()
+                                    sqlDS = Nothing
+                                    sqlDA = Nothing
+                                Case Else
+                                    MessageBox.Show("Please check configuration.")
+                                    Exit Sub
+                            End Select
+                            MessageBox.Show("Permit Condition Code updated successfully!", "Permit Condition Code", MessageBoxButtons.OK)
+                            System.IO.File.Create(CalnoRix.Utilities.CalnoRixRegReader.getSystemDirectory + "UpdatePermitCode.txt").Close()
+                        End If
                     End If
                 End If
-            End If
-            Me.Cursor = Cursors.Arrow
+            Finally
+                If sreadFile IsNot Nothing Then sreadFile.Close()
+                If sqlConn IsNot Nothing Then sqlConn.Close()
+                Me.Cursor = Cursors.Arrow
+            End Try
         End If
     End Sub
 
@@ -369,7 +378,7 @@ Partial Public Class frmMain
     Private Sub LoadIPTDEC()
         Dim excError As CalnoRix.Utilities.CalnoRixException
         Dim objIPTDec As TradEPermit.UC.InPayment
-        Dim frmIPTDECDeclaration As TradEPermit.InPayment.frmInPaymentDeclaration
+        Dim frmIPTDECDeclaration As TradEPermit.InPayment.frmInPaymentDeclaration = Nothing
         Dim objReports As Reports
         Dim strJobNumber As String = ""
         Dim intSequenceNumber As Integer = 0
@@ -417,9 +426,12 @@ Partial Public Class frmMain
             Me.Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "IPTDEC", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frmIPTDECDeclaration IsNot Nothing Then frmIPTDECDeclaration.Dispose()
             FlushMemory()
         End Try
     End Sub
@@ -506,7 +518,7 @@ Partial Public Class frmMain
     Private Sub LoadINPDEC()
         Dim excError As CalnoRix.Utilities.CalnoRixException
         Dim objINPDec As TradEPermit.UC.InNonPayment
-        Dim frmINPDECDeclaration As TradEPermit.InNonPayment.frmInNonPaymentDeclaration
+        Dim frmINPDECDeclaration As TradEPermit.InNonPayment.frmInNonPaymentDeclaration = Nothing
         Dim objReports As Reports
         Dim strJobNumber As String = ""
         Dim intSequenceNumber As Integer = 0
@@ -554,9 +566,12 @@ Partial Public Class frmMain
             Me.Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "INPDEC", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frmINPDECDeclaration IsNot Nothing Then frmINPDECDeclaration.Dispose()
             FlushMemory()
         End Try
     End Sub
@@ -644,7 +659,7 @@ Partial Public Class frmMain
     Private Sub LoadTNPDEC()
         Dim excError As CalnoRix.Utilities.CalnoRixException
         Dim objTNPDec As TradEPermit.UC.TranshipmentMovement
-        Dim frmTNPDECDeclaration As TradEPermit.TranshipmentMovement.frmTranshipmentMovementDeclaration
+        Dim frmTNPDECDeclaration As TradEPermit.TranshipmentMovement.frmTranshipmentMovementDeclaration = Nothing
         Dim objReports As Reports
         Dim strJobNumber As String = ""
         Dim intSequenceNumber As Integer = 0
@@ -690,9 +705,12 @@ Partial Public Class frmMain
             Me.Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "TNPDEC", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frmTNPDECDeclaration IsNot Nothing Then frmTNPDECDeclaration.Dispose()
             FlushMemory()
         End Try
     End Sub
