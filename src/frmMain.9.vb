@@ -16,6 +16,7 @@ Partial Public Class frmMain
         '----------------------------------------
 
         Dim strJobNumber As String = ""
+        Dim frmOutwardDeclaration As TradEPermit.Outward.frmOutwardDeclaration = Nothing
         Dim intCounter As Integer = 0
 
         Try
@@ -49,7 +50,7 @@ Partial Public Class frmMain
             objOutwardUC.TradeNetMessage.MessageType = "OUTDEC"
             objOutwardUC.Header.MessageType = "OUTDEC"
 
-            Dim frmOutwardDeclaration As New TradEPermit.Outward.frmOutwardDeclaration(objOutwardUC)
+            frmOutwardDeclaration = New TradEPermit.Outward.frmOutwardDeclaration(objOutwardUC)
             frmOutwardDeclaration.RecordType = "New"
             frmOutwardDeclaration.CRNumber = sbarPanCRNumber.Text
             frmOutwardDeclaration.UserID = sbarPanUserID.Text
@@ -86,6 +87,9 @@ Partial Public Class frmMain
 
                 CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
 
+            Else
+                MessageBox.Show(ex.Message, "OUTDEC", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
             End If
 
             TradEConnectDC.ErrorDatabase.LogException(ex)
@@ -93,6 +97,7 @@ Partial Public Class frmMain
         Finally
 
             ' FlushMemory runs on success and on failure alike.
+            If frmOutwardDeclaration IsNot Nothing Then frmOutwardDeclaration.Dispose()
             FlushMemory()
 
 
@@ -206,6 +211,7 @@ Partial Public Class frmMain
         '----------------------------------------
 
         Dim strJobNumber As String = ""
+        Dim frmCOODeclaration As TradEPermit.CertificateOfOrigin.frmCertificateOfOriginDeclaration = Nothing
         Dim intCounter As Integer = 0
 
         Try
@@ -230,7 +236,7 @@ Partial Public Class frmMain
             objCOOUC.TradeNetMessage.MessageType = "COODEC"
             objCOOUC.Header.MessageType = "COODEC"
 
-            Dim frmCOODeclaration As New TradEPermit.CertificateOfOrigin.frmCertificateOfOriginDeclaration(objCOOUC)
+            frmCOODeclaration = New TradEPermit.CertificateOfOrigin.frmCertificateOfOriginDeclaration(objCOOUC)
 
             frmCOODeclaration.RecordType = "New"
             frmCOODeclaration.CRNumber = sbarPanCRNumber.Text
@@ -260,12 +266,16 @@ Partial Public Class frmMain
 
                 CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
 
+            Else
+                MessageBox.Show(ex.Message, "COODEC", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
             End If
 
             TradEConnectDC.ErrorDatabase.LogException(ex)
 
         Finally
 
+            If frmCOODeclaration IsNot Nothing Then frmCOODeclaration.Dispose()
             FlushMemory()
 
 
@@ -577,6 +587,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub LoadCancellationIPTUPD(ByVal updateType As String)
         Dim strJobNumber As String = ""
+        Dim frmCancellation As TradEPermit.Cancel.frmCancellation = Nothing
         Dim intCounter As Integer = 0
 
         Try
@@ -606,7 +617,7 @@ Partial Public Class frmMain
             objIPTUC.InPaymentUpdate.UpdateIndicatorCode = "CNL"
             objIPTUC.InPayment.Header.MessageType = "IPTUPD"
 
-            Dim frmCancellation As New TradEPermit.Cancel.frmCancellation(objIPTUC)
+            frmCancellation = New TradEPermit.Cancel.frmCancellation(objIPTUC)
 
 
             frmCancellation.UpdateType = updateType
@@ -644,12 +655,16 @@ Partial Public Class frmMain
 
                 CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
 
+            Else
+                MessageBox.Show(ex.Message, "IPTUPD", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
             End If
 
             TradEConnectDC.ErrorDatabase.LogException(ex)
 
         Finally
 
+            If frmCancellation IsNot Nothing Then frmCancellation.Dispose()
             FlushMemory()
 
 
@@ -663,6 +678,7 @@ Partial Public Class frmMain
         '-----------------------------------------------------------------------------
 
         Dim strJobNumber As String = ""
+        Dim frmCancellation As TradEPermit.Cancel.frmCancellation = Nothing
         Dim intCounter As Integer = 0
 
         Try
@@ -689,7 +705,7 @@ Partial Public Class frmMain
             objINPUC.InNonPaymentUpdate.UpdateIndicatorCode = "CNL"
             objINPUC.InNonPayment.Header.MessageType = "INPUPD"
 
-            Dim frmCancellation As New TradEPermit.Cancel.frmCancellation(objINPUC)
+            frmCancellation = New TradEPermit.Cancel.frmCancellation(objINPUC)
 
             frmCancellation.UpdateType = updateType
             frmCancellation.RecordType = "New"
@@ -723,12 +739,16 @@ Partial Public Class frmMain
 
                 CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
 
+            Else
+                MessageBox.Show(ex.Message, "INPUPD", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
             End If
 
             TradEConnectDC.ErrorDatabase.LogException(ex)
 
         Finally
 
+            If frmCancellation IsNot Nothing Then frmCancellation.Dispose()
             FlushMemory()
 
 
@@ -742,6 +762,7 @@ Partial Public Class frmMain
         '-----------------------------------------------------------------------------
 
         Dim strJobNumber As String = ""
+        Dim frmCancellation As TradEPermit.Cancel.frmCancellation = Nothing
         Dim intCounter As Integer = 0
 
         Try
@@ -768,7 +789,7 @@ Partial Public Class frmMain
             objTNPUC.TranshipmentMovementUpdate.UpdateIndicatorCode = "CNL"
             objTNPUC.TranshipmentMovement.Header.MessageType = "TNPUPD"
 
-            Dim frmCancellation As New TradEPermit.Cancel.frmCancellation(objTNPUC)
+            frmCancellation = New TradEPermit.Cancel.frmCancellation(objTNPUC)
 
             frmCancellation.UpdateType = updateType
             frmCancellation.RecordType = "New"
@@ -802,12 +823,16 @@ Partial Public Class frmMain
 
                 CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
 
+            Else
+                MessageBox.Show(ex.Message, "TNPUPD", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
             End If
 
             TradEConnectDC.ErrorDatabase.LogException(ex)
 
         Finally
 
+            If frmCancellation IsNot Nothing Then frmCancellation.Dispose()
             FlushMemory()
 
         End Try
@@ -820,6 +845,7 @@ Partial Public Class frmMain
         '--------------------------------------------------------------------
 
         Dim strJobNumber As String = ""
+        Dim frmCancellation As TradEPermit.Cancel.frmCancellation = Nothing
         Dim intCounter As Integer = 0
 
         Try
@@ -845,7 +871,7 @@ Partial Public Class frmMain
             objOutwardUpdUC.OutwardUpdate.UpdateIndicatorCode = "CNL"
             objOutwardUpdUC.Outward.Header.MessageType = "OUTUPD"
 
-            Dim frmCancellation As New TradEPermit.Cancel.frmCancellation(objOutwardUpdUC)
+            frmCancellation = New TradEPermit.Cancel.frmCancellation(objOutwardUpdUC)
 
             frmCancellation.UpdateType = updateType
 
@@ -877,12 +903,16 @@ Partial Public Class frmMain
 
                 CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
 
+            Else
+                MessageBox.Show(ex.Message, "OUTUPD", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
             End If
 
             TradEConnectDC.ErrorDatabase.LogException(ex)
 
         Finally
 
+            If frmCancellation IsNot Nothing Then frmCancellation.Dispose()
             FlushMemory()
 
 
