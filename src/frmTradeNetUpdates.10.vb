@@ -31,19 +31,20 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         ' The cutoff is strict. Rows whose EffectiveDate equals mdteDateTo stay
                         ' staged for a later run.
                         .CommandText = "SELECT * FROM TTEC_SINGAPORE_PLACE_CODE_TEMP " & _
-                                       " WHERE EffectiveDate < @EffectiveDate"
+                                       " WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
                         .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                     End With
                     da.Fill(myDS)
 
-                    cn.Close()
-                    da.Dispose()
-                    cm.Dispose()
                 Catch x As Exception
                     ' A failed read is logged only when the user is an administrator, and is
                     ' otherwise silent. Either way myDS keeps no tables and the loop below is
                     ' skipped.
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(x)
+                Finally
+                    cn.Close()
+                    da.Dispose()
+                    cm.Dispose()
                 End Try
 
             Case "SQLite"
@@ -57,20 +58,21 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         .Connection = cn
                         .CommandTimeout = 120
                         .CommandText = "SELECT * FROM TTEC_SINGAPORE_PLACE_CODE_TEMP" & _
-                                       " WHERE EffectiveDate < @EffectiveDate"
+                                       " WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
                         .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                     End With
                     da.Fill(myDS)
 
+                Catch x As Exception
+                    If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(x)
+                Finally
                     cn.Close()
                     da.Dispose()
                     cm.Dispose()
-                Catch x As Exception
-                    If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(x)
                 End Try
         End Select
 
-            ' An empty or failed read applies nothing and still reaches the final Return False.
+            ' An empty or failed read applies nothing; only a failed read returns False.
             If myDS.Tables.Count > 0 Then
                 If myDS.Tables(0).Rows.Count > 0 Then
 
@@ -129,7 +131,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     ' stored as CalnoRixConstant.MinDate, so local records carry
                                     ' one "no date" value. The same rule applies to the other
                                     ' three dates.
-                                    If .Item("ReleaseDate") = DateTime.MinValue Or _
+                                    If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = DateTime.MinValue OrElse _
                                         .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
                                         mySingaporePlace.ReleaseDate = CalnoRixConstant.MinDate
                                     Else : mySingaporePlace.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
@@ -138,7 +140,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     mySingaporePlace.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
 
 
-                                    If .Item("PreviousReleaseDate") = DateTime.MinValue Or _
+                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = DateTime.MinValue OrElse _
                                     .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
                                         mySingaporePlace.PreviousReleaseDate = CalnoRixConstant.MinDate
                                     Else : mySingaporePlace.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -151,7 +153,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     Else : mySingaporePlace.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                     End If
 
-                                    If .Item("ExpiryDate") = DateTime.MinValue Or _
+                                    If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = DateTime.MinValue OrElse _
                                     .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
                                         mySingaporePlace.ExpiryDate = CalnoRixConstant.MinDate
                                     Else : mySingaporePlace.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -185,7 +187,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     ' is blank.
                                     mySingaporePlace.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber"))
 
-                                    If .Item("ReleaseDate") = DateTime.MinValue Or _
+                                    If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = DateTime.MinValue OrElse _
                                         .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
                                         mySingaporePlace.ReleaseDate = CalnoRixConstant.MinDate
                                     Else : mySingaporePlace.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
@@ -194,7 +196,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     mySingaporePlace.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
 
 
-                                    If .Item("PreviousReleaseDate") = DateTime.MinValue Or _
+                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = DateTime.MinValue OrElse _
                                     .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
                                         mySingaporePlace.PreviousReleaseDate = CalnoRixConstant.MinDate
                                     Else : mySingaporePlace.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -207,7 +209,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     Else : mySingaporePlace.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                     End If
 
-                                    If .Item("ExpiryDate") = DateTime.MinValue Or _
+                                    If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = DateTime.MinValue OrElse _
                                     .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
                                         mySingaporePlace.ExpiryDate = CalnoRixConstant.MinDate
                                     Else : mySingaporePlace.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -241,23 +243,28 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     With cm
                                         .Connection = cn
                                         .CommandTimeout = 120
-                                        ' This matches only short code and operation, not
-                                        ' Place_Code or EffectiveDate. It removes every staged row
-                                        ' sharing those two values, including ones effective after
-                                        ' mdteDateTo. Rows already read into myDS are still
+                                        ' This matches short code, place code and operation,
+                                        ' within the same EffectiveDate cutoff as the read. It
+                                        ' removes every staged row before mdteDateTo sharing those
+                                        ' three values. Rows already read into myDS are still
                                         ' processed from memory.
                                         .CommandText = "DELETE FROM TTEC_SINGAPORE_PLACE_CODE_TEMP" & _
                                         " WHERE Inhouse_Short_Code = @Inhouse_Short_Code" & _
-                                        " AND OperationCode = @OperationCode"
+                                        " AND Place_Code = @Place_Code" & _
+                                        " AND OperationCode = @OperationCode" & _
+                                        " AND EffectiveDate < @EffectiveDate"
                                         .Parameters.AddWithValue("@Inhouse_Short_Code", Convert.ToString(myDS.Tables(0).Rows(i)("Inhouse_Short_Code")).Trim)
+                                        .Parameters.AddWithValue("@Place_Code", Convert.ToString(myDS.Tables(0).Rows(i)("Place_Code")).Trim)
                                         .Parameters.AddWithValue("@OperationCode", Convert.ToString(myDS.Tables(0).Rows(i)("OperationCode")).Trim)
+                                        .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
 
                                         .ExecuteNonQuery()
                                     End With
-                                    cn.Close()
-                                    cm.Dispose()
                                 Catch x As Exception
                                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(x)
+                                Finally
+                                    cn.Close()
+                                    cm.Dispose()
                                 End Try
 
                             Case "SQLite"
@@ -271,16 +278,21 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         .CommandTimeout = 120
                                         .CommandText = "DELETE FROM TTEC_SINGAPORE_PLACE_CODE_TEMP" & _
                                         " WHERE Inhouse_Short_Code = @Inhouse_Short_Code" & _
-                                        " AND OperationCode = @OperationCode"
+                                        " AND Place_Code = @Place_Code" & _
+                                        " AND OperationCode = @OperationCode" & _
+                                        " AND EffectiveDate < @EffectiveDate"
                                         .Parameters.AddWithValue("@Inhouse_Short_Code", Convert.ToString(myDS.Tables(0).Rows(i)("Inhouse_Short_Code")).Trim)
+                                        .Parameters.AddWithValue("@Place_Code", Convert.ToString(myDS.Tables(0).Rows(i)("Place_Code")).Trim)
                                         .Parameters.AddWithValue("@OperationCode", Convert.ToString(myDS.Tables(0).Rows(i)("OperationCode")).Trim)
+                                        .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
 
                                         .ExecuteNonQuery()
                                     End With
-                                    cn.Close()
-                                    cm.Dispose()
                                 Catch x As Exception
                                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(x)
+                                Finally
+                                    cn.Close()
+                                    cm.Dispose()
                                 End Try
                         End Select
 
@@ -290,8 +302,8 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                 End If
             End If
 
-        ' Returns False on every path.
-        Return False
+        ' Returns False only when the staging rows could not be read.
+        Return myDS.Tables.Count > 0
     End Function
 
     ''' <summary>
@@ -335,13 +347,14 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     End With
                     da.Fill(myDS)
 
-                    cn.Close()
-                    da.Dispose()
-                    cm.Dispose()
                 Catch x As Exception
                     ' On failure the DataSet comes back with no tables. It is logged only for
                     ' administrators.
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(x)
+                Finally
+                    cn.Close()
+                    da.Dispose()
+                    cm.Dispose()
                 End Try
 
             Case "SQLite"
@@ -370,11 +383,12 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     End With
                     da.Fill(myDS)
 
+                Catch x As Exception
+                    If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(x)
+                Finally
                     cn.Close()
                     da.Dispose()
                     cm.Dispose()
-                Catch x As Exception
-                    If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(x)
                 End Try
         End Select
 
