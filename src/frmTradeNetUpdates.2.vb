@@ -7,6 +7,8 @@ Imports CalnoRix.Utilities
 Partial Public NotInheritable Class frmTradeNetUpdates
     Inherits System.Windows.Forms.Form
 
+    Private mbolCodeImportFailed As Boolean
+
 #Region "Alter Table Column Values to truncate data"
     ''' <summary>
     ''' Returns True only after every result set on SQLEXPRESS has been processed. Other database
@@ -69,12 +71,15 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 Dim strColumn2ToTruncate As String = String.Empty
 
                                 If i = 0 Then
-                                    ' Cuts to 8 characters and then strips ".0000". For example,
+                                    ' Cuts to 8 characters, or to the whole integer part when that
+                                    ' is longer, and then strips ".0000". For example,
                                     ' "12.0000" (7 characters) becomes "12". "12345.0000" is cut
                                     ' to "12345.00", which no longer contains ".0000" and is
                                     ' written as "12345.00".
                                     If row(1).ToString().Length > 8 Then
-                                        strColumn1ToTruncate = row(1).ToString().Substring(0, 8)
+                                        Dim intIntegerLength As Integer = row(1).ToString().IndexOf("."c)
+                                        If intIntegerLength < 0 Then intIntegerLength = row(1).ToString().Length
+                                        strColumn1ToTruncate = row(1).ToString().Substring(0, Math.Max(8, intIntegerLength))
                                         strColumn1ToTruncate = strColumn1ToTruncate.Replace(".0000", "")
                                     Else
                                         strColumn1ToTruncate = row(1).ToString()
@@ -86,11 +91,12 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         .Transaction = SQLTrans
 
                                         '****Update DATA
-                                        .CommandText = "update ttec_ted_summary set Total_Outer_Pack_Value = @Column1 where Job_Number = @JobNumber "
+                                        .CommandText = "update ttec_ted_summary set Total_Outer_Pack_Value = @Column1 where Job_Number = @JobNumber and Total_Outer_Pack_Value = @Original1 "
                                         ' SQLCmd is reused for every row and every table. Without
                                         ' Clear, AddWithValue would add a second @Column1 and the
                                         ' command would fail.
                                         .Parameters.Clear()
+                                        .Parameters.AddWithValue("@Original1", row(1))
                                         .Parameters.AddWithValue("@Column1", strColumn1ToTruncate)
                                         .Parameters.AddWithValue("@JobNumber", strJobNumber)
                                         .ExecuteNonQuery()
@@ -116,8 +122,10 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         .Transaction = SQLTrans
 
                                         '****Update DATA
-                                        .CommandText = "update ttec_ted_party set IC_Number = @Column1,Party_CR_Number = @Column2 where Job_Number = @JobNumber "
+                                        .CommandText = "update ttec_ted_party set IC_Number = @Column1,Party_CR_Number = @Column2 where Job_Number = @JobNumber and isnull(IC_Number,'') = @Original1 and isnull(Party_CR_Number,'') = @Original2 "
                                         .Parameters.Clear()
+                                        .Parameters.AddWithValue("@Original1", row(1).ToString())
+                                        .Parameters.AddWithValue("@Original2", row(2).ToString())
                                         .Parameters.AddWithValue("@Column1", strColumn1ToTruncate)
                                         .Parameters.AddWithValue("@Column2", strColumn2ToTruncate)
                                         .Parameters.AddWithValue("@JobNumber", strJobNumber)
@@ -135,8 +143,9 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         .Transaction = SQLTrans
 
                                         '****Update DATA
-                                        .CommandText = "update ttec_ted_invoice set Supplier_Manufacturer_Code = @Column1 where Job_Number = @JobNumber "
+                                        .CommandText = "update ttec_ted_invoice set Supplier_Manufacturer_Code = @Column1 where Job_Number = @JobNumber and Supplier_Manufacturer_Code = @Original1 "
                                         .Parameters.Clear()
+                                        .Parameters.AddWithValue("@Original1", row(1).ToString())
                                         .Parameters.AddWithValue("@Column1", strColumn1ToTruncate)
                                         .Parameters.AddWithValue("@JobNumber", strJobNumber)
                                         .ExecuteNonQuery()
@@ -153,8 +162,9 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         .Transaction = SQLTrans
 
                                         '****Update DATA
-                                        .CommandText = "update ttec_ted_item_casc_product set CASC_Product_Code = @Column1 where Job_Number = @JobNumber "
+                                        .CommandText = "update ttec_ted_item_casc_product set CASC_Product_Code = @Column1 where Job_Number = @JobNumber and CASC_Product_Code = @Original1 "
                                         .Parameters.Clear()
+                                        .Parameters.AddWithValue("@Original1", row(1).ToString())
                                         .Parameters.AddWithValue("@Column1", strColumn1ToTruncate)
                                         .Parameters.AddWithValue("@JobNumber", strJobNumber)
                                         .ExecuteNonQuery()
@@ -210,14 +220,17 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             If File.Exists(CalnoRixRegReader.getDatabaseDirectory() & "AllCuscomCodes.xls") = True Then
                 ' The sheet and table names come from the list inside ImportExcelData1. The empty
                 ' TableName only appears in its failure caption.
+                mbolCodeImportFailed = False
                 Me.ImportExcelData1(CalnoRixRegReader.getDatabaseDirectory() & "AllCuscomCodes.xls", "", "", False)
+                If mbolCodeImportFailed = False Then
                 Me.PaneCaption1.Caption = "CUSCOM CodeMaintainence updates succesfully done."
                 Me.PaneCaption1.Update()
                 Thread.Sleep(1000)
                 ' ImportExcelData1 catches sheet read and SQL errors and shows them in the
-                ' caption, so this marker is written even when a sheet failed. Later runs then
-                ' skip the import.
-                File.Create(CalnoRixRegReader.getSystemDirectory() & "UpdateCodeMaintainencev4.1.txt")
+                ' caption. A sheet read failure still lets this marker be written, while an SQL
+                ' failure leaves it unwritten. Once written, later runs skip the import.
+                File.Create(CalnoRixRegReader.getSystemDirectory() & "UpdateCodeMaintainencev4.1.txt").Close()
+                End If
             End If
         End If
     End Function
@@ -264,7 +277,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
                 FileSize = FormatFileSize(objFileInfo.Length)
 
-                If FileSize.ToString = "0" Then
+                If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: CASCProductCode file not valid."
                     ' Logged only when the current Windows user is an administrator.
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ExceptionEvent)
@@ -278,7 +291,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
                 FileSize = FormatFileSize(objFileInfo.Length)
 
-                If FileSize.ToString = "0" Then
+                If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: CountryCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ExceptionEvent)
                 Else
@@ -290,7 +303,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
                 FileSize = FormatFileSize(objFileInfo.Length)
 
-                If FileSize.ToString = "0" Then
+                If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: AdditionalProcedureCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ExceptionEvent)
                 Else
@@ -302,7 +315,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
                 FileSize = FormatFileSize(objFileInfo.Length)
 
-                If FileSize.ToString = "0" Then
+                If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: HSCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ExceptionEvent)
                 Else
@@ -314,7 +327,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
                 FileSize = FormatFileSize(objFileInfo.Length)
 
-                If FileSize.ToString = "0" Then
+                If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: PortCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ExceptionEvent)
                 Else
@@ -326,7 +339,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
                 FileSize = FormatFileSize(objFileInfo.Length)
 
-                If FileSize.ToString = "0" Then
+                If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: PlaceCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ExceptionEvent)
                 Else
@@ -480,6 +493,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
 
                 Catch ex As Exception
                     Me.PaneCaption1.Caption = "Code Updates Error - Updates Failed.  Error has been logged."
+                    If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ex)
                     If SQLTrans IsNot Nothing Then SQLTrans.Rollback()
                     SQLTrans = Nothing
                 Finally
@@ -604,6 +618,8 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         dtExcelDatas = Nothing
                     Catch ex As Exception
                         Me.PaneCaption1.Caption = "Code Updates Error - Updates Failed.  Error has been logged."
+                        If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ex)
+                        mbolCodeImportFailed = True
                         If SQLTrans IsNot Nothing Then SQLTrans.Rollback()
                         SQLTrans = Nothing
                     Finally
