@@ -84,7 +84,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     Try
                         sqlcomm.ExecuteNonQuery()
                     Catch ex As Exception
-
+                        Throw
                     End Try
 
                     intRow += 1
