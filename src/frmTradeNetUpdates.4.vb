@@ -161,6 +161,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         .CommandText = "ALTER DATABASE [" & Replace(mstrDatabaseName, "]", "]]") & "] SET RECOVERY SIMPLE;"
                         .ExecuteNonQuery()
                     End With
+                    Try
                     With cmdForShrink
                         .Connection = conForShrink
                         .CommandTimeout = 120
@@ -170,12 +171,14 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         .CommandText = "DBCC SHRINKFILE ([TECSYSTEM_LOG], 0)"
                         .ExecuteNonQuery()
                     End With
+                    Finally
                     With cmdForShrink
                         .Connection = conForShrink
                         .CommandTimeout = 120
                         .CommandText = "ALTER DATABASE [" & Replace(mstrDatabaseName, "]", "]]") & "] SET RECOVERY FULL;"
                         .ExecuteNonQuery()
                     End With
+                    End Try
                     conForShrink.Close()
                     cmdForShrink.Dispose()
                     conForShrink.Dispose()
