@@ -19,8 +19,8 @@ Partial Public Class frmTradeNetUpdates
 
     ''' <summary>
     ''' Applies staged country-code changes whose EffectiveDate is before mdteDateTo, one row at a
-    ''' time, and removes each processed row from staging. No result is assigned to the return
-    ''' value.
+    ''' time, and removes each processed row from staging. Returns False when the staging rows
+    ''' could not be read.
     ''' </summary>
     Private Function PerformUpdateCountryCode(ByVal mdteDateFrom As Date, ByVal mdteDateTo As Date) As Boolean
         Dim dtsCountryCode As DataSet
@@ -53,16 +53,13 @@ Partial Public Class frmTradeNetUpdates
                         .CommandTimeout = 120
                         ' The comparison is strict, so rows dated on or after mdteDateTo stay in
                         ' staging for a later run.
-                        .CommandText = "SELECT * FROM TTEC_COUNTRY_CODE_TEMP  WHERE EffectiveDate < @EffectiveDate"
+                        .CommandText = "SELECT * FROM TTEC_COUNTRY_CODE_TEMP  WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
                         .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                     End With
 
                     ' If opening or querying fails, the exception is caught and no table is added.
                     ' The Tables.Count check below then skips all processing.
                     dbda.Fill(dtsCountryCode)
-                    dbconn.Close()
-                    dbda.Dispose()
-                    dbcmd.Dispose()
 
                 Catch ex As Exception
                     ' Failures are logged only when the user is in the Administrator role. For
@@ -70,6 +67,10 @@ Partial Public Class frmTradeNetUpdates
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRixExceptionEvent.LogNoPrompt(ex)
                     End If
+                Finally
+                    dbconn.Close()
+                    dbda.Dispose()
+                    dbcmd.Dispose()
                 End Try
 
             Case "SQLite"
@@ -84,19 +85,20 @@ Partial Public Class frmTradeNetUpdates
                     With sqliteCmd
                         .Connection = sqliteCnn
                         .CommandTimeout = 120
-                        .CommandText = "SELECT * FROM TTEC_COUNTRY_CODE_TEMP WHERE EffectiveDate < @EffectiveDate"
+                        .CommandText = "SELECT * FROM TTEC_COUNTRY_CODE_TEMP WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
                         .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                     End With
 
                     sqliteDa.Fill(dtsCountryCode)
-                    sqliteCnn.Close()
-                    sqliteDa.Dispose()
-                    sqliteCmd.Dispose()
 
                 Catch ex As Exception
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRixExceptionEvent.LogNoPrompt(ex)
                     End If
+                Finally
+                    sqliteCnn.Close()
+                    sqliteDa.Dispose()
+                    sqliteCmd.Dispose()
                 End Try
 
         End Select
@@ -163,13 +165,13 @@ Partial Public Class frmTradeNetUpdates
                                     ' Both Date.MinValue and CalnoRixConstant.MinDate are stored
                                     ' as CalnoRixConstant.MinDate, so "no date" has a single
                                     ' stored form.
-                                    If .Item("ReleaseDate") = Date.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = Date.MinValue OrElse .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
                                         objCountry.ReleaseDate = CalnoRixConstant.MinDate
                                     Else
                                         objCountry.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                     End If
                                     objCountry.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                    If .Item("PreviousReleaseDate") = Date.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = Date.MinValue OrElse .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
                                         objCountry.PreviousReleaseDate = CalnoRixConstant.MinDate
                                     Else
                                         objCountry.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -180,7 +182,7 @@ Partial Public Class frmTradeNetUpdates
                                     Else
                                         objCountry.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                     End If
-                                    If .Item("ExpiryDate") = Date.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = Date.MinValue OrElse .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
                                         objCountry.ExpiryDate = CalnoRixConstant.MinDate
                                     Else
                                         objCountry.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -223,13 +225,13 @@ Partial Public Class frmTradeNetUpdates
                                         ' value.
                                         If Len(Convert.ToString(.Item("PO_Description")).Trim) Then objCountry.PODescription = Convert.ToString(.Item("PO_Description")).Trim
                                         objCountry.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber"))
-                                        If .Item("ReleaseDate") = Date.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = Date.MinValue OrElse .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
                                             objCountry.ReleaseDate = CalnoRixConstant.MinDate
                                         Else
                                             objCountry.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                         End If
                                         objCountry.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                        If .Item("PreviousReleaseDate") = Date.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = Date.MinValue OrElse .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
                                             objCountry.PreviousReleaseDate = CalnoRixConstant.MinDate
                                         Else
                                             objCountry.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -240,7 +242,7 @@ Partial Public Class frmTradeNetUpdates
                                         Else
                                             objCountry.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                         End If
-                                        If .Item("ExpiryDate") = Date.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = Date.MinValue OrElse .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
                                             objCountry.ExpiryDate = CalnoRixConstant.MinDate
                                         Else
                                             objCountry.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -277,22 +279,23 @@ Partial Public Class frmTradeNetUpdates
                                 With dbcmd
                                     .Connection = dbconn
                                     .CommandTimeout = 120
-                                    ' The delete has no date filter. It removes every staging row
-                                    ' with this code and operation, including rows dated on or
-                                    ' after the cutoff that were never fetched.
-                                    .CommandText = "DELETE FROM TTEC_COUNTRY_CODE_TEMP WHERE Country_Code = @Country_Code AND OperationCode = @OperationCode"
+                                    ' The delete removes every staging row with this code and
+                                    ' operation dated before the cutoff. Rows dated on or after
+                                    ' the cutoff stay in staging for a later run.
+                                    .CommandText = "DELETE FROM TTEC_COUNTRY_CODE_TEMP WHERE Country_Code = @Country_Code AND OperationCode = @OperationCode AND EffectiveDate < @EffectiveDate"
+                                    .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                                     .Parameters.AddWithValue("@Country_Code", Convert.ToString(dtsCountryCode.Tables(0).Rows(cnt)("Country_Code")).Trim)
                                     .Parameters.AddWithValue("@OperationCode", Convert.ToString(dtsCountryCode.Tables(0).Rows(cnt)("OperationCode")).Trim)
                                     .ExecuteNonQuery()
                                 End With
 
-                                dbconn.Close()
-                                dbcmd.Dispose()
-
                             Catch ex As Exception
                                 If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                                     CalnoRixExceptionEvent.LogNoPrompt(ex)
                                 End If
+                            Finally
+                                dbconn.Close()
+                                dbcmd.Dispose()
                             End Try
                         Case "SQLite"
                             sqliteConn = CalnoRixRegReader.getConnString(source, "")
@@ -305,19 +308,20 @@ Partial Public Class frmTradeNetUpdates
                                 With sqliteCmd
                                     .Connection = sqliteCnn
                                     .CommandTimeout = 120
-                                    .CommandText = "DELETE FROM TTEC_COUNTRY_CODE_TEMP WHERE Country_Code = @Country_Code AND OperationCode = @OperationCode"
+                                    .CommandText = "DELETE FROM TTEC_COUNTRY_CODE_TEMP WHERE Country_Code = @Country_Code AND OperationCode = @OperationCode AND EffectiveDate < @EffectiveDate"
+                                    .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                                     .Parameters.AddWithValue("@Country_Code", Convert.ToString(dtsCountryCode.Tables(0).Rows(cnt)("Country_Code")).Trim)
                                     .Parameters.AddWithValue("@OperationCode", Convert.ToString(dtsCountryCode.Tables(0).Rows(cnt)("OperationCode")).Trim)
                                     .ExecuteNonQuery()
                                 End With
 
-                                sqliteCnn.Close()
-                                sqliteCmd.Dispose()
-
                             Catch ex As Exception
                                 If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                                     CalnoRixExceptionEvent.LogNoPrompt(ex)
                                 End If
+                            Finally
+                                sqliteCnn.Close()
+                                sqliteCmd.Dispose()
                             End Try
                     End Select
 
@@ -327,6 +331,7 @@ Partial Public Class frmTradeNetUpdates
                 Next
             End If
         End If
+        Return dtsCountryCode.Tables.Count > 0
     End Function
 
 End Class
