@@ -71,7 +71,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
     ''' </summary>
     Private Function PerformUpdateCustomsProcedureCodeLinkHS(ByVal mdteDateFrom As Date, ByVal mdteDateTo As Date) As Boolean
 
-        Dim mblnReturnValue As Boolean
+        Dim mblnReturnValue As Boolean = True
         Dim mstrDatabaseType As String = CalnoRixRegReader.getDatabaseType()
         Dim mdatTable As New DataSet
         ' Only SQL Server Express and SQLite are handled. Any other type skips both the fetch and
@@ -92,7 +92,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                             ' A 120-second timeout applies to each command in this method.
                             .CommandTimeout = 120
                             .CommandText = "SELECT * FROM TTEC_CUSTOMS_PROCEDURE_CODE_LINK_HS_TEMP " _
-                                & " WHERE EffectiveDate < @EffectiveDate"
+                                & " WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
                             .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                         End With
                         ' Fill creates the first table of the DataSet from this query. Every later
@@ -102,6 +102,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         mdtaAdapter.Dispose()
                         mcmdCommand.Dispose()
                     Catch ex As Exception
+                        mblnReturnValue = False
                         ' Failures are logged only for users in the Administrator role and are
                         ' otherwise silent. A failed fill leaves the DataSet without tables, so
                         ' the loop below does not run.
@@ -124,7 +125,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                             .Connection = mcnSqliteConn
                             .CommandTimeout = 120
                             .CommandText = "SELECT * FROM TTEC_CUSTOMS_PROCEDURE_CODE_LINK_HS_TEMP" _
-                                & " WHERE EffectiveDate < @EffectiveDate"
+                                & " WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
                             .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                         End With
 
@@ -133,6 +134,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         mdtaSqliteAdapter.Dispose()
                         mcmdSqliteCmd.Dispose()
                     Catch ex As Exception
+                        mblnReturnValue = False
                         If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) = True Then
                             CalnoRixExceptionEvent.LogNoPrompt(ex)
                         End If
@@ -190,13 +192,13 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                             ' A default Date (midnight of 1 January 0001) and
                             ' CalnoRixConstant.MinDate both count as "no date" and are stored as
                             ' MinDate. The same rule is applied to every date column below.
-                            If (.Item("ReleaseDate") = #12:00:00 AM#) Or (.Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
+                            If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = #12:00:00 AM#) OrElse (.Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
                                 cpLinkHs.ReleaseDate = CalnoRixConstant.MinDate
                             Else
                                 cpLinkHs.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                             End If
                             cpLinkHs.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                            If (.Item("PreviousReleaseDate") = #12:00:00 AM#) Or (.Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
+                            If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = #12:00:00 AM#) OrElse (.Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
                                 cpLinkHs.PreviousReleaseDate = CalnoRixConstant.MinDate
                             Else
                                 cpLinkHs.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -207,7 +209,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                             Else
                                 cpLinkHs.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                             End If
-                            If (.Item("ExpiryDate") = #12:00:00 AM#) Or (.Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
+                            If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = #12:00:00 AM#) OrElse (.Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
                                 cpLinkHs.ExpiryDate = CalnoRixConstant.MinDate
                             Else
                                 cpLinkHs.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -233,13 +235,13 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         cpLinkHs.Description = Convert.ToString(.Item("Description")).Trim
                                     End If
                                     cpLinkHs.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber"))
-                                    If (.Item("ReleaseDate") = #12:00:00 AM#) Or (.Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
+                                    If IsDBNull(.Item("ReleaseDate")) OrElse (.Item("ReleaseDate") = #12:00:00 AM#) OrElse (.Item("ReleaseDate") = CalnoRixConstant.MinDate) Then
                                         cpLinkHs.ReleaseDate = CalnoRixConstant.MinDate
                                     Else
                                         cpLinkHs.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                     End If
                                     cpLinkHs.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim
-                                    If (.Item("PreviousReleaseDate") = #12:00:00 AM#) Or (.Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
+                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse (.Item("PreviousReleaseDate") = #12:00:00 AM#) OrElse (.Item("PreviousReleaseDate") = CalnoRixConstant.MinDate) Then
                                         cpLinkHs.PreviousReleaseDate = CalnoRixConstant.MinDate
                                     Else
                                         cpLinkHs.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -250,7 +252,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     Else
                                         cpLinkHs.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                     End If
-                                    If (.Item("ExpiryDate") = #12:00:00 AM#) Or (.Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
+                                    If IsDBNull(.Item("ExpiryDate")) OrElse (.Item("ExpiryDate") = #12:00:00 AM#) OrElse (.Item("ExpiryDate") = CalnoRixConstant.MinDate) Then
                                         cpLinkHs.ExpiryDate = CalnoRixConstant.MinDate
                                     Else
                                         cpLinkHs.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -288,11 +290,14 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 With mcmdCommand
                                     .Connection = mcnConnection
                                     .CommandTimeout = 120
-                                    ' The staging row is matched on short code, procedure code and
-                                    ' operation code. Every staging row that shares those three
-                                    ' values is removed together.
-                                    .CommandText = "DELETE FROM ttec_customs_procedure_code_link_hs_temp WHERE Inhouse_Short_Code = @Inhouse_Short_Code AND CustomsProcedureCode = @CustomsProcedureCode AND OperationCode = @OperationCode"
+                                    ' The staging row is matched on short code, additional code,
+                                    ' procedure code, operation code and the fetch's date filter.
+                                    ' Every fetched staging row that shares those values is removed
+                                    ' together.
+                                    .CommandText = "DELETE FROM ttec_customs_procedure_code_link_hs_temp WHERE Inhouse_Short_Code = @Inhouse_Short_Code AND LTRIM(RTRIM(COALESCE(AdditionalProcedureCode, ''))) = @AdditionalProcedureCode AND CustomsProcedureCode = @CustomsProcedureCode AND OperationCode = @OperationCode AND EffectiveDate < @EffectiveDate"
                                     .Parameters.AddWithValue("@Inhouse_Short_Code", Convert.ToString(mdatTable.Tables(0).Rows(mintRow)("Inhouse_Short_Code")).Trim)
+                                    .Parameters.AddWithValue("@AdditionalProcedureCode", Convert.ToString(mdatTable.Tables(0).Rows(mintRow)("AdditionalProcedureCode")).Trim)
+                                    .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                                     .Parameters.AddWithValue("@CustomsProcedureCode", Convert.ToString(mdatTable.Tables(0).Rows(mintRow)("CustomsProcedureCode")).Trim)
                                     .Parameters.AddWithValue("@OperationCode", Convert.ToString(mdatTable.Tables(0).Rows(mintRow)("OperationCode")).Trim)
                                     .ExecuteNonQuery()
@@ -300,6 +305,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 mcnConnection.Close()
                                 mcmdCommand.Dispose()
                             Catch ex As Exception
+                                mblnReturnValue = False
                                 If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) = True Then
                                     CalnoRixExceptionEvent.LogNoPrompt(ex)
                                 End If
@@ -318,8 +324,10 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 With mcmdSqliteCmd
                                     .Connection = mcnSqliteConn
                                     .CommandTimeout = 120
-                                    .CommandText = "DELETE FROM ttec_customs_procedure_code_link_hs_temp WHERE Inhouse_Short_Code = @Inhouse_Short_Code AND CustomsProcedureCode = @CustomsProcedureCode AND OperationCode = @OperationCode"
+                                    .CommandText = "DELETE FROM ttec_customs_procedure_code_link_hs_temp WHERE Inhouse_Short_Code = @Inhouse_Short_Code AND LTRIM(RTRIM(COALESCE(AdditionalProcedureCode, ''))) = @AdditionalProcedureCode AND CustomsProcedureCode = @CustomsProcedureCode AND OperationCode = @OperationCode AND EffectiveDate < @EffectiveDate"
                                     .Parameters.AddWithValue("@Inhouse_Short_Code", Convert.ToString(mdatTable.Tables(0).Rows(mintRow)("Inhouse_Short_Code")).Trim)
+                                    .Parameters.AddWithValue("@AdditionalProcedureCode", Convert.ToString(mdatTable.Tables(0).Rows(mintRow)("AdditionalProcedureCode")).Trim)
+                                    .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                                     .Parameters.AddWithValue("@CustomsProcedureCode", Convert.ToString(mdatTable.Tables(0).Rows(mintRow)("CustomsProcedureCode")).Trim)
                                     .Parameters.AddWithValue("@OperationCode", Convert.ToString(mdatTable.Tables(0).Rows(mintRow)("OperationCode")).Trim)
                                     .ExecuteNonQuery()
@@ -327,6 +335,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 mcnSqliteConn.Close()
                                 mcmdSqliteCmd.Dispose()
                             Catch ex As Exception
+                                mblnReturnValue = False
                                 If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) = True Then
                                     CalnoRixExceptionEvent.LogNoPrompt(ex)
                                 End If
@@ -343,6 +352,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
 
         End If
 
+        Return mblnReturnValue
     End Function
 
 #End Region
