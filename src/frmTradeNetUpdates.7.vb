@@ -31,9 +31,9 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         .Connection = cnnStaging
                         .CommandTimeout = 120
                         ' EffectiveDate is compared strictly, so a row dated exactly mdteDateTo
-                        ' waits for a later run. There is no ORDER BY, so when several rows share
-                        ' a code they are applied in whatever order the server returns.
-                        .CommandText = "SELECT * FROM TTEC_HARMONISE_SYSTEM_CODE_TEMP  WHERE EffectiveDate < @EffectiveDate"
+                        ' waits for a later run. When several rows share a code they are applied
+                        ' in EffectiveDate order.
+                        .CommandText = "SELECT * FROM TTEC_HARMONISE_SYSTEM_CODE_TEMP  WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
                         .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                     End With
                     cmdAdpStaging.Fill(ds)
@@ -45,6 +45,9 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     ' Administrators role; for anyone else it is dropped. Either way the method
                     ' returns before touching any row, so a failed read changes nothing.
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
+                    cnnStaging.Dispose()
+                    cmdAdpStaging.Dispose()
+                    cmdStaging.Dispose()
                     Return bln
                 End Try
 
@@ -58,7 +61,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     With cmdStaging
                         .Connection = cnnStaging
                         .CommandTimeout = 120
-                        .CommandText = "SELECT * FROM TTEC_HARMONISE_SYSTEM_CODE_TEMP WHERE EffectiveDate < @EffectiveDate"
+                        .CommandText = "SELECT * FROM TTEC_HARMONISE_SYSTEM_CODE_TEMP WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
                         .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                     End With
                     cmdAdpStaging.Fill(ds)
@@ -67,6 +70,9 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     cmdStaging.Dispose()
                 Catch ex As Exception
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
+                    cnnStaging.Dispose()
+                    cmdAdpStaging.Dispose()
+                    cmdStaging.Dispose()
                     Return bln
                 End Try
 
@@ -280,7 +286,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         ' columns, dates are always overwritten. The late-bound
                                         ' Object comparison and the Integer-as-Boolean tests above
                                         ' rely on Option Strict Off.
-                                        If .Item("ReleaseDate") = Date.MinValue Or .Item("ReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = Date.MinValue OrElse .Item("ReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
                                             objHS.ReleaseDate = CalnoRix.Utilities.CalnoRixConstant.MinDate
                                         Else
                                             objHS.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
@@ -290,7 +296,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         ' overwritten and trimmed, even when blank, unlike the
                                         ' blank-tested text columns above.
                                         objHS.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim()
-                                        If .Item("PreviousReleaseDate") = Date.MinValue Or .Item("PreviousReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = Date.MinValue OrElse .Item("PreviousReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
                                             objHS.PreviousReleaseDate = CalnoRix.Utilities.CalnoRixConstant.MinDate
                                         Else
                                             objHS.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -301,7 +307,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         Else
                                             objHS.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                         End If
-                                        If .Item("ExpiryDate") = Date.MinValue Or .Item("ExpiryDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = Date.MinValue OrElse .Item("ExpiryDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
                                             objHS.ExpiryDate = CalnoRix.Utilities.CalnoRixConstant.MinDate
                                         Else
                                             objHS.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -318,7 +324,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 End If
                             Else
                                 ' No record exists for this key, so every column is copied
-                                ' unconditionally. Nulls become empty strings, and the
+                                ' unconditionally, except that a null rate is left unset. Nulls become empty strings, and the
                                 ' blank-keeps-stored-value rule of the merge paths does not apply.
                                 objHS = New TradEConnectUC.HarmoniseSystemCode
                                 With ds.Tables(0).Rows(li)
@@ -370,11 +376,11 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     objHS.DutyRateDescription = Convert.ToString(.Item("Duty_Rate_Description"))
                                     objHS.DutyRateUOM = Convert.ToString(.Item("Duty_Rate_UOM"))
                                     objHS.DutyRateType = Convert.ToString(.Item("Duty_Rate_Type"))
-                                    objHS.DutyRate1Full = Convert.ToDouble(.Item("Duty_Rate_1_Full"))
-                                    objHS.DutyRate2Excise = Convert.ToDouble(.Item("Duty_Rate_2_Excise"))
-                                    objHS.DutyRate3 = Convert.ToDouble(.Item("Duty_Rate_3"))
-                                    objHS.OtherTaxRate = Convert.ToDouble(.Item("Other_Tax_Rate"))
-                                    objHS.PreferentialRate = Convert.ToDouble(.Item("Preferential_Rate"))
+                                    If Not IsDBNull(.Item("Duty_Rate_1_Full")) Then objHS.DutyRate1Full = Convert.ToDouble(.Item("Duty_Rate_1_Full"))
+                                    If Not IsDBNull(.Item("Duty_Rate_2_Excise")) Then objHS.DutyRate2Excise = Convert.ToDouble(.Item("Duty_Rate_2_Excise"))
+                                    If Not IsDBNull(.Item("Duty_Rate_3")) Then objHS.DutyRate3 = Convert.ToDouble(.Item("Duty_Rate_3"))
+                                    If Not IsDBNull(.Item("Other_Tax_Rate")) Then objHS.OtherTaxRate = Convert.ToDouble(.Item("Other_Tax_Rate"))
+                                    If Not IsDBNull(.Item("Preferential_Rate")) Then objHS.PreferentialRate = Convert.ToDouble(.Item("Preferential_Rate"))
                                     If Convert.ToString(.Item("PO_Import_Indicator")) = "0" Then
                                         objHS.POImportIndicator = False
                                     Else
@@ -395,13 +401,13 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     objHS.ExportCADescription = Convert.ToString(.Item("EX_CA_Description"))
                                     objHS.TranshipmentCADescription = Convert.ToString(.Item("TP_CA_Description"))
                                     objHS.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber"))
-                                    If .Item("ReleaseDate") = Date.MinValue Or .Item("ReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = Date.MinValue OrElse .Item("ReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
                                         objHS.ReleaseDate = CalnoRix.Utilities.CalnoRixConstant.MinDate
                                     Else
                                         objHS.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                     End If
                                     objHS.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim()
-                                    If .Item("PreviousReleaseDate") = Date.MinValue Or .Item("PreviousReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = Date.MinValue OrElse .Item("PreviousReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
                                         objHS.PreviousReleaseDate = CalnoRix.Utilities.CalnoRixConstant.MinDate
                                     Else
                                         objHS.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -412,7 +418,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     Else
                                         objHS.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                     End If
-                                    If .Item("ExpiryDate") = Date.MinValue Or .Item("ExpiryDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = Date.MinValue OrElse .Item("ExpiryDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
                                         objHS.ExpiryDate = CalnoRix.Utilities.CalnoRixConstant.MinDate
                                     Else
                                         objHS.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -575,13 +581,13 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         objHS.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber"))
                                     Else
                                     End If
-                                    If .Item("ReleaseDate") = Date.MinValue Or .Item("ReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = Date.MinValue OrElse .Item("ReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
                                         objHS.ReleaseDate = CalnoRix.Utilities.CalnoRixConstant.MinDate
                                     Else
                                         objHS.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
                                     End If
                                     objHS.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim()
-                                    If .Item("PreviousReleaseDate") = Date.MinValue Or .Item("PreviousReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = Date.MinValue OrElse .Item("PreviousReleaseDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
                                         objHS.PreviousReleaseDate = CalnoRix.Utilities.CalnoRixConstant.MinDate
                                     Else
                                         objHS.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -592,7 +598,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     Else
                                         objHS.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                     End If
-                                    If .Item("ExpiryDate") = Date.MinValue Or .Item("ExpiryDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
+                                    If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = Date.MinValue OrElse .Item("ExpiryDate") = CalnoRix.Utilities.CalnoRixConstant.MinDate Then
                                         objHS.ExpiryDate = CalnoRix.Utilities.CalnoRixConstant.MinDate
                                     Else
                                         objHS.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -628,21 +634,24 @@ NextRecord:
                                 With cmdStaging
                                     .Connection = cnnStaging
                                     .CommandTimeout = 120
-                                    ' The match is on ReferenceID and OperationCode only, not on
-                                    ' Inhouse_Short_Code or EffectiveDate. One call therefore
-                                    ' removes every staging row sharing that pair, including rows
-                                    ' dated on or after mdteDateTo that were never read into ds.
+                                    ' The match is on ReferenceID, OperationCode and the same
+                                    ' EffectiveDate cut-off as the read, not on Inhouse_Short_Code.
+                                    ' One call therefore removes every staging row sharing that
+                                    ' pair that is dated before mdteDateTo; later rows stay.
                                     ' Duplicates already in ds are still applied from memory, and
                                     ' their own delete then affects zero rows.
-                                    .CommandText = "DELETE FROM TTEC_HARMONISE_SYSTEM_CODE_TEMP WHERE ReferenceID = @ReferenceID AND OperationCode = @OperationCode"
+                                    .CommandText = "DELETE FROM TTEC_HARMONISE_SYSTEM_CODE_TEMP WHERE ReferenceID = @ReferenceID AND OperationCode = @OperationCode AND EffectiveDate < @EffectiveDate"
                                     .Parameters.AddWithValue("@ReferenceID", Trim(Convert.ToString(ds.Tables(0).Rows(li)("ReferenceID"))))
                                     .Parameters.AddWithValue("@OperationCode", Trim(Convert.ToString(ds.Tables(0).Rows(li)("OperationCode"))))
+                                    .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                                     .ExecuteNonQuery()
                                 End With
                                 cnnStaging.Close()
                                 cmdStaging.Dispose()
                             Catch ex As Exception
                                 If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
+                                cnnStaging.Dispose()
+                                cmdStaging.Dispose()
                             End Try
 
                         Case "SQLite"
@@ -654,7 +663,7 @@ NextRecord:
                                 With cmdStaging
                                     .Connection = cnnStaging
                                     .CommandTimeout = 120
-                                    .CommandText = "DELETE FROM TTEC_HARMONISE_SYSTEM_CODE_TEMP WHERE ReferenceID = @ReferenceID AND OperationCode = @OperationCode"
+                                    .CommandText = "DELETE FROM TTEC_HARMONISE_SYSTEM_CODE_TEMP WHERE ReferenceID = @ReferenceID AND OperationCode = @OperationCode AND EffectiveDate < @EffectiveDate"
                                     ' Both parameters are trimmed. SQL Server's = ignores trailing
                                     ' spaces, but SQLite compares text exactly, so in SQLite a
                                     ' staging value stored with trailing spaces is not matched.
@@ -662,12 +671,15 @@ NextRecord:
                                     ' spaces defeat the match on both engines.
                                     .Parameters.AddWithValue("@ReferenceID", Trim(Convert.ToString(ds.Tables(0).Rows(li)("ReferenceID"))))
                                     .Parameters.AddWithValue("@OperationCode", Trim(Convert.ToString(ds.Tables(0).Rows(li)("OperationCode"))))
+                                    .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                                     .ExecuteNonQuery()
                                 End With
                                 cnnStaging.Close()
                                 cmdStaging.Dispose()
                             Catch ex As Exception
                                 If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
+                                cnnStaging.Dispose()
+                                cmdStaging.Dispose()
                             End Try
 
                     End Select
@@ -680,6 +692,7 @@ NextRecord:
             Next
         End If
 
+        bln = True
         Return bln
     End Function
 
