@@ -19,7 +19,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
     ''' mdteDateTo to the local product-link records, then deletes each processed staging row.
     ''' </summary>
     Private Function PerformUpdateCASCCode(ByVal mdteDateFrom As Date, ByVal mdteDateTo As Date) As Boolean
-        Dim mblnNoError As Boolean
+        Dim mblnNoError As Boolean = True
 
         Dim mstrDatabaseType As String = CLordRegReader.getDatabaseType()
         Dim mdstCASC As New DataSet
@@ -37,7 +37,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         .CommandTimeout = 120 '2015-07-22
                         ' The comparison is strict, so rows whose EffectiveDate equals mdteDateTo
                         ' stay in staging.
-                        .CommandText = "SELECT * FROM TTEC_CASC_PRODUCT_CODE_LINK_HS_TEMP WHERE EffectiveDate < @EffectiveDate"
+                        .CommandText = "SELECT * FROM TTEC_CASC_PRODUCT_CODE_LINK_HS_TEMP WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
                         .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                     End With
                     mDap.Fill(mdstCASC)
@@ -50,6 +50,8 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CLordExceptionEvent.LogNoPrompt(ex)
                     End If
+                    mConn.Close()
+                    mblnNoError = False
                     ' A failed read returns before any record is changed or the progress bar
                     ' moves.
                     Exit Function
@@ -64,7 +66,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     With mSQL
                         .Connection = mConn
                         .CommandTimeout = 120 '2015-07-22
-                        .CommandText = "SELECT * FROM TTEC_CASC_PRODUCT_CODE_LINK_HS_TEMP WHERE EffectiveDate < @EffectiveDate"
+                        .CommandText = "SELECT * FROM TTEC_CASC_PRODUCT_CODE_LINK_HS_TEMP WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
                         .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                     End With
                     mDap.Fill(mdstCASC)
@@ -75,6 +77,8 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CLordExceptionEvent.LogNoPrompt(ex)
                     End If
+                    mConn.Close()
+                    mblnNoError = False
                     Exit Function
                 End Try
         End Select
@@ -161,13 +165,13 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         ' Both Date.MinValue and MinDate() are stored as
                                         ' MinDate(), so the record holds one form for an absent
                                         ' date whichever form the download used.
-                                        If (mdrCASC("ReleaseDate") = Date.MinValue Or mdrCASC("ReleaseDate") = MinDate()) Then
+                                        If (IsDBNull(mdrCASC("ReleaseDate")) OrElse mdrCASC("ReleaseDate") = Date.MinValue OrElse mdrCASC("ReleaseDate") = MinDate()) Then
                                             mobjItem.ReleaseDate = MinDate()
                                         Else
                                             mobjItem.ReleaseDate = Convert.ToDateTime(mdrCASC("ReleaseDate"))
                                         End If
                                         mobjItem.PreviousReleaseNumber = Convert.ToString(mdrCASC("PreviousReleaseNumber")).Trim
-                                        If (mdrCASC("PreviousReleaseDate") = Date.MinValue Or mdrCASC("PreviousReleaseDate") = MinDate()) Then
+                                        If (IsDBNull(mdrCASC("PreviousReleaseDate")) OrElse mdrCASC("PreviousReleaseDate") = Date.MinValue OrElse mdrCASC("PreviousReleaseDate") = MinDate()) Then
                                             mobjItem.PreviousReleaseDate = MinDate()
                                         Else
                                             mobjItem.PreviousReleaseDate = Convert.ToDateTime(mdrCASC("PreviousReleaseDate"))
@@ -178,7 +182,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         Else
                                             mobjItem.EffectiveDate = Convert.ToDateTime(mdrCASC("EffectiveDate"))
                                         End If
-                                        If (mdrCASC("ExpiryDate") = Date.MinValue Or mdrCASC("ExpiryDate") = MinDate()) Then
+                                        If (IsDBNull(mdrCASC("ExpiryDate")) OrElse mdrCASC("ExpiryDate") = Date.MinValue OrElse mdrCASC("ExpiryDate") = MinDate()) Then
                                             mobjItem.ExpiryDate = MinDate()
                                         Else
                                             mobjItem.ExpiryDate = Convert.ToDateTime(mdrCASC("ExpiryDate"))
@@ -195,7 +199,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     ' when blank, so a new record can hold empty strings.
                                     mobjItem.InhouseShortCode = Trim(mstrInhouseShortCode)
                                     mobjItem.CASCProductCode = Trim(Convert.ToString(mdrCASC("CASC_Product_Code")))
-                                    mobjItem.CASCProductQuantity = Convert.ToDouble(mdrCASC("CASC_Product_Quantity"))
+                                    If Not IsDBNull(mdrCASC("CASC_Product_Quantity")) Then mobjItem.CASCProductQuantity = Convert.ToDouble(mdrCASC("CASC_Product_Quantity"))
                                     mobjItem.CASCProductUOM = Convert.ToString(mdrCASC("CASC_Product_UOM")).Trim
                                     mobjItem.Description1 = Convert.ToString(mdrCASC("Description_1")).Trim
                                     If Convert.ToString(mdrCASC("Import_Indicator")) = "0" Then
@@ -220,13 +224,13 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     mobjItem.EXCDDescription = Convert.ToString(mdrCASC("EX_CD_Description")).Trim
                                     mobjItem.TPCDDescription = Convert.ToString(mdrCASC("TP_CD_Description")).Trim
                                     mobjItem.ReleaseNumber = Convert.ToString(mdrCASC("ReleaseNumber")).Trim
-                                    If (mdrCASC("ReleaseDate") = Date.MinValue Or mdrCASC("ReleaseDate") = MinDate()) Then
+                                    If (IsDBNull(mdrCASC("ReleaseDate")) OrElse mdrCASC("ReleaseDate") = Date.MinValue OrElse mdrCASC("ReleaseDate") = MinDate()) Then
                                         mobjItem.ReleaseDate = MinDate()
                                     Else
                                         mobjItem.ReleaseDate = Convert.ToDateTime(mdrCASC("ReleaseDate"))
                                     End If
                                     mobjItem.PreviousReleaseNumber = Convert.ToString(mdrCASC("PreviousReleaseNumber")).Trim
-                                    If (mdrCASC("PreviousReleaseDate") = Date.MinValue Or mdrCASC("PreviousReleaseDate") = MinDate()) Then
+                                    If (IsDBNull(mdrCASC("PreviousReleaseDate")) OrElse mdrCASC("PreviousReleaseDate") = Date.MinValue OrElse mdrCASC("PreviousReleaseDate") = MinDate()) Then
                                         mobjItem.PreviousReleaseDate = MinDate()
                                     Else
                                         mobjItem.PreviousReleaseDate = Convert.ToDateTime(mdrCASC("PreviousReleaseDate"))
@@ -237,7 +241,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     Else
                                         mobjItem.EffectiveDate = Convert.ToDateTime(mdrCASC("EffectiveDate"))
                                     End If
-                                    If (mdrCASC("ExpiryDate") = Date.MinValue Or mdrCASC("ExpiryDate") = MinDate()) Then
+                                    If (IsDBNull(mdrCASC("ExpiryDate")) OrElse mdrCASC("ExpiryDate") = Date.MinValue OrElse mdrCASC("ExpiryDate") = MinDate()) Then
                                         mobjItem.ExpiryDate = MinDate()
                                     Else
                                         mobjItem.ExpiryDate = Convert.ToDateTime(mdrCASC("ExpiryDate"))
@@ -300,13 +304,13 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                         mobjItem.TPCDDescription = Convert.ToString(mdrCASC("TP_CD_Description")).Trim
                                     End If
                                     mobjItem.ReleaseNumber = Convert.ToString(mdrCASC("ReleaseNumber")).Trim
-                                    If (mdrCASC("ReleaseDate") = Date.MinValue Or mdrCASC("ReleaseDate") = MinDate()) Then
+                                    If (IsDBNull(mdrCASC("ReleaseDate")) OrElse mdrCASC("ReleaseDate") = Date.MinValue OrElse mdrCASC("ReleaseDate") = MinDate()) Then
                                         mobjItem.ReleaseDate = MinDate()
                                     Else
                                         mobjItem.ReleaseDate = Convert.ToDateTime(mdrCASC("ReleaseDate"))
                                     End If
                                     mobjItem.PreviousReleaseNumber = Convert.ToString(mdrCASC("PreviousReleaseNumber")).Trim
-                                    If (mdrCASC("PreviousReleaseDate") = Date.MinValue Or mdrCASC("PreviousReleaseDate") = MinDate()) Then
+                                    If (IsDBNull(mdrCASC("PreviousReleaseDate")) OrElse mdrCASC("PreviousReleaseDate") = Date.MinValue OrElse mdrCASC("PreviousReleaseDate") = MinDate()) Then
                                         mobjItem.PreviousReleaseDate = MinDate()
                                     Else
                                         mobjItem.PreviousReleaseDate = Convert.ToDateTime(mdrCASC("PreviousReleaseDate"))
@@ -317,7 +321,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     Else
                                         mobjItem.EffectiveDate = Convert.ToDateTime(mdrCASC("EffectiveDate"))
                                     End If
-                                    If (mdrCASC("ExpiryDate") = Date.MinValue Or mdrCASC("ExpiryDate") = MinDate()) Then
+                                    If (IsDBNull(mdrCASC("ExpiryDate")) OrElse mdrCASC("ExpiryDate") = Date.MinValue OrElse mdrCASC("ExpiryDate") = MinDate()) Then
                                         mobjItem.ExpiryDate = MinDate()
                                     Else
                                         mobjItem.ExpiryDate = Convert.ToDateTime(mdrCASC("ExpiryDate"))
@@ -356,14 +360,15 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     .CommandTimeout = 120 '2015-07-22
                                     ' The delete matches on ReferenceID, product code and
                                     ' operation code but not on Inhouse_Short_Code, so it also
-                                    ' removes any other staging rows that share those three
-                                    ' values. Rows like that which are already loaded into
+                                    ' removes any other staging rows dated before mdteDateTo that
+                                    ' share those three values. Rows like that which are already loaded into
                                     ' mdstCASC are still applied in later passes, because the loop
                                     ' reads only the in-memory copy.
-                                    .CommandText = "DELETE FROM TTEC_CASC_PRODUCT_CODE_LINK_HS_TEMP WHERE ReferenceID = @ReferenceID AND CASC_Product_Code = @CASC_Product_Code AND OperationCode = @OperationCode"
+                                    .CommandText = "DELETE FROM TTEC_CASC_PRODUCT_CODE_LINK_HS_TEMP WHERE ReferenceID = @ReferenceID AND CASC_Product_Code = @CASC_Product_Code AND OperationCode = @OperationCode AND EffectiveDate < @EffectiveDate"
                                     .Parameters.AddWithValue("@ReferenceID", Trim(Convert.ToString(mdstCASC.Tables(0).Rows(intRowCount)("ReferenceID"))))
                                     .Parameters.AddWithValue("@CASC_Product_Code", Trim(Convert.ToString(mdstCASC.Tables(0).Rows(intRowCount)("CASC_Product_Code"))))
                                     .Parameters.AddWithValue("@OperationCode", Trim(Convert.ToString(mdstCASC.Tables(0).Rows(intRowCount)("OperationCode"))))
+                                    .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                                     .ExecuteNonQuery()
                                 End With
                                 mConn.Close()
@@ -373,6 +378,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                                     CLordExceptionEvent.LogNoPrompt(ex)
                                 End If
+                                mConn.Close()
                             End Try
                         Case "SQLite" '2015-01-22
                             Dim mstrConn As String = CLordRegReader.getConnString(mstrDatabaseType, "")
@@ -384,10 +390,11 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 With mSQL
                                     .Connection = mConn
                                     .CommandTimeout = 120 '2015-07-22
-                                    .CommandText = "DELETE FROM TTEC_CASC_PRODUCT_CODE_LINK_HS_TEMP WHERE ReferenceID = @ReferenceID AND CASC_Product_Code = @CASC_Product_Code AND OperationCode = @OperationCode"
+                                    .CommandText = "DELETE FROM TTEC_CASC_PRODUCT_CODE_LINK_HS_TEMP WHERE ReferenceID = @ReferenceID AND CASC_Product_Code = @CASC_Product_Code AND OperationCode = @OperationCode AND EffectiveDate < @EffectiveDate"
                                     .Parameters.AddWithValue("@ReferenceID", Trim(Convert.ToString(mdstCASC.Tables(0).Rows(intRowCount)("ReferenceID"))))
                                     .Parameters.AddWithValue("@CASC_Product_Code", Trim(Convert.ToString(mdstCASC.Tables(0).Rows(intRowCount)("CASC_Product_Code"))))
                                     .Parameters.AddWithValue("@OperationCode", Trim(Convert.ToString(mdstCASC.Tables(0).Rows(intRowCount)("OperationCode"))))
+                                    .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
                                     .ExecuteNonQuery()
                                 End With
                                 mConn.Close()
@@ -397,6 +404,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                                     CLordExceptionEvent.LogNoPrompt(ex)
                                 End If
+                                mConn.Close()
                             End Try
                     End Select
 
