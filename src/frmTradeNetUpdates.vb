@@ -115,7 +115,11 @@ Public NotInheritable Class frmTradeNetUpdates
     Private Sub frmTradeNetUpdates_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' False makes the tick handler lower the opacity instead of raising it.
         bolIsShowing = False
-        fadeTimer.Start()
+        ' Closing is held back until the fade-out has brought the opacity to zero.
+        If Me.Opacity > 0 Then
+            e.Cancel = True
+            fadeTimer.Start()
+        End If
     End Sub
 
     Private Sub fadeTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles fadeTimer.Tick
@@ -148,6 +152,7 @@ Public NotInheritable Class frmTradeNetUpdates
             If Me.Opacity - stepSize <= 0 Then
                 Me.Opacity = 0
                 fadeTimer.Stop()
+                Me.Close()
             Else
                 Me.Opacity = (Me.Opacity - stepSize)
             End If
@@ -184,7 +189,7 @@ Public NotInheritable Class frmTradeNetUpdates
         PaneCaption1.Update()
         Threading.Thread.Sleep(3000)
         ' The overall marker is written only after all four steps return without an exception.
-        File.Create(getSystemDirectory() & "UpdateTradeNetSystemv4.1.txt")
+        File.Create(getSystemDirectory() & "UpdateTradeNetSystemv4.1.txt").Dispose()
     End Function
 
     '1. Update fields datatypes in tradeconnect database
@@ -231,14 +236,14 @@ Public NotInheritable Class frmTradeNetUpdates
                         Do
                             strLine = sReader.ReadLine()
                             ' A batch ends only at a line that is exactly "GO" with no surrounding
-                            ' spaces. Text after the last GO line is never executed.
+                            ' spaces. Text after the last GO line runs as a final batch.
                             If strLine = "GO" Or strLine Is Nothing Then Exit Do
                             ' Every line is trimmed and joined with CRLF, so leading indentation
                             ' inside string literals is lost.
                             sSQL.Append(Chr(13) & Chr(10) & Trim(strLine))
                         Loop
-                        ' Reaching end of file exits before running the partly built batch.
-                        If strLine Is Nothing Then Exit Do
+                        ' Reaching end of file exits only when no batch text remains.
+                        If strLine Is Nothing AndAlso sSQL.ToString.Trim().Length = 0 Then Exit Do
 
                         sqlCommand = New SqlCommand
                         With sqlCommand
@@ -277,7 +282,7 @@ Public NotInheritable Class frmTradeNetUpdates
 
         ' The marker is reached only when the script succeeded or was skipped. It stops this step
         ' from running again even if the overall upgrade is retried.
-        File.Create(getSystemDirectory() & "UpdateTradeConnectFieldsV4.1.txt")
+        File.Create(getSystemDirectory() & "UpdateTradeConnectFieldsV4.1.txt").Dispose()
     End Sub
 
     '2. Create tables if is not exist
@@ -317,7 +322,7 @@ Public NotInheritable Class frmTradeNetUpdates
                             If strLine = "GO" Or strLine Is Nothing Then Exit Do
                             sSQL.Append(Chr(13) & Chr(10) & Trim(strLine))
                         Loop
-                        If strLine Is Nothing Then Exit Do
+                        If strLine Is Nothing AndAlso sSQL.ToString.Trim().Length = 0 Then Exit Do
 
                         sqlCommand = New SqlCommand
                         With sqlCommand
@@ -354,7 +359,7 @@ Public NotInheritable Class frmTradeNetUpdates
                 End Try
         End Select
 
-        File.Create(getSystemDirectory() & "CreateV4.1Tables.txt")
+        File.Create(getSystemDirectory() & "CreateV4.1Tables.txt").Dispose()
     End Sub
 
     '4. Alter tables for some of tabless fields have been increased
@@ -394,7 +399,7 @@ Public NotInheritable Class frmTradeNetUpdates
                             If strLine = "GO" Or strLine Is Nothing Then Exit Do
                             sSQL.Append(Chr(13) & Chr(10) & Trim(strLine))
                         Loop
-                        If strLine Is Nothing Then Exit Do
+                        If strLine Is Nothing AndAlso sSQL.ToString.Trim().Length = 0 Then Exit Do
 
                         sqlCommand = New SqlCommand
                         With sqlCommand
@@ -430,7 +435,7 @@ Public NotInheritable Class frmTradeNetUpdates
                 End Try
         End Select
 
-        File.Create(getSystemDirectory() & "AlterTradeConnectAddNewFieldsV4.1.txt")
+        File.Create(getSystemDirectory() & "AlterTradeConnectAddNewFieldsV4.1.txt").Dispose()
     End Sub
 
 #End Region
