@@ -12,6 +12,8 @@ Public Class pnlCASCProduct
     Private WithEvents mfrmCASCProduct As frmCASCProductCode
 
     Private mobjCASCProductMgr As CASCProductLinkHSMgr
+    Private mobjSingaporePlace As TradEConnectUC.SingaporePlace
+    Private mobjSingaporePlaceMgr As TradEConnectUC.SingaporePlaceMgr
     Private mobjProgressBar As New ProgressBar
     Private mbolItemExisted As Boolean = False
     Private mbolCASCProductState As Boolean
@@ -23,12 +25,12 @@ Public Class pnlCASCProduct
 
     Default Public WriteOnly Property SingaporePlace(ByVal mobjSingaporePlace As TradEConnectUC.SingaporePlace) As TradEConnectUC.SingaporePlace
         Set(ByVal Value As TradEConnectUC.SingaporePlace)
-            mobjSingaporePlace = Value
+            Me.mobjSingaporePlace = Value
         End Set
     End Property
     Public WriteOnly Property SingaporePlaceMgr(ByVal mobjSingaporePlaceMgr As TradEConnectUC.SingaporePlaceMgr) As TradEConnectUC.SingaporePlaceMgr
         Set(ByVal Value As TradEConnectUC.SingaporePlaceMgr)
-            mobjSingaporePlaceMgr = Value
+            Me.mobjSingaporePlaceMgr = Value
         End Set
     End Property
 
@@ -341,9 +343,13 @@ Public Class pnlCASCProduct
             End Select
             PaneCaption2.Caption = "CASC Product Code |                                                                                                   Total Record Found : " & mobjCASCProductMgr.Count
         Catch ex As Exception
-            ' Any failure in the add or update path is swallowed here. No message is shown and
-            ' nothing is logged; only this flag is set.
+            ' Any failure in the add or update path is shown and logged here, and this flag is set.
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", " CASC Product Code Panel")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
+                CLordExceptionEvent.LogNoPrompt(ex)
+            End If
+            ErrorDatabase.LogException(ex)
         End Try
 
     End Sub
