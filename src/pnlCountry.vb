@@ -303,8 +303,13 @@ Public Class pnlCountry
 
 
         Catch objException As Exception
-            ' Failures here are neither shown nor logged; they only set mbolItemExisted.
+            ' Failures here are shown and logged, and set mbolItemExisted.
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & objException.Message & ". Error has been logged", "Country")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
+                CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(objException)
+            End If
+            TradEConnectDC.ErrorDatabase.LogException(objException)
         End Try
 
 
