@@ -355,8 +355,13 @@ Public Class pnlCustomsProcedureCode
 
         Catch ex As Exception
             ' Every failure here, including a sender that is not a CustomsProcedureCodeLinkHS,
-            ' only sets this flag. No message is shown and the caption is not refreshed.
+            ' sets this flag, shows a message and logs the error. The caption is not refreshed.
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Customs Procedure Code")
+
+            ' Log the exception into the database.
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ex)
+            TradEConnectDC.ErrorDatabase.LogException(ex)
         End Try
     End Sub
     Private Sub mfrmCustomsProcedureCode_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles mfrmCustomsProcedureCode.Closed
