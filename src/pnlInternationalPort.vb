@@ -286,9 +286,17 @@ Public Class pnlInternationalPort
             End Select
             PaneCaption2.Caption = "International Port Code |" & Space(99) & "Total Record Found : " & mobjInternationalPortMgr.Count()
         Catch ex As Exception
-            ' Any exception in the add or modify path only sets mbolItemExisted. Rows or manager
-            ' entries changed before the failure stay changed, and the caption is not refreshed.
+            ' Any exception in the add or modify path sets mbolItemExisted, is reported and logged,
+            ' and the caption count is refreshed. Rows or manager entries changed before the failure stay changed.
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "International Port Code Panel")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
+                Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
+            End If
+            TradEConnectDC.ErrorDatabase.LogException(ex)
+            If mobjInternationalPortMgr IsNot Nothing Then
+                PaneCaption2.Caption = "International Port Code |" & Space(99) & "Total Record Found : " & mobjInternationalPortMgr.Count()
+            End If
         End Try
 
     End Sub
