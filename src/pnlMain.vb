@@ -59,6 +59,10 @@ Public Class pnlMain
                 ' 0502.
                 intSequence = objSeq.PermitStartSequence
             End If
+            If intSequence > objSeq.PermitEndSequence Then
+                objException = New CalnoRix.Utilities.CalnoRixException("No job number left today in the sequence number range assigned to this account.  Please check Account Configuration.")
+                Throw objException
+            End If
             strDateNow = StringFormatDateNow()
             ' Pads the sequence to four digits: 7 becomes "0007", 42 becomes "0042" and 501
             ' becomes "0501". A value of 10000 or more has five digits and matches no case. The
@@ -301,7 +305,7 @@ Public Class pnlMain
     ''' the audit entry written.
     ''' </summary>
     Private Sub IPTDEC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IPTDEC.Click
-        Dim frm As TradEPermit.InPayment.frmInPaymentDeclaration
+        Dim frm As TradEPermit.InPayment.frmInPaymentDeclaration = Nothing
         Dim objPayment As TradEPermit.UC.InPayment
         Dim objAudit As CalnoRix.Reports.Reports
         Dim objException As CalnoRix.Utilities.CalnoRixException
@@ -320,8 +324,8 @@ Public Class pnlMain
             If mobjAccount IsNot Nothing Then
                 ' A blank mailbox type would leave CreateNewJobNumber with no sequence record to
                 ' use, so it is checked first. The exception goes to the Catch below: it is
-                ' logged, no number is drawn and no form opens. This handler shows the user no
-                ' message.
+                ' logged, no number is drawn and no form opens. A user who is not an
+                ' administrator is shown the message.
                 If Len(mobjAccount.MailboxTypeForSequence.Trim) = 0 Then
                     objException = New CalnoRix.Utilities.CalnoRixException("No sequence number range assigned to this account.  Please check Account Configuration.")
                     Throw objException
@@ -354,9 +358,12 @@ Public Class pnlMain
             ' error is also written to the error database.
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "IPTDEC", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Call TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             Cursor = Cursors.Default
             pstrJobNumber = Nothing
             objException = Nothing
@@ -368,7 +375,7 @@ Public Class pnlMain
     ''' Same steps and order as IPTDEC_Click, for a new In Non Payment declaration (INPDEC).
     ''' </summary>
     Private Sub InnonpaymentToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InnonpaymentToolStripMenuItem1.Click
-        Dim frm As TradEPermit.InNonPayment.frmInNonPaymentDeclaration
+        Dim frm As TradEPermit.InNonPayment.frmInNonPaymentDeclaration = Nothing
         Dim objNonPayment As TradEPermit.UC.InNonPayment
         Dim objAudit As CalnoRix.Reports.Reports
         Dim objException As CalnoRix.Utilities.CalnoRixException
@@ -415,9 +422,12 @@ Public Class pnlMain
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "INPDEC", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Call TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             Cursor = Cursors.Default
             pstrJobNumber = Nothing
             objException = Nothing
@@ -428,7 +438,7 @@ Public Class pnlMain
     ''' Same steps and order as IPTDEC_Click, for a new Outward declaration (OUTDEC).
     ''' </summary>
     Private Sub OutwardToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OutwardToolStripMenuItem1.Click
-        Dim frm As TradEPermit.Outward.frmOutwardDeclaration
+        Dim frm As TradEPermit.Outward.frmOutwardDeclaration = Nothing
         Dim objOutward As TradEPermit.UC.Outward
         Dim objAudit As CalnoRix.Reports.Reports
         Dim objException As CalnoRix.Utilities.CalnoRixException
@@ -474,9 +484,12 @@ Public Class pnlMain
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "OUTDEC", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Call TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             Cursor = Cursors.Default
             pstrJobNumber = Nothing
             objException = Nothing
@@ -487,7 +500,7 @@ Public Class pnlMain
     ''' Same steps and order as IPTDEC_Click, for a new Transhipment/Movement declaration (TNPDEC).
     ''' </summary>
     Private Sub TranshipmentMovementToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TranshipmentMovementToolStripMenuItem1.Click
-        Dim frm As TradEPermit.TranshipmentMovement.frmTranshipmentMovementDeclaration
+        Dim frm As TradEPermit.TranshipmentMovement.frmTranshipmentMovementDeclaration = Nothing
         Dim objTranshipment As TradEPermit.UC.TranshipmentMovement
         Dim objAudit As CalnoRix.Reports.Reports
         Dim objException As CalnoRix.Utilities.CalnoRixException
@@ -534,9 +547,12 @@ Public Class pnlMain
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "TNPDEC", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Call TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             pstrJobNumber = Nothing
             objException = Nothing
             FlushMemory()
@@ -546,7 +562,7 @@ Public Class pnlMain
     ''' Same steps and order as IPTDEC_Click, for a new stand-alone Certificate of Origin (COODEC).
     ''' </summary>
     Private Sub StandaloneCertificateOfOriginToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StandaloneCertificateOfOriginToolStripMenuItem.Click
-        Dim frm As TradEPermit.CertificateOfOrigin.frmCertificateOfOriginDeclaration
+        Dim frm As TradEPermit.CertificateOfOrigin.frmCertificateOfOriginDeclaration = Nothing
         Dim objCO As TradEPermit.UC.CertificateOfOrigin
         Dim objAudit As CalnoRix.Reports.Reports
         Dim objException As CalnoRix.Utilities.CalnoRixException
@@ -592,9 +608,12 @@ Public Class pnlMain
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "COODEC", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Call TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             pstrJobNumber = Nothing
             objException = Nothing
             FlushMemory()
@@ -619,6 +638,7 @@ Public Class pnlMain
             objAudit = Nothing
 
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -647,6 +667,7 @@ Public Class pnlMain
             objAudit = Nothing
 
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -673,6 +694,7 @@ Public Class pnlMain
             objAudit = Nothing
 
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -699,6 +721,7 @@ Public Class pnlMain
             objAudit = Nothing
 
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -727,6 +750,7 @@ Public Class pnlMain
             objAudit = Nothing
 
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -746,7 +770,7 @@ Public Class pnlMain
     ''' </summary>
     Private Sub CancellationIPTUPDToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancellationIPTUPDToolStripMenuItem.Click
         Dim mstrUpdateType As String = "Cancellation"
-        Dim frm As TradEPermit.Cancel.frmCancellation
+        Dim frm As TradEPermit.Cancel.frmCancellation = Nothing
         Dim objUpdate As TradEPermit.UC.InPaymentUpdate
         Dim objException As CalnoRix.Utilities.CalnoRixException
         Dim objAudit As CalnoRix.Reports.Reports
@@ -793,14 +817,18 @@ Public Class pnlMain
             objAudit = Nothing
 
             frm.ShowDialog()
+            frm.Dispose()
             frm = Nothing
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "IPTUPD", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Call TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             Cursor = Cursors.Default
             pstrJobNumber = Nothing
             objException = Nothing
@@ -813,7 +841,7 @@ Public Class pnlMain
     ''' </summary>
     Private Sub CancellationINPUPDToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancellationINPUPDToolStripMenuItem1.Click
         Dim mstrUpdateType As String = "Cancellation"
-        Dim frm As TradEPermit.Cancel.frmCancellation
+        Dim frm As TradEPermit.Cancel.frmCancellation = Nothing
         Dim objUpdate As TradEPermit.UC.InNonPaymentUpdate
         Dim objException As CalnoRix.Utilities.CalnoRixException
         Dim objAudit As CalnoRix.Reports.Reports
@@ -856,14 +884,18 @@ Public Class pnlMain
             objAudit = Nothing
 
             frm.ShowDialog()
+            frm.Dispose()
             frm = Nothing
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "INPUPD", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Call TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             Cursor = Cursors.Default
             pstrJobNumber = Nothing
             objException = Nothing
@@ -876,7 +908,7 @@ Public Class pnlMain
     ''' </summary>
     Private Sub CancellationOUTUPDToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancellationOUTUPDToolStripMenuItem2.Click
         Dim mstrUpdateType As String = "Cancellation"
-        Dim frm As TradEPermit.Cancel.frmCancellation
+        Dim frm As TradEPermit.Cancel.frmCancellation = Nothing
         Dim objUpdate As TradEPermit.UC.OutwardUpdate
         Dim objException As CalnoRix.Utilities.CalnoRixException
         Dim objAudit As CalnoRix.Reports.Reports
@@ -919,14 +951,18 @@ Public Class pnlMain
             objAudit = Nothing
 
             frm.ShowDialog()
+            frm.Dispose()
             frm = Nothing
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "OUTUPD", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Call TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             Cursor = Cursors.Default
             pstrJobNumber = Nothing
             objException = Nothing
@@ -939,7 +975,7 @@ Public Class pnlMain
     ''' </summary>
     Private Sub CancellationTNPUPDToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancellationTNPUPDToolStripMenuItem.Click
         Dim mstrUpdateType As String = "Cancellation"
-        Dim frm As TradEPermit.Cancel.frmCancellation
+        Dim frm As TradEPermit.Cancel.frmCancellation = Nothing
         Dim objUpdate As TradEPermit.UC.TranshipmentMovementUpdate
         Dim objException As CalnoRix.Utilities.CalnoRixException
         Dim objAudit As CalnoRix.Reports.Reports
@@ -983,15 +1019,19 @@ Public Class pnlMain
 
             frm.ShowDialog()
             Cursor = Cursors.Default
+            frm.Dispose()
             frm = Nothing
             objUpdate = Nothing
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
+            Else
+                MessageBox.Show(ex.Message, "TNPUPD", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             Call TradEConnectDC.ErrorDatabase.LogException(ex)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             pstrJobNumber = Nothing
             objException = Nothing
             FlushMemory()
@@ -1015,6 +1055,7 @@ Public Class pnlMain
             objAudit = Nothing
 
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -1041,6 +1082,7 @@ Public Class pnlMain
             ' MHXSend takes the CR number before the user ID.
             Dim frm As New CalnoRixCommunication.MHXSend(AppPublicVariables.pstrCRNumber, AppPublicVariables.pstrUserID, mobjRecipientMailbox.PrimaryRecipientMailbox, AppPublicVariables.pstrMailboxID, AppPublicVariables.pstrMessageStatus)
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
@@ -1060,6 +1102,7 @@ Public Class pnlMain
             ' MHXRecv takes the user ID before the CR number, the reverse of MHXSend.
             Dim frm As New CalnoRixCommunication.MHXRecv(AppPublicVariables.pstrUserID, AppPublicVariables.pstrCRNumber, mobjRecipientMailbox.PrimaryRecipientMailbox, AppPublicVariables.pstrMailboxID)
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
@@ -1084,6 +1127,7 @@ Public Class pnlMain
             frm.Bind_Controls()
 
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
@@ -1107,6 +1151,7 @@ Public Class pnlMain
             frm.DisplayAccountType = AppPublicVariables.pstrAccountType
             frm.Bind_Controls()
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 Call CalnoRix.Utilities.CalnoRixExceptionEvent.Log(ex)
@@ -1195,12 +1240,19 @@ Public Class pnlMain
         ' emSize 14 is in the Graphics' world units, which are pixels by default here, not the
         ' points of a font size. The family comes from the panel's font, not from the caption's.
         gp.AddString("Easy Declaration 1 -> 2 -> 3 -> 4", Me.Font.FontFamily, FontStyle.Bold, 14, Me.AnimatedCaption.ClientRectangle, sf)
-        e.Graphics.FillPath(LinBrush, gp)
-        LinBrush.Dispose()
-        ' Each paint moves the highlight by 0.1, and the direction flips once it passes outside 0
-        ' to 1, so it sweeps back and forth. Any repaint advances it, not only a timer tick.
+        Try
+            e.Graphics.FillPath(LinBrush, gp)
+        Finally
+            LinBrush.Dispose()
+            gp.Dispose()
+            sf.Dispose()
+        End Try
+        ' Each paint moves the highlight by 0.1, and once it passes outside 0 to 1 the direction
+        ' flips and the value is held at that end, so it sweeps back and forth. Any repaint
+        ' advances it, not only a timer tick.
         m_Middle += m_Delta
         If m_Middle > 1.0F OrElse m_Middle < 0.0F Then m_Delta = -m_Delta
+        m_Middle = Math.Max(0.0F, Math.Min(1.0F, m_Middle))
     End Sub
 
     ''' <summary>
