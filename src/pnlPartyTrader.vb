@@ -31,7 +31,7 @@ Public Class pnlPartyTrader
     Private mobjAccount As TradEConnectUC.Account
     Private mbolFileCreated As Boolean = False
     ''' <summary>
-    ''' Set only when ObjectHasChange fails. No message is shown in that case.
+    ''' Set only when ObjectHasChange fails. The error is then shown and logged.
     ''' </summary>
     Private mbolItemExisted As Boolean = False
 
@@ -134,6 +134,7 @@ Public Class pnlPartyTrader
         Dim frmReport As New CLord.Windows.Control.Base.frmReportViewer("PartyUEN", False)
         frmReport.WindowState = FormWindowState.Maximized
         frmReport.ShowDialog()
+        frmReport.Dispose()
         frmReport = Nothing
     End Sub
     Private Sub PrintToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrintToolStripMenuItem.Click
@@ -156,12 +157,13 @@ Public Class pnlPartyTrader
     ''' <summary>
     ''' Writes a header line of column names, then one line per row, with values joined by
     ''' seperateChar. For columns A and B, separator "," and a row (1, 2), the file holds "A,B" then
-    ''' "1,2". Values are written as they are, with no quoting. Any failure is swallowed, and a
+    ''' "1,2". Values are written as they are, with no quoting. Any failure is reported, and a
     ''' partly written file may remain.
     ''' </summary>
     Public Sub DataTable2CSV(ByVal table As DataTable, ByVal filename As String, ByVal seperateChar As String)
+        Dim writer As StreamWriter = Nothing
         Try
-            Dim writer As StreamWriter = New StreamWriter(filename)
+            writer = New StreamWriter(filename)
             Dim sep As String = ""
 
             ' first write a line with the columns name
@@ -189,6 +191,11 @@ Public Class pnlPartyTrader
             Next
             writer.Close()
         Catch exp As Exception
+            MessageBox.Show("TradEConnect Error: " & exp.Message & ". Error has been logged", "Party Trader Code Panel")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CLordExceptionEvent.LogNoPrompt(exp)
+            ErrorDatabase.LogException(exp)
+        Finally
+            If writer IsNot Nothing Then writer.Close()
         End Try
     End Sub
 
@@ -334,7 +341,6 @@ Public Class pnlPartyTrader
             ' way a user click on that header would order it.
             Dim myArgs As ColumnClickEventArgs = New ColumnClickEventArgs(0)
             lvList_ColumnClick(Me.lvList, myArgs)
-            ' Hidden only on success. If the load throws, the bar stays visible.
             Me.mobjProgressBar.Visible = False
 
             Me.lvList.Focus()
@@ -342,6 +348,7 @@ Public Class pnlPartyTrader
             PaneCaption2.Caption = "UEN Party/Trader Profile |                                                                                            Total Record Found : " & mobjPartyTraderMgr.Count
 
         Catch exp As Exception
+            Me.mobjProgressBar.Visible = False
             MessageBox.Show("TradEConnect Error: " & exp.Message & ". Error has been logged", "Party Trader Code Panel")
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CLordExceptionEvent.LogNoPrompt(exp)
             ErrorDatabase.LogException(exp)
@@ -359,9 +366,7 @@ Public Class pnlPartyTrader
     ''' </summary>
     Public Sub LoadUENPartyTraderXML()
         Dim strXML As New StringBuilder
-        ' The dateTime attribute joins year, month, day, hour and minute with no zero padding, so
-        ' different times can give the same text. For example, month 1 day 12 and month 11 day 2
-        ' both give "112".
+        ' The dateTime attribute is year, month, day, hour and minute, each part zero-padded.
         strXML.Append("<?xml version=" & Chr(34) & "1.0" & _
             Chr(34) & " encoding=" & Chr(34) & "UTF-8" & Chr(34) & "?>" & _
             "<NewTradenetDeclaration xmlns=" & Chr(34) & "urn:crimsonlogic:tn:schema:xsd:NewTradenetDeclaration" & Chr(34) & _
@@ -372,8 +377,7 @@ Public Class pnlPartyTrader
             " xmlns:out=" & Chr(34) & "urn:crimsonlogic:tn:schema:xsd:OutwardDeclaration" & Chr(34) & _
             " xmlns:tnp=" & Chr(34) & "urn:crimsonlogic:tn:schema:xsd:TranshipmentMovement" & Chr(34) & _
             " xmlns:coo=" & Chr(34) & "urn:crimsonlogic:tn:schema:xsd:CertificateOfOrigin" & Chr(34) & _
-            " dateTime=" & Chr(34) & Date.Now.Year & Date.Now.Month & Date.Now.Day & _
-            Date.Now.Hour & Date.Now.Minute & Chr(34) & _
+            " dateTime=" & Chr(34) & Date.Now.ToString("yyyyMMddHHmm", System.Globalization.CultureInfo.InvariantCulture) & Chr(34) & _
             " instanceIdentifier=" & Chr(34) & 0 & Chr(34) & ">")
         ' All records sit inside InboundMessage. The closing tags are appended after the Try
         ' block, so they are written even when the loop stops part-way.
@@ -443,9 +447,8 @@ Public Class pnlPartyTrader
                 lvItems(iTmp).Tag = objPartyTrader.InhouseShortCode
                 lvItems(iTmp).SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.CompanyCRNumber))
 
-                ' Written as stored. Only company names, addresses and contact person names go
-                ' through the entity replacements below.
-                strXML.Append("<cbc:CompanyCRNumber>" & objPartyTrader.CompanyCRNumber & "</cbc:CompanyCRNumber>")
+                ' Written untrimmed, with XML special characters escaped.
+                strXML.Append("<cbc:CompanyCRNumber>" & System.Security.SecurityElement.Escape(objPartyTrader.CompanyCRNumber) & "</cbc:CompanyCRNumber>")
 
                 lvItems(iTmp).SubItems.Insert(2, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.CompanyName1))
 
@@ -557,9 +560,9 @@ Public Class pnlPartyTrader
                 lvItems(iTmp).SubItems.Insert(21, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.SupplierManufacturerCode))
                 lvItems(iTmp).SubItems.Insert(22, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.ContactPersonTitle))
 
-                ' Title, nationality, IC number, phone, fax, mailbox and email are written as
-                ' stored, without entity replacement.
-                strXML.Append("<cbc:ContactPersonTitle>" & objPartyTrader.ContactPersonTitle & "</cbc:ContactPersonTitle>")
+                ' Title, nationality, IC number, phone, fax, mailbox and email are written
+                ' untrimmed, with XML special characters escaped.
+                strXML.Append("<cbc:ContactPersonTitle>" & System.Security.SecurityElement.Escape(objPartyTrader.ContactPersonTitle) & "</cbc:ContactPersonTitle>")
 
                 lvItems(iTmp).SubItems.Insert(23, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.ContactPersonName1))
 
@@ -604,25 +607,25 @@ Public Class pnlPartyTrader
                 End If
                 lvItems(iTmp).SubItems.Insert(26, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.ContactPersonNationality))
 
-                strXML.Append("<cbc:ContactPersonNationality>" & objPartyTrader.ContactPersonNationality & "</cbc:ContactPersonNationality>")
+                strXML.Append("<cbc:ContactPersonNationality>" & System.Security.SecurityElement.Escape(objPartyTrader.ContactPersonNationality) & "</cbc:ContactPersonNationality>")
                 lvItems(iTmp).SubItems.Insert(27, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.ContactPersonICNumber))
 
-                strXML.Append("<cbc:ContactPersonICNumber>" & objPartyTrader.ContactPersonICNumber & "</cbc:ContactPersonICNumber>")
+                strXML.Append("<cbc:ContactPersonICNumber>" & System.Security.SecurityElement.Escape(objPartyTrader.ContactPersonICNumber) & "</cbc:ContactPersonICNumber>")
                 lvItems(iTmp).SubItems.Insert(28, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.ContactPersonTelephoneNumber))
 
-                strXML.Append("<cbc:ContactPersonTelephoneNumber>" & objPartyTrader.ContactPersonTelephoneNumber & "</cbc:ContactPersonTelephoneNumber>")
+                strXML.Append("<cbc:ContactPersonTelephoneNumber>" & System.Security.SecurityElement.Escape(objPartyTrader.ContactPersonTelephoneNumber) & "</cbc:ContactPersonTelephoneNumber>")
                 lvItems(iTmp).SubItems.Insert(29, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.ContactPersonHandphoneNumber))
 
-                strXML.Append("<cbc:ContactPersonHandphoneNumber>" & objPartyTrader.ContactPersonHandphoneNumber & "</cbc:ContactPersonHandphoneNumber>")
+                strXML.Append("<cbc:ContactPersonHandphoneNumber>" & System.Security.SecurityElement.Escape(objPartyTrader.ContactPersonHandphoneNumber) & "</cbc:ContactPersonHandphoneNumber>")
                 lvItems(iTmp).SubItems.Insert(30, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.ContactPersonFaxNumber))
 
-                strXML.Append("<cbc:ContactPersonFaxNumber>" & objPartyTrader.ContactPersonFaxNumber & "</cbc:ContactPersonFaxNumber>")
+                strXML.Append("<cbc:ContactPersonFaxNumber>" & System.Security.SecurityElement.Escape(objPartyTrader.ContactPersonFaxNumber) & "</cbc:ContactPersonFaxNumber>")
                 lvItems(iTmp).SubItems.Insert(31, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.ContactPersonMailbox))
 
-                strXML.Append("<cbc:ContactPersonMailbox>" & objPartyTrader.ContactPersonMailbox & "</cbc:ContactPersonMailbox>")
+                strXML.Append("<cbc:ContactPersonMailbox>" & System.Security.SecurityElement.Escape(objPartyTrader.ContactPersonMailbox) & "</cbc:ContactPersonMailbox>")
                 lvItems(iTmp).SubItems.Insert(32, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.ContactPersonEmail))
 
-                strXML.Append("<cbc:ContactPersonEmail>" & objPartyTrader.ContactPersonEmail & "</cbc:ContactPersonEmail>")
+                strXML.Append("<cbc:ContactPersonEmail>" & System.Security.SecurityElement.Escape(objPartyTrader.ContactPersonEmail) & "</cbc:ContactPersonEmail>")
                 lvItems(iTmp).SubItems.Insert(33, New ListViewItem.ListViewSubItem(Nothing, objPartyTrader.Remarks))
 
 
@@ -765,7 +768,8 @@ Public Class pnlPartyTrader
     ''' <summary>
     ''' Applies a profile change to the manager and the list. Add registers the record and appends a
     ''' row. Update rewrites columns 1 to 33 of the first row whose Tag matches InhouseShortCode;
-    ''' column 0 is left as it was. Any exception sets mbolItemExisted and skips the caption update.
+    ''' column 0 is left as it was. Any exception sets mbolItemExisted, is shown and logged, and
+    ''' skips the caption update.
     ''' </summary>
     Public Sub ObjectHasChange(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs)
         Try
@@ -865,6 +869,9 @@ Public Class pnlPartyTrader
             PaneCaption2.Caption = "UEN Party/Trader Profile |                                                                                            Total Record Found : " & mobjPartyTraderMgr.Count
         Catch exp As Exception
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & exp.Message & ". Error has been logged", "Party Trader Code Panel")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CLordExceptionEvent.LogNoPrompt(exp)
+            ErrorDatabase.LogException(exp)
         End Try
     End Sub
 
