@@ -148,6 +148,10 @@ Public Class pnlPermitApprovalCode
       PaneCaption2.Caption = "Permit Approval Code |                                                                                                   " & _
                                                       "Total Record Found : " & mobjPermitApprovalCodeMgr.Count
     Catch exErr As Exception
+      mobjProgressBar.Visible = False
+      MessageBox.Show("TradEConnect Error: " & exErr.Message & ". Error has been logged", "Permit Approval Code Panel")
+      If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(exErr)
+      TradEConnectDC.ErrorDatabase.LogException(exErr)
     Finally
     End Try
   End Sub
@@ -183,8 +187,11 @@ Public Class pnlPermitApprovalCode
       PaneCaption2.Caption = "Permit Approval Code |                                                                                                   " & _
                                                       "Total Record Found : " & mobjPermitApprovalCodeMgr.Count
     Catch exErr As Exception
-      ' A failure here sets the flag and shows no message.
+      ' A failure here sets the flag, shows a message and logs the error.
       mbolItemExisted = True
+      MessageBox.Show("TradEConnect Error: " & exErr.Message & ". Error has been logged", "Permit Approval Code Panel")
+      If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(exErr)
+      TradEConnectDC.ErrorDatabase.LogException(exErr)
     End Try
   End Sub
   Private Sub mfrmPermitApprovalCode_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles mfrmPermitApprovalCode.Closed
