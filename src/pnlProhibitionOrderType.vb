@@ -195,6 +195,7 @@ Public Class pnlProhibitionOrderType
             PaneCaption2.Caption = "Prohibition Order Type |                                                                                                   " & _
                 "Total Record Found : " & mobjProhibitionOrderTypeMgr.Count
         Catch objException As Exception
+            mobjProgressBar.Visible = False
             MessageBox.Show("TradEConnect Error: " & objException.Message & ". Error has been logged", "Prohibition Order Type Panel")
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CLord.Utilities.CLordExceptionEvent.LogNoPrompt(objException)
@@ -231,8 +232,13 @@ Public Class pnlProhibitionOrderType
 
             End With
         Catch ex As Exception
-            ' Any failure here only sets the flag. No message is shown and nothing is logged.
+            ' Any failure here sets the flag and is reported and logged like the other handlers.
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Prohibition Order Type Panel")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
+                CLord.Utilities.CLordExceptionEvent.LogNoPrompt(ex)
+            End If
+            TradEConnectDC.ErrorDatabase.LogException(ex)
         End Try
     End Sub
 
