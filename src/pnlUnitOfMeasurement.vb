@@ -181,6 +181,7 @@ Public Class pnlUnitOfMeasurement
             PaneCaption2.Caption = "Unit of Measurement Code |                                                                                                   Total Record Found : " & mobjUnitOfMeasurementMgr.Count
 
         Catch ex As Exception
+            Me.mobjProgressBar.Visible = False
             MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Unit of Measurement Code Panel")
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
@@ -197,7 +198,7 @@ Public Class pnlUnitOfMeasurement
             Select Case e.Change
                 Case ChangedEventArgs.eChange.Added
                     ' The manager is updated before the row is added. If Add throws, no row is
-                    ' added and the catch only sets mbolItemExisted.
+                    ' added and the catch sets mbolItemExisted and reports the error.
                     Me.mobjUnitOfMeasurementMgr.Add(mobjUOM)
 
                     Dim mlstFormItem As ListViewItem
@@ -220,9 +221,14 @@ Public Class pnlUnitOfMeasurement
             PaneCaption2.Caption = "Unit of Measurement Code |                                                                                                   Total Record Found : " & mobjUnitOfMeasurementMgr.Count
 
         Catch ex As Exception
-            ' Any exception here, including a failed cast of sender, is swallowed with no message.
-            ' It only sets this flag.
+            ' Any exception here, including a failed cast of sender, is shown and logged.
+            ' It also sets this flag.
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Unit of Measurement Code Panel")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
+                CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
+            End If
+            Call ErrorDatabase.LogException(ex)
         End Try
     End Sub
 
