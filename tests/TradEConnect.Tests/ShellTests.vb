@@ -68,6 +68,16 @@ Public Class ShellTests
             Assert.Equal(DialogResult.None, frm.DialogResult)
             Assert.Equal(1, Member(frm, "intIncorrectPasswordCount"))
             Assert.Equal(intBefore + 1, AuditCount("UserID", "ADMIN", "TradeConnect Login"))
+            ' In a terminal-server session the password is checked all the same.
+            AppPublicVariables.pbolIsTS = True
+            Try
+                TypeLogin(frm, "ADMIN", "wrong")
+                AnsweringDialogs(frm, "Authenticate")
+            Finally
+                AppPublicVariables.pbolIsTS = False
+            End Try
+            Assert.Equal(DialogResult.None, frm.DialogResult)
+            Assert.Equal(2, Member(frm, "intIncorrectPasswordCount"))
 
             TypeLogin(frm, "ADMIN", "ADMIN")
             Assert.Equal(0, AnsweringDialogs(frm, "Authenticate"))
