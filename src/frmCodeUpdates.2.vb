@@ -309,7 +309,7 @@ StartLoop:
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "AllHSCode.xls")
             conversion = FormatFileSize(fi.Length)
-            If Not conversion.ToString = "0" Then
+            If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
                     Exit Sub
@@ -327,7 +327,7 @@ StartLoop:
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "AllProductCode.xls")
             conversion = FormatFileSize(fi.Length)
-            If Not conversion.ToString = "0" Then
+            If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
                     Exit Sub
@@ -345,7 +345,7 @@ StartLoop:
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "CountryPortCode.xls")
             conversion = FormatFileSize(fi.Length)
-            If Not conversion.ToString = "0" Then
+            If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
                     Exit Sub
@@ -363,7 +363,7 @@ StartLoop:
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "CustomsProcedureCode.xls")
             conversion = FormatFileSize(fi.Length)
-            If Not conversion.ToString = "0" Then
+            If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
                     Exit Sub
@@ -381,7 +381,7 @@ StartLoop:
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "CountryPortCode.xls")
             conversion = FormatFileSize(fi.Length)
-            If Not conversion.ToString = "0" Then
+            If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
                     Exit Sub
@@ -399,7 +399,7 @@ StartLoop:
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "SGPlaceCode.xls")
             conversion = FormatFileSize(fi.Length)
-            If Not conversion.ToString = "0" Then
+            If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
                     Exit Sub
@@ -461,7 +461,7 @@ StartLoop:
             If LocalTable.Columns.Contains("Product Code") = True And LocalTable.Columns.Contains("Product Description") = True And LocalTable.Columns.Contains("ReferenceId") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
                 conversion = FormatFileSize(lfi.Length)
-                If conversion.ToString = "0" Then
+                If lfi.Length = 0 Then
                     strCheck.Source = "Error at fn_VerifyExcelDataFile, Details: CASCProductCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(strCheck)
@@ -475,7 +475,7 @@ StartLoop:
             ElseIf LocalTable.Columns.Contains("Country Code") = True And LocalTable.Columns.Contains("Country Description") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
                 conversion2 = FormatFileSize(lfi.Length)
-                If conversion2.ToString = "0" Then
+                If lfi.Length = 0 Then
                     strCheck.Source = "Error at fn_VerifyExcelDataFile, Details: CountryCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(strCheck)
@@ -487,7 +487,7 @@ StartLoop:
             ElseIf LocalTable.Columns.Contains("Port Code") = True And LocalTable.Columns.Contains("Port Description") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
                 conversion2 = FormatFileSize(lfi.Length)
-                If conversion2.ToString = "0" Then
+                If lfi.Length = 0 Then
                     strCheck.Source = "Error at fn_VerifyExcelDataFile, Details: PortCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(strCheck)
@@ -501,7 +501,7 @@ StartLoop:
             If LocalTable.Columns.Contains("HS Code") = True And LocalTable.Columns.Contains("ReferenceId") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
                 conversion = FormatFileSize(lfi.Length)
-                If conversion.ToString = "0" Then
+                If lfi.Length = 0 Then
                     strCheck.Source = "Error at fn_VerifyExcelDataFile, Details: HSCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(strCheck)
@@ -555,7 +555,7 @@ StartLoop:
             If LocalTable.Columns.Contains("Inhouse_Short_Code") = True And LocalTable.Columns.Contains("CASC_Product_Code") = True And LocalTable.Columns.Contains("ReferenceID") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
                 conversion = FormatFileSize(lfi.Length)
-                If conversion.ToString = "0" Then
+                If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, CASCProductCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(strCheck)
@@ -569,7 +569,7 @@ StartLoop:
             ElseIf LocalTable.Columns.Contains("Country_Code") = True And LocalTable.Columns.Contains("Country_Name") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
                 conversion2 = FormatFileSize(lfi.Length)
-                If conversion2.ToString = "0" Then
+                If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, Details: CountryCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(strCheck)
@@ -581,7 +581,7 @@ StartLoop:
             ElseIf LocalTable.Columns.Contains("Port_Code") = True And LocalTable.Columns.Contains("Port_Name") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
                 conversion2 = FormatFileSize(lfi.Length)
-                If conversion2.ToString = "0" Then
+                If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, Details: PortCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(strCheck)
@@ -593,7 +593,7 @@ StartLoop:
             ElseIf LocalTable.Columns.Contains("Inhouse_Short_Code") = True And LocalTable.Columns.Contains("AdditionalProcedureCode") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
                 conversion2 = FormatFileSize(lfi.Length)
-                If conversion2.ToString = "0" Then
+                If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, Details: AdditionalProcedureCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(strCheck)
@@ -605,7 +605,7 @@ StartLoop:
             ElseIf LocalTable.Columns.Contains("Inhouse_Short_Code") = True And LocalTable.Columns.Contains("Place_Code") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
                 conversion2 = FormatFileSize(lfi.Length)
-                If conversion2.ToString = "0" Then
+                If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, Details: PlaceCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(strCheck)
@@ -617,7 +617,7 @@ StartLoop:
             ElseIf LocalTable.Columns.Contains("Inhouse_Short_Code") = True And LocalTable.Columns.Contains("HS_Code") = True And LocalTable.Columns.Contains("ReferenceID") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
                 conversion = FormatFileSize(lfi.Length)
-                If conversion.ToString = "0" Then
+                If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, Details: HSCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(strCheck)
