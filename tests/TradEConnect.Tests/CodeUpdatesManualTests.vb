@@ -98,4 +98,63 @@ Public Class CodeUpdatesManualTests
         Assert.Equal("Qland UPD 2", Convert.ToString(DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code WHERE Country_Code = 'Q2'")).Trim)
         Assert.Equal(0, CInt(DBHelper.ExecuteScalar("SELECT COUNT(*) FROM ttec_country_code WHERE Country_Code = 'Q3'")))
     End Sub
+
+    ''' <summary>A code sheet of the stand-in web host, read as the update reads it.</summary>
+    Private Shared Function SheetOf(ByVal strName As String) As DataTable
+        Dim dtSheet As DataTable = Nothing
+        CalnoRixExcelUtilities.fn_DirectFetchExcelFile(CodeUpdatesTests.CodesFile(strName), "Sheet 1", dtSheet)
+        Return dtSheet
+    End Function
+
+    ''' <summary>Applies the sheet's rows to the named code table, as the update worker does.</summary>
+    Private Shared Function PerformOperation(ByVal strTable As String, ByVal dtSheet As DataTable) As Boolean
+        Using frm As New frmCodeUpdates
+            Return CBool(GetType(frmCodeUpdates).GetMethod("fn_PerformExecuteOperation", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {strTable, dtSheet}))
+        End Using
+    End Function
+
+    ''' <summary>Blank date cells mean no date: the rows that carry them are applied like the others.</summary>
+    <Theory>
+    <InlineData("AllProductCode.xls", "CASCProductCode", "ttec_casc_product_code_link_hs", "Inhouse_Short_Code,CASC_Product_Code", "T9000001,QCASC01", "Description_1", "CASC item")>
+    <InlineData("CountryPortCode.xls", "CountryCode", "ttec_country_code", "Country_Code", "Q1", "Country_Name", "Qland")>
+    <InlineData("HSCode.xls", "HSCode", "ttec_harmonise_system_code", "Inhouse_Short_Code", "T9000001", "Description_1", "HS item")>
+    <InlineData("SGPlaceCode.xls", "SGPlaceCode", "ttec_singapore_place_code", "Inhouse_Short_Code,Place_Code", "T9000001,QP001", "Place_Description", "Place")>
+    Public Sub RowsWithBlankDatesAreApplied(ByVal strFile As String, ByVal strCodeTable As String, ByVal strTable As String, ByVal strKeyColumns As String, ByVal strKeys As String, ByVal strTextColumn As String, ByVal strText As String)
+        DBHelper.EnsureDatabase()
+        Dim strWhere As String = KeyWhere(strKeyColumns)
+        DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & strWhere, strKeys.Split(","c))
+        TradEConnectUC.CountryMgr.GetInstanceRefresh()
+        TradEConnectUC.CASCProductLinkHSMgr.GetInstanceRefresh()
+        TradEConnectUC.HarmoniseSystemCodeMgr.GetInstanceRefresh()
+        TradEConnectUC.SingaporePlaceMgr.GetInstanceRefresh()
+        Dim dtSheet As DataTable = SheetOf(strFile)
+        For Each objRow As DataRow In dtSheet.Rows
+            For Each strDate As String In {"ReleaseDate", "PreviousReleaseDate", "EffectiveDate", "ExpiryDate"}
+                objRow(strDate) = DBNull.Value
+            Next
+        Next
+
+        Assert.True(PerformOperation(strCodeTable, dtSheet))
+
+        Assert.Equal(strText & " ADD 1", Convert.ToString(DBHelper.ExecuteScalar("SELECT " & strTextColumn & " FROM " & strTable & strWhere, strKeys.Split(","c))).Trim)
+    End Sub
+
+    ''' <summary>An ADD row that cannot be applied (a blank rate) leaves the record it was to replace.</summary>
+    <Fact>
+    Public Sub FailedAdditionKeepsTheRecordItWouldReplace()
+        DBHelper.EnsureDatabase()
+        DBHelper.ExecuteNonQuery("DELETE FROM ttec_harmonise_system_code WHERE Inhouse_Short_Code = 'T9000001'")
+        DBHelper.ExecuteNonQuery("INSERT INTO ttec_harmonise_system_code (Inhouse_Short_Code, HS_Code, Description_1) VALUES ('T9000001', 'old', 'old')")
+        TradEConnectUC.HarmoniseSystemCodeMgr.GetInstanceRefresh()
+        Dim dtSheet As DataTable = SheetOf("HSCode.xls")
+        For Each objRow As DataRow In dtSheet.Rows
+            If Convert.ToString(objRow("OperationCode")).Trim = "ADD" Then
+                objRow("Duty_Rate_1_Full") = DBNull.Value
+            End If
+        Next
+
+        Assert.False(PerformOperation("HSCode", dtSheet))
+
+        Assert.Equal("old", Convert.ToString(DBHelper.ExecuteScalar("SELECT Description_1 FROM ttec_harmonise_system_code WHERE Inhouse_Short_Code = 'T9000001'")).Trim)
+    End Sub
 End Class
