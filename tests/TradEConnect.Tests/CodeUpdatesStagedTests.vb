@@ -93,4 +93,23 @@ Public Class CodeUpdatesStagedTests
             DBHelper.ExecuteNonQuery("DELETE FROM " & strTable & "_temp" & strWhere, KeyValues(intTable, 4))
         Next
     End Sub
+
+    <Fact>
+    Public Sub DueRowWithoutDatesIsAppliedAndALaterOneForTheSameCodeWaits()
+        DBHelper.EnsureDatabase()
+        DBHelper.ExecuteNonQuery("DELETE FROM ttec_country_code WHERE Country_Code = @p0", "RL")
+        DBHelper.ExecuteNonQuery("DELETE FROM ttec_country_code_temp WHERE Country_Code = @p0", "RL")
+        Dim strColumns As New List(Of String)({"Country_Code", "Country_Name", "OperationCode", "ReferenceID", "EffectiveDate", "ExpiryDate"})
+        Insert("ttec_country_code_temp", strColumns, New List(Of Object)({"RL", "Staged now", "ADD", "RL1", Today.AddDays(-1), Nothing}))
+        Insert("ttec_country_code_temp", strColumns, New List(Of Object)({"RL", "Staged later", "ADD", "RL2", Today.AddDays(2), #12/31/9999#}))
+        TradEConnectUC.CountryMgr.GetInstanceRefresh()
+
+        Using frm As New frmMain, objGuard As New HungDialogEnd
+            GetType(frmMain).GetMethod("PerformCuscomUpdateTrxn", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+        End Using
+
+        Assert.Equal("Staged now", Convert.ToString(DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code WHERE Country_Code = @p0", "RL")).Trim)
+        Assert.Equal("Staged later", Convert.ToString(DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code_temp WHERE Country_Code = @p0", "RL")).Trim)
+        DBHelper.ExecuteNonQuery("DELETE FROM ttec_country_code_temp WHERE Country_Code = @p0", "RL")
+    End Sub
 End Class
