@@ -140,6 +140,30 @@ Public Class ShellTests
         Assert.Equal(1, AuditCount("UserID", strUserID, "Country"))
     End Sub
 
+    ''' <summary>The user at the dialogs a job opens: notes each one's title, and closes it.</summary>
+    Private Class TitleAnswer
+        Inherits DialogAnswer
+
+        Public Titles As New List(Of String)
+
+        Protected Overrides Sub Answer(ByVal frmOpen As Form)
+            Titles.Add(frmOpen.Text)
+            MyBase.Answer(frmOpen)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub ANewDeclarationFromTheMenuTellsAUserWithNoSequenceRangeWhyItDoesNotOpen()
+        AppPublicVariables.pstrAccountType = "Admin"
+        Using frm As New frmMain, objAnswer As New TitleAnswer
+            ' The logged-in account has no sequence number range.
+            frm.GetType().GetField("mobjAccount", FLAGS).SetValue(frm, New TradEConnectUC.Account("NORANGE"))
+            CallPrivate(frm, "LoadMenus")
+            MenuItemOf(frm.Menu.MenuItems, "&IPTDEC - In Payment Declaration").PerformClick()
+            Assert.Contains("IPTDEC", objAnswer.Titles)
+        End Using
+    End Sub
+
     Private mbolEventLogCleared As Boolean
 
     Private Sub EventLogCleared(ByVal sender As Object, ByVal e As EventArgs)
