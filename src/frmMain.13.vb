@@ -579,7 +579,7 @@ Partial Public Class frmMain
                         '' End 4.1.3.5
                         .ExecuteNonQuery()
                     End With
-                    System.IO.File.Create(CalnoRixRegReader.getSystemDirectory() & strGSTRateUpdateFile)
+                    System.IO.File.Create(CalnoRixRegReader.getSystemDirectory() & strGSTRateUpdateFile).Close()
                 Catch ex As Exception
                 Finally
                     ocnnSQLServer.Close()
@@ -601,7 +601,7 @@ Partial Public Class frmMain
                         '' End 4.1.3.5
                         .ExecuteNonQuery()
                     End With
-                    System.IO.File.Create(CalnoRixRegReader.getSystemDirectory() & strGSTRateUpdateFile)
+                    System.IO.File.Create(CalnoRixRegReader.getSystemDirectory() & strGSTRateUpdateFile).Close()
                 Finally
                     ocnnSQLLite.Close()
                     ocnnSQLLite.Dispose()
