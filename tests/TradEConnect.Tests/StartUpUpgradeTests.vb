@@ -65,4 +65,27 @@ Public Class StartUpUpgradeTests
             File.WriteAllText(strConfig, strSettings)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub CutOverWithATableMissingSwitchesNoTableAndLeavesNoMarker()
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "tecupgrade" & Guid.NewGuid().ToString("N"))
+        Dim strSystem As String = Path.Combine(strDir, "System") & Path.DirectorySeparatorChar
+        Dim strConfig As String = Path.Combine(CalnoRixRegReader.ProgramDirectory(), "TradEConnect.exe.config")
+        Dim strSettings As String = File.ReadAllText(strConfig)
+        Directory.CreateDirectory(strSystem)
+        File.WriteAllText(strConfig, strSettings.Replace("""System\""", """" & strSystem & """").Replace("""Database\""", """" & strDir & "/Database/"""))
+        Try
+            DBHelper.EnsureDatabase()
+            DBHelper.ExecuteNonQuery("INSERT INTO ttec_harmonise_system_code (Inhouse_Short_Code, HS_Code) VALUES ('T7000001', '99')")
+            ' The AHTN2022 HS table is there but the CASC one is missing, so the last rename fails.
+            DBHelper.ExecuteNonQuery("CREATE TABLE ttec_harmonise_system_code_ahtn2022 AS SELECT * FROM ttec_harmonise_system_code WHERE 0")
+            Using frm As New frmMain
+                Assert.False(CBool(GetType(frmMain).GetMethod("AlterAHTN2022Tables", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)))
+            End Using
+            Assert.False(File.Exists(strSystem & "AHTN2022BigBangCutOver.txt"))
+            Assert.Equal("T7000001", DBHelper.ExecuteScalar("SELECT Inhouse_Short_Code FROM ttec_harmonise_system_code"))
+        Finally
+            File.WriteAllText(strConfig, strSettings)
+        End Try
+    End Sub
 End Class
