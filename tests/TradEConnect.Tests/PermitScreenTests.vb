@@ -173,6 +173,20 @@ Public Class PermitScreenTests
     End Sub
 
     <Fact>
+    Public Sub TheHomePanelDrawsNoJobNumberPastTheEndOfItsRange()
+        Dim strCR As String = NewAccount()
+        AppPublicVariables.pstrUserID = strCR
+        AppPublicVariables.pstrMailboxID = "MB" & strCR
+        DBHelper.ExecuteNonQuery("UPDATE ttec_sequence_number SET Permit_Sequence_Date = @p0, Permit_Sequence = 500 WHERE Company_CR_Number = @p1", Date.Today, strCR)
+        Using pnlHome As New pnlMain, objAnswer As New SaveAnswer("")
+            GetType(pnlMain).GetMethod("IPTDEC_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pnlHome, {Nothing, EventArgs.Empty})
+        End Using
+
+        Assert.Equal(0L, DBHelper.ExecuteScalar("SELECT COUNT(*) FROM ttec_ted_trade_net_message WHERE CR_Number = @p0", strCR))
+        Assert.Equal(500L, DBHelper.ExecuteScalar("SELECT Permit_Sequence FROM ttec_sequence_number WHERE Company_CR_Number = @p0", strCR))
+    End Sub
+
+    <Fact>
     Public Sub ExplorersListTheirOwnTypesForTheUserOrMailbox()
         Dim strCR As String = NewAccount()
         AddUser(strCR, strCR & "B")
