@@ -192,6 +192,25 @@ Public Class CodePanelTests
     End Sub
 
     <Fact>
+    Public Sub ReportViewerShowsThePartyProfileWithAnAmpersandInItsContactFields()
+        Dim strCode As String = NewCode()
+        Dim objParty As New TradEConnectUC.UENPartyTrader
+        objParty.InhouseShortCode = strCode
+        objParty.CompanyCRNumber = "CR" & strCode
+        objParty.ContactPersonTitle = "Mr & Mrs"
+        objParty.ContactPersonEmail = "sales&export@example.com"
+        objParty.Save()
+        Using pnlParty As New PnlPartyTraderUEN
+            Dim strTitle As String = ""
+            pnlParty.LoadTitle(strTitle)
+            pnlParty.LoadCRPartyTraderXML()
+            Using frmViewer As New CalnoRix.Windows.Control.Base.frmReportViewer("Party", False)
+                Assert.Equal("Mr & Mrs", ReportRow(frmViewer, "CompanyCRNumber", "CR" & strCode)("ContactPersonTitle"))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeleteOldExchangeRatesRemovesOnlyThoseOlderThanThirtyDays()
         Dim strCurrency As String = NewCode().Substring(1, 3)
         DBHelper.ExecuteNonQuery("INSERT INTO ttec_currency_exchange_rate_old (Currency_Code, Exchange_Rate, Time_Stamp) VALUES (@p0, 1, @p1), (@p0, 2, @p2)", _
