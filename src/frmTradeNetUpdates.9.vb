@@ -10,6 +10,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
     ''' <summary>
     ''' Applies each staged port code change effective before mdteDateTo to the local list, one row
     ''' at a time, and removes each from TTEC_INTERNATIONAL_PORT_CODE_TEMP once it has been applied.
+    ''' Returns False when the staging rows could not be read.
     ''' </summary>
     Private Function PerformUpdateInternationalPort(ByVal mdteDateFrom As Date, ByVal mdteDateTo As Date) As Boolean
 
@@ -30,7 +31,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         ' CommandTimeout is in seconds, so 120 allows two minutes for the read.
                         .CommandTimeout = 120
                         .CommandText = "SELECT * FROM TTEC_INTERNATIONAL_PORT_CODE_TEMP " & _
-                                       " WHERE EffectiveDate < @EffectiveDate"
+                                       " WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
 
                         ' The comparison is strict, so a row effective exactly at mdteDateTo waits
                         ' for a later run.
@@ -38,9 +39,6 @@ Partial Public NotInheritable Class frmTradeNetUpdates
 
                     End With
                     da.Fill(ds)
-                    conn.Close()
-                    da.Dispose()
-                    cmd.Dispose()
 
                 Catch ex As Exception
                     ' Load errors are logged only when the user is a Windows administrator.
@@ -48,6 +46,10 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRixExceptionEvent.LogNoPrompt(ex)
                     End If
+                Finally
+                    conn.Close()
+                    da.Dispose()
+                    cmd.Dispose()
                 End Try
             Case "SQLite"
                 Dim constr As String = CalnoRixRegReader.getConnString(dataStorageType, "")
@@ -60,28 +62,29 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         .Connection = conn
                         .CommandTimeout = 120
                         .CommandText = "SELECT * FROM TTEC_INTERNATIONAL_PORT_CODE_TEMP " & _
-                                           "WHERE EffectiveDate < @EffectiveDate"
+                                           "WHERE EffectiveDate < @EffectiveDate ORDER BY EffectiveDate"
 
                         .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
 
                     End With
                     da.Fill(ds)
-                    conn.Close()
-                    da.Dispose()
-                    cmd.Dispose()
 
                 Catch ex As Exception
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                         CalnoRixExceptionEvent.LogNoPrompt(ex)
                     End If
+                Finally
+                    conn.Close()
+                    da.Dispose()
+                    cmd.Dispose()
                 End Try
 
         End Select
 
         If ds.Tables.Count > 0 Then
             If ds.Tables(0).Rows.Count > 0 Then
-                ' Rows run in the order the query returns them, and no ORDER BY fixes it. An ADD
-                ' and a DEL staged for one code may apply in either order.
+                ' Rows run in EffectiveDate order, so an ADD and a DEL staged for one code apply
+                ' in the order they take effect.
                 For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                     Dim InternationalPortEntity As InternationalPort
                     Dim InternationalPortCollectionEntity As InternationalPortMgr = InternationalPortMgr.GetInstance()
@@ -140,7 +143,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                 ' Both DateTime.MinValue and CalnoRixConstant.MinDate are stored
                                 ' as CalnoRixConstant.MinDate, so later code needs to test only
                                 ' that one value for "no date".
-                                If .Item("ReleaseDate") = DateTime.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = DateTime.MinValue OrElse .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
                                     InternationalPortEntity.ReleaseDate = CalnoRixConstant.MinDate
                                 Else
                                     InternationalPortEntity.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
@@ -148,7 +151,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
 
                                 InternationalPortEntity.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim()
 
-                                If .Item("PreviousReleaseDate") = DateTime.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = DateTime.MinValue OrElse .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
                                     InternationalPortEntity.PreviousReleaseDate = CalnoRixConstant.MinDate
                                 Else
                                     InternationalPortEntity.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -162,7 +165,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     InternationalPortEntity.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                 End If
 
-                                If .Item("ExpiryDate") = DateTime.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = DateTime.MinValue OrElse .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
                                     InternationalPortEntity.ExpiryDate = CalnoRixConstant.MinDate
                                 Else
                                     InternationalPortEntity.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -212,7 +215,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
 
                                         InternationalPortEntity.ReleaseNumber = Convert.ToString(.Item("ReleaseNumber"))
 
-                                        If .Item("ReleaseDate") = DateTime.MinValue Or .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("ReleaseDate")) OrElse .Item("ReleaseDate") = DateTime.MinValue OrElse .Item("ReleaseDate") = CalnoRixConstant.MinDate Then
                                             InternationalPortEntity.ReleaseDate = CalnoRixConstant.MinDate
                                         Else
                                             InternationalPortEntity.ReleaseDate = Convert.ToDateTime(.Item("ReleaseDate"))
@@ -220,7 +223,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
 
                                         InternationalPortEntity.PreviousReleaseNumber = Convert.ToString(.Item("PreviousReleaseNumber")).Trim()
 
-                                        If .Item("PreviousReleaseDate") = DateTime.MinValue Or .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("PreviousReleaseDate")) OrElse .Item("PreviousReleaseDate") = DateTime.MinValue OrElse .Item("PreviousReleaseDate") = CalnoRixConstant.MinDate Then
                                             InternationalPortEntity.PreviousReleaseDate = CalnoRixConstant.MinDate
                                         Else
                                             InternationalPortEntity.PreviousReleaseDate = Convert.ToDateTime(.Item("PreviousReleaseDate"))
@@ -234,7 +237,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                             InternationalPortEntity.EffectiveDate = Convert.ToDateTime(.Item("EffectiveDate"))
                                         End If
 
-                                        If .Item("ExpiryDate") = DateTime.MinValue Or .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
+                                        If IsDBNull(.Item("ExpiryDate")) OrElse .Item("ExpiryDate") = DateTime.MinValue OrElse .Item("ExpiryDate") = CalnoRixConstant.MinDate Then
                                             InternationalPortEntity.ExpiryDate = CalnoRixConstant.MinDate
                                         Else
                                             InternationalPortEntity.ExpiryDate = Convert.ToDateTime(.Item("ExpiryDate"))
@@ -261,9 +264,9 @@ Partial Public NotInheritable Class frmTradeNetUpdates
 
                     ' The staging row is removed only after the apply step above returns. An
                     ' exception from Save, Update or Delete escapes the loop and leaves this row
-                    ' and every later one staged. The match is on code and operation only, so it
-                    ' removes every staged row with that pair whatever its EffectiveDate,
-                    ' including rows not yet due.
+                    ' and every later one staged. The match is on code, operation and the read's
+                    ' EffectiveDate cutoff, so staged rows with that pair that are not yet due
+                    ' stay for a later run.
                     Select Case dataStorageType
                         Case "SQLEXPRESS"
                             Dim constr As String = CalnoRixRegReader.getConnString(dataStorageType, "")
@@ -275,22 +278,24 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     .Connection = conn
                                     .CommandTimeout = 120
                                     .CommandText = "DELETE FROM ttec_international_port_code_temp " & _
-                                                   "WHERE Port_Code = @Port_Code and OperationCode = @OperationCode"
+                                                   "WHERE Port_Code = @Port_Code and OperationCode = @OperationCode and EffectiveDate < @EffectiveDate"
 
                                     .Parameters.AddWithValue("@Port_Code", Convert.ToString(ds.Tables(0).Rows(i)("Port_Code")).Trim())
                                     .Parameters.AddWithValue("@OperationCode", Convert.ToString(ds.Tables(0).Rows(i)("OperationCode")).Trim())
+                                    .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
 
                                     .ExecuteNonQuery()
 
                                 End With
-                                conn.Close()
-                                cmd.Dispose()
                             Catch ex As Exception
                                 ' A failed staging delete is logged only for administrators and
                                 ' leaves the row staged, so it is applied again on the next run.
                                 If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                                     CalnoRixExceptionEvent.LogNoPrompt(ex)
                                 End If
+                            Finally
+                                conn.Close()
+                                cmd.Dispose()
                             End Try
                         Case "SQLite"
                             Dim constr As String = CalnoRixRegReader.getConnString(dataStorageType, "")
@@ -302,20 +307,22 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                                     .Connection = conn
                                     .CommandTimeout = 120
                                     .CommandText = "DELETE FROM ttec_international_port_code_temp " & _
-                                                   "WHERE Port_Code = @Port_Code and OperationCode = @OperationCode"
+                                                   "WHERE Port_Code = @Port_Code and OperationCode = @OperationCode and EffectiveDate < @EffectiveDate"
 
                                     .Parameters.AddWithValue("@Port_Code", Convert.ToString(ds.Tables(0).Rows(i)("Port_Code")).Trim())
                                     .Parameters.AddWithValue("@OperationCode", Convert.ToString(ds.Tables(0).Rows(i)("OperationCode")).Trim())
+                                    .Parameters.AddWithValue("@EffectiveDate", mdteDateTo)
 
                                     .ExecuteNonQuery()
 
                                 End With
-                                conn.Close()
-                                cmd.Dispose()
                             Catch ex As Exception
                                 If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                                     CalnoRixExceptionEvent.LogNoPrompt(ex)
                                 End If
+                            Finally
+                                conn.Close()
+                                cmd.Dispose()
                             End Try
                     End Select
 
@@ -327,7 +334,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             End If
         End If
 
-
+        Return ds.Tables.Count > 0
     End Function
 #End Region
 
