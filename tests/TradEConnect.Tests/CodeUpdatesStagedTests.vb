@@ -97,19 +97,27 @@ Public Class CodeUpdatesStagedTests
     <Fact>
     Public Sub DueRowWithoutDatesIsAppliedAndALaterOneForTheSameCodeWaits()
         DBHelper.EnsureDatabase()
-        DBHelper.ExecuteNonQuery("DELETE FROM ttec_country_code WHERE Country_Code = @p0", "RL")
-        DBHelper.ExecuteNonQuery("DELETE FROM ttec_country_code_temp WHERE Country_Code = @p0", "RL")
-        Dim strColumns As New List(Of String)({"Country_Code", "Country_Name", "OperationCode", "ReferenceID", "EffectiveDate", "ExpiryDate"})
-        Insert("ttec_country_code_temp", strColumns, New List(Of Object)({"RL", "Staged now", "ADD", "RL1", Today.AddDays(-1), Nothing}))
-        Insert("ttec_country_code_temp", strColumns, New List(Of Object)({"RL", "Staged later", "ADD", "RL2", Today.AddDays(2), #12/31/9999#}))
+        ' Country and international port: table, code column, name column.
+        Dim arrTables(,) As String = {{"ttec_country_code", "Country_Code", "Country_Name"}, {"ttec_international_port_code", "Port_Code", "Port_Name"}}
+        For intTable As Integer = 0 To arrTables.GetUpperBound(0)
+            DBHelper.ExecuteNonQuery("DELETE FROM " & arrTables(intTable, 0) & " WHERE " & arrTables(intTable, 1) & " = @p0", "RL")
+            DBHelper.ExecuteNonQuery("DELETE FROM " & arrTables(intTable, 0) & "_temp WHERE " & arrTables(intTable, 1) & " = @p0", "RL")
+            Dim strColumns As New List(Of String)({arrTables(intTable, 1), arrTables(intTable, 2), "OperationCode", "ReferenceID", "EffectiveDate", "ExpiryDate"})
+            Insert(arrTables(intTable, 0) & "_temp", strColumns, New List(Of Object)({"RL", "Staged now", "ADD", "RL1", Today.AddDays(-1), Nothing}))
+            Insert(arrTables(intTable, 0) & "_temp", strColumns, New List(Of Object)({"RL", "Staged later", "ADD", "RL2", Today.AddDays(2), #12/31/9999#}))
+        Next
         TradEConnectUC.CountryMgr.GetInstanceRefresh()
+        TradEConnectUC.InternationalPortMgr.GetInstanceRefresh()
 
         Using frm As New frmMain, objGuard As New HungDialogEnd
             GetType(frmMain).GetMethod("PerformCuscomUpdateTrxn", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
         End Using
 
-        Assert.Equal("Staged now", Convert.ToString(DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code WHERE Country_Code = @p0", "RL")).Trim)
-        Assert.Equal("Staged later", Convert.ToString(DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code_temp WHERE Country_Code = @p0", "RL")).Trim)
-        DBHelper.ExecuteNonQuery("DELETE FROM ttec_country_code_temp WHERE Country_Code = @p0", "RL")
+        For intTable As Integer = 0 To arrTables.GetUpperBound(0)
+            Dim strWhere As String = " WHERE " & arrTables(intTable, 1) & " = @p0"
+            Assert.Equal("Staged now", Convert.ToString(DBHelper.ExecuteScalar("SELECT " & arrTables(intTable, 2) & " FROM " & arrTables(intTable, 0) & strWhere, "RL")).Trim)
+            Assert.Equal("Staged later", Convert.ToString(DBHelper.ExecuteScalar("SELECT " & arrTables(intTable, 2) & " FROM " & arrTables(intTable, 0) & "_temp" & strWhere, "RL")).Trim)
+            DBHelper.ExecuteNonQuery("DELETE FROM " & arrTables(intTable, 0) & "_temp" & strWhere, "RL")
+        Next
     End Sub
 End Class
