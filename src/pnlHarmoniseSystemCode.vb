@@ -487,9 +487,12 @@ Public Class pnlHarmoniseSystemCode
             PaneCaption2.Caption = "Harmonise System Code |                                                                                                   Total Record Found : " & mobjHarmoniseSystemCodeMgr.Count
 
         Catch ex As Exception
-            ' Any exception from Add or Update is not shown to the user. It only sets
-            ' mbolItemExisted, and the caption is then left unchanged.
+            ' Any exception from Add or Update is shown and logged, and sets mbolItemExisted.
+            ' The caption is then left unchanged.
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Harmonise System Code")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
+            TradEConnectDC.ErrorDatabase.LogException(ex)
         End Try
 
 
