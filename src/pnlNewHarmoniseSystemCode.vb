@@ -470,9 +470,14 @@ Public Class pnlNewHarmoniseSystemCode
             ' rather than the number of rows in the list.
             Me.PaneCaption2.Caption = "Harmonise System Code | " & Space(99) & " Total Record Found : " & CStr(Me.mobjHarmoniseSystemCodeMgr.Count)
         Catch ex As Exception
-            ' Any exception in this handler is not rethrown or shown. This includes a failed cast
-            ' of sender, a failed Add or a missing subitem. It only sets mbolItemExisted.
+            ' Any exception in this handler is not rethrown; it is shown and logged. This includes
+            ' a failed cast of sender, a failed Add or a missing subitem. It sets mbolItemExisted.
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Harmonise System Code - AHTN2017")
+            If My.User.IsInRole(Microsoft.VisualBasic.ApplicationServices.BuiltInRole.Administrator) Then
+                CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
+            End If
+            TradEConnectDC.ErrorDatabase.LogException(ex)
         End Try
 
 
