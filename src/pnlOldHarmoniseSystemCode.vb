@@ -485,9 +485,14 @@ Public Class pnlOldHarmoniseSystemCode
             End Select
             Me.PaneCaption2.Caption = "Harmonise System Code |                                                                                                   Total Record Found : " & mobjHarmoniseSystemCodeMgr.Count
         Catch ex As Exception
-            ' Any failure, whether a cast, a manager Add or a conversion, only sets this flag. No
-            ' message is shown and the caption is not refreshed.
+            ' Any failure, whether a cast, a manager Add or a conversion, sets this flag, shows a
+            ' message and logs the error. The caption is not refreshed.
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Harmonise System Code - AHTN2017")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
+                CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
+            End If
+            TradEConnectDC.ErrorDatabase.LogException(ex)
         End Try
     End Sub
 
