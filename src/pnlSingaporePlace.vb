@@ -186,6 +186,7 @@ Public Class pnlSingaporePlace
 
             Me.PaneCaption2.Caption = "Singapore Place Code |                                                                                                   Total Record Found : " & Me.mobjSingaporePlaceMgr.Count
         Catch ex As Exception
+            mobjProgressBar.Visible = False
             MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Singapore Place Code Panel")
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
             TradEConnectDC.ErrorDatabase.LogException(ex)
@@ -251,8 +252,11 @@ Public Class pnlSingaporePlace
             End Select
             Me.PaneCaption2.Caption = "Singapore Place Code |                                                                                                   Total Record Found : " & Me.mobjSingaporePlaceMgr.Count
         Catch ex As Exception
-            ' Any failure here is not shown to the user. It only sets mbolItemExisted.
+            ' Any failure here is shown and logged, and sets mbolItemExisted.
             mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Singapore Place Code Panel")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRix.Utilities.CalnoRixExceptionEvent.LogNoPrompt(ex)
+            TradEConnectDC.ErrorDatabase.LogException(ex)
         End Try
     End Sub
 #End Region
