@@ -243,7 +243,7 @@ Public Class pnlTextileCategory
             ' column 0.
             lvList_ColumnClick(lvList, f)
 
-            ' On an exception the catch skips this, so the bar remains shown.
+            ' On an exception the catch skips this and hides the bar itself.
             mobjProgressBar.Visible = False
             lvList.Focus()
 
@@ -252,6 +252,7 @@ Public Class pnlTextileCategory
                     "Total Record Found : " & Me.mobjTextileCategoryMgr.Count
 
         Catch ex As Exception
+            mobjProgressBar.Visible = False
             MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Textile Category Code Panel")
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
                 CLord.Utilities.CLordExceptionEvent.LogNoPrompt(ex)
@@ -264,7 +265,7 @@ Public Class pnlTextileCategory
 
     ''' <summary>
     ''' Handles only Add and Modify; other change kinds leave the list as is. Any exception is
-    ''' swallowed with no message, only mbolItemExisted being set.
+    ''' shown and logged, and mbolItemExisted is set.
     ''' </summary>
     Public Sub ObjectHasChange(ByVal sender As Object, ByVal e As TradEConnectUC.ChangedEventArgs)
         Try
@@ -330,6 +331,11 @@ Public Class pnlTextileCategory
 
         Catch ex As Exception
             Me.mbolItemExisted = True
+            MessageBox.Show("TradEConnect Error: " & ex.Message & ". Error has been logged", "Textile Category Code Panel")
+            If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
+                CLord.Utilities.CLordExceptionEvent.LogNoPrompt(ex)
+            End If
+            TradEConnectDC.ErrorDatabase.LogException(ex)
         End Try
     End Sub
 #End Region
