@@ -43,8 +43,4 @@ Public Module CalnoRixExcelUtilities
         End Using
         Throw New ArgumentException("The sheet '" & vstrSheetName & "' is not in " & vstrFileName & ".")
     End Function
-
-    Public Function FormatFileSize(ByVal Size As Long) As String
-        Return frmCodeUpdates.FormatFileSize(Size)
-    End Function
 End Module

@@ -308,7 +308,6 @@ StartLoop:
                 mstrDatabasePath = Path.GetDirectoryName(mstrImportFilePath) & "\"
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "AllHSCode.xls")
-            conversion = FormatFileSize(fi.Length)
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
@@ -326,7 +325,6 @@ StartLoop:
                 mstrDatabasePath = Path.GetDirectoryName(mstrImportFilePath) & "\"
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "AllProductCode.xls")
-            conversion = FormatFileSize(fi.Length)
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
@@ -344,7 +342,6 @@ StartLoop:
                 mstrDatabasePath = Path.GetDirectoryName(mstrImportFilePath) & "\"
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "CountryPortCode.xls")
-            conversion = FormatFileSize(fi.Length)
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
@@ -362,7 +359,6 @@ StartLoop:
                 mstrDatabasePath = Path.GetDirectoryName(mstrImportFilePath) & "\"
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "CustomsProcedureCode.xls")
-            conversion = FormatFileSize(fi.Length)
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
@@ -380,7 +376,6 @@ StartLoop:
                 mstrDatabasePath = Path.GetDirectoryName(mstrImportFilePath) & "\"
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "CountryPortCode.xls")
-            conversion = FormatFileSize(fi.Length)
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
@@ -398,7 +393,6 @@ StartLoop:
                 mstrDatabasePath = Path.GetDirectoryName(mstrImportFilePath) & "\"
             End If
             fi = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath & "SGPlaceCode.xls")
-            conversion = FormatFileSize(fi.Length)
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
@@ -440,8 +434,6 @@ StartLoop:
         'Accept : File Name
         'Return : Boolean value, true or false
         Dim lfi As System.IO.FileInfo
-        Dim conversion As String
-        Dim conversion2 As String
         Dim ConectionString As String
         Dim MasterConnect As OleDbConnection = Nothing
         Dim MasterAdapter As OleDbDataAdapter
@@ -460,7 +452,6 @@ StartLoop:
             '- Verify if it is the CASCProductCode file
             If LocalTable.Columns.Contains("Product Code") = True And LocalTable.Columns.Contains("Product Description") = True And LocalTable.Columns.Contains("ReferenceId") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
-                conversion = FormatFileSize(lfi.Length)
                 If lfi.Length = 0 Then
                     strCheck.Source = "Error at fn_VerifyExcelDataFile, Details: CASCProductCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -474,7 +465,6 @@ StartLoop:
                 '- Verify if it is the CountryCode file
             ElseIf LocalTable.Columns.Contains("Country Code") = True And LocalTable.Columns.Contains("Country Description") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
-                conversion2 = FormatFileSize(lfi.Length)
                 If lfi.Length = 0 Then
                     strCheck.Source = "Error at fn_VerifyExcelDataFile, Details: CountryCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -486,7 +476,6 @@ StartLoop:
                 End If
             ElseIf LocalTable.Columns.Contains("Port Code") = True And LocalTable.Columns.Contains("Port Description") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
-                conversion2 = FormatFileSize(lfi.Length)
                 If lfi.Length = 0 Then
                     strCheck.Source = "Error at fn_VerifyExcelDataFile, Details: PortCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -500,7 +489,6 @@ StartLoop:
 
             If LocalTable.Columns.Contains("HS Code") = True And LocalTable.Columns.Contains("ReferenceId") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
-                conversion = FormatFileSize(lfi.Length)
                 If lfi.Length = 0 Then
                     strCheck.Source = "Error at fn_VerifyExcelDataFile, Details: HSCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -534,8 +522,6 @@ StartLoop:
         'Accept : File Name
         'Return : Boolean value, true or false
         Dim lfi As System.IO.FileInfo
-        Dim conversion As String
-        Dim conversion2 As String
         Dim ConectionString As String
         Dim MasterConnect As OleDbConnection = Nothing
         Dim MasterAdapter As OleDbDataAdapter
@@ -554,7 +540,6 @@ StartLoop:
             '- Verify if it is the CASCProductCode file
             If LocalTable.Columns.Contains("Inhouse_Short_Code") = True And LocalTable.Columns.Contains("CASC_Product_Code") = True And LocalTable.Columns.Contains("ReferenceID") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
-                conversion = FormatFileSize(lfi.Length)
                 If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, CASCProductCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -568,7 +553,6 @@ StartLoop:
                 '- Verify if it is the CountryCode file
             ElseIf LocalTable.Columns.Contains("Country_Code") = True And LocalTable.Columns.Contains("Country_Name") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
-                conversion2 = FormatFileSize(lfi.Length)
                 If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, Details: CountryCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -580,7 +564,6 @@ StartLoop:
                 End If
             ElseIf LocalTable.Columns.Contains("Port_Code") = True And LocalTable.Columns.Contains("Port_Name") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
-                conversion2 = FormatFileSize(lfi.Length)
                 If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, Details: PortCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -592,7 +575,6 @@ StartLoop:
                 End If
             ElseIf LocalTable.Columns.Contains("Inhouse_Short_Code") = True And LocalTable.Columns.Contains("AdditionalProcedureCode") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
-                conversion2 = FormatFileSize(lfi.Length)
                 If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, Details: AdditionalProcedureCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -604,7 +586,6 @@ StartLoop:
                 End If
             ElseIf LocalTable.Columns.Contains("Inhouse_Short_Code") = True And LocalTable.Columns.Contains("Place_Code") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
-                conversion2 = FormatFileSize(lfi.Length)
                 If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, Details: PlaceCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -616,7 +597,6 @@ StartLoop:
                 End If
             ElseIf LocalTable.Columns.Contains("Inhouse_Short_Code") = True And LocalTable.Columns.Contains("HS_Code") = True And LocalTable.Columns.Contains("ReferenceID") = True Then
                 lfi = My.Computer.FileSystem.GetFileInfo(vstrFileName)
-                conversion = FormatFileSize(lfi.Length)
                 If lfi.Length = 0 Then
                     strCheck.Source = "Error at Verifying Excel Data, Details: HSCode file not valid."
                     If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then

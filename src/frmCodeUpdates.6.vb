@@ -561,7 +561,6 @@ Partial Public Class frmCodeUpdates
         Dim FInfo As FileInfo
         If File.Exists(mstrDatabasePath + "AllProductCode.xls") = True Then
             FInfo = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath + "AllProductCode.xls")
-            Dim strResult As String = FormatFileSize(FInfo.Length)
             If FInfo.Length = 0 Then
             Else
                 btnUpdate.Enabled = False
@@ -581,7 +580,6 @@ Partial Public Class frmCodeUpdates
         End If
         If File.Exists(mstrDatabasePath + "CountryPortCode.xls") = True Then
             FInfo = My.Computer.FileSystem.GetFileInfo(mstrDatabasePath + "CountryPortCode.xls")
-            Dim strResult As String = FormatFileSize(FInfo.Length)
             If FInfo.Length = 0 Then
             Else
                 btnUpdate.Enabled = False

@@ -495,7 +495,6 @@ Partial Public Class frmMain
             If Not System.IO.File.Exists(getSystemDirectory() & "AHTN2022HSCodeUpdate.txt") Then
                 If System.IO.File.Exists(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls") Then
                     Dim FileOne As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls")
-                    Dim FileSize As String = FormatFileSize(FileOne.Length)
                     If FileOne.Length <> 0 Then
                         'get data from excel and check if sheet hs exists
                         '--ttec_harmonise_system_code 3602
@@ -531,7 +530,6 @@ Partial Public Class frmMain
             If Not System.IO.File.Exists(getSystemDirectory() & "AHTN2022CASCProductCodeUpdate.txt") Then
                 If System.IO.File.Exists(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls") Then
                     Dim FileOne As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls")
-                    Dim FileSize As String = FormatFileSize(FileOne.Length)
                     If FileOne.Length <> 0 Then
                         'get data from excel and check if sheet exists
                         fn_DirectFetchExcelFile(getDatabaseDirectory() & "AllCuscomCodes_AHTN2022.xls", "ttec_casc_product_code_link_hs", dtSource)

@@ -245,7 +245,6 @@ Partial Public NotInheritable Class frmTradeNetUpdates
     Private Function VerifyExcelFile(ByVal strFileName As String) As Boolean
         Dim objFileInfo As System.IO.FileInfo
 
-        Dim FileSize As String
         Dim ExceptionEvent As System.Exception = New System.Exception
 
         Dim ExcelDataSet As New DataTable
@@ -275,7 +274,6 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             If ExcelDataSet.Columns.Contains("Inhouse short code") = True And ExcelDataSet.Columns.Contains("CASC Product Code") = True Then
 
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
-                FileSize = FormatFileSize(objFileInfo.Length)
 
                 If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: CASCProductCode file not valid."
@@ -289,7 +287,6 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             ElseIf ExcelDataSet.Columns.Contains("Country Code") = True And ExcelDataSet.Columns.Contains("Country Name") = True Then
 
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
-                FileSize = FormatFileSize(objFileInfo.Length)
 
                 If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: CountryCode file not valid."
@@ -301,7 +298,6 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             ElseIf ExcelDataSet.Columns.Contains("Inhouse Short Code") = True And ExcelDataSet.Columns.Contains("AdditionalProcedureCode") = True Then
 
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
-                FileSize = FormatFileSize(objFileInfo.Length)
 
                 If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: AdditionalProcedureCode file not valid."
@@ -313,7 +309,6 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             ElseIf ExcelDataSet.Columns.Contains("Inhouse Short Code") = True And ExcelDataSet.Columns.Contains("HS Code") = True Then
 
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
-                FileSize = FormatFileSize(objFileInfo.Length)
 
                 If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: HSCode file not valid."
@@ -325,7 +320,6 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             ElseIf ExcelDataSet.Columns.Contains("Port Code") = True And ExcelDataSet.Columns.Contains("Port Name") = True Then
 
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
-                FileSize = FormatFileSize(objFileInfo.Length)
 
                 If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: PortCode file not valid."
@@ -337,7 +331,6 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             ElseIf ExcelDataSet.Columns.Contains("Inhouse Short Code") = True And ExcelDataSet.Columns.Contains("Place Code") = True Then
 
                 objFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
-                FileSize = FormatFileSize(objFileInfo.Length)
 
                 If objFileInfo.Length = 0 Then
                     ExceptionEvent.Source = "Error at VerifyExcelFile, Details: PlaceCode file not valid."
