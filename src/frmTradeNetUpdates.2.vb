@@ -223,13 +223,13 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                 mbolCodeImportFailed = False
                 Me.ImportExcelData1(CalnoRixRegReader.getDatabaseDirectory() & "AllCuscomCodes.xls", "", "", False)
                 If mbolCodeImportFailed = False Then
-                Me.PaneCaption1.Caption = "CUSCOM CodeMaintainence updates succesfully done."
-                Me.PaneCaption1.Update()
-                Thread.Sleep(1000)
-                ' ImportExcelData1 catches sheet read and SQL errors and shows them in the
-                ' caption. A sheet read failure still lets this marker be written, while an SQL
-                ' failure leaves it unwritten. Once written, later runs skip the import.
-                File.Create(CalnoRixRegReader.getSystemDirectory() & "UpdateCodeMaintainencev4.1.txt").Close()
+                    Me.PaneCaption1.Caption = "CUSCOM CodeMaintainence updates succesfully done."
+                    Me.PaneCaption1.Update()
+                    Thread.Sleep(1000)
+                    ' ImportExcelData1 catches sheet read and SQL errors and shows them in the
+                    ' caption. A sheet read failure still lets this marker be written, while an SQL
+                    ' failure leaves it unwritten. Once written, later runs skip the import.
+                    File.Create(CalnoRixRegReader.getSystemDirectory() & "UpdateCodeMaintainencev4.1.txt").Close()
                 End If
             End If
         End If

@@ -162,22 +162,22 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                         .ExecuteNonQuery()
                     End With
                     Try
-                    With cmdForShrink
-                        .Connection = conForShrink
-                        .CommandTimeout = 120
-                        ' This logical file name is fixed, and SHRINKFILE works on the
-                        ' connection's current database. The connection string must therefore open
-                        ' that database. A target of 0 shrinks the file as far as possible.
-                        .CommandText = "DBCC SHRINKFILE ([TECSYSTEM_LOG], 0)"
-                        .ExecuteNonQuery()
-                    End With
+                        With cmdForShrink
+                            .Connection = conForShrink
+                            .CommandTimeout = 120
+                            ' This logical file name is fixed, and SHRINKFILE works on the
+                            ' connection's current database. The connection string must therefore open
+                            ' that database. A target of 0 shrinks the file as far as possible.
+                            .CommandText = "DBCC SHRINKFILE ([TECSYSTEM_LOG], 0)"
+                            .ExecuteNonQuery()
+                        End With
                     Finally
-                    With cmdForShrink
-                        .Connection = conForShrink
-                        .CommandTimeout = 120
-                        .CommandText = "ALTER DATABASE [" & Replace(mstrDatabaseName, "]", "]]") & "] SET RECOVERY FULL;"
-                        .ExecuteNonQuery()
-                    End With
+                        With cmdForShrink
+                            .Connection = conForShrink
+                            .CommandTimeout = 120
+                            .CommandText = "ALTER DATABASE [" & Replace(mstrDatabaseName, "]", "]]") & "] SET RECOVERY FULL;"
+                            .ExecuteNonQuery()
+                        End With
                     End Try
                     conForShrink.Close()
                     cmdForShrink.Dispose()
