@@ -310,7 +310,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
     ''' Counts staged rows effective before dteDateTo in six staging tables. The result is one
     ''' DataSet table per query, each holding a single RecCount row.
     ''' </summary>
-    Private Function _IsCUSCOMUpdateAvailable1(ByVal dteDateTo As DateTime) As DataSet
+    Private Function _IsCUSCOMUpdateAvailable(ByVal dteDateTo As DateTime) As DataSet
         Dim myDS As DataSet
         Dim databaseType As String = CalnoRixRegReader.getDatabaseType
         myDS = New DataSet

@@ -218,15 +218,15 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             Me.PaneCaption3.Update()
 
             If File.Exists(CalnoRixRegReader.getDatabaseDirectory() & "AllCuscomCodes.xls") = True Then
-                ' The sheet and table names come from the list inside ImportExcelData1. The empty
+                ' The sheet and table names come from the list inside ImportCodeSheets. The empty
                 ' TableName only appears in its failure caption.
                 mbolCodeImportFailed = False
-                Me.ImportExcelData1(CalnoRixRegReader.getDatabaseDirectory() & "AllCuscomCodes.xls", "", "", False)
+                Me.ImportCodeSheets(CalnoRixRegReader.getDatabaseDirectory() & "AllCuscomCodes.xls", "", "", False)
                 If mbolCodeImportFailed = False Then
                     Me.PaneCaption1.Caption = "CUSCOM CodeMaintainence updates succesfully done."
                     Me.PaneCaption1.Update()
                     Thread.Sleep(1000)
-                    ' ImportExcelData1 catches sheet read and SQL errors and shows them in the
+                    ' ImportCodeSheets catches sheet read and SQL errors and shows them in the
                     ' caption. A sheet read failure still lets this marker be written, while an SQL
                     ' failure leaves it unwritten. Once written, later runs skip the import.
                     File.Create(CalnoRixRegReader.getSystemDirectory() & "UpdateCodeMaintainencev4.1.txt").Close()
@@ -507,7 +507,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
     ''' Imports six sheets from one workbook, each on its own connection and transaction. A failing
     ''' sheet is rolled back and the loop moves on, while sheets already committed stay.
     ''' </summary>
-    Private Sub ImportExcelData1(ByVal strFileName As String, ByVal SQLTableName As String, ByVal TableName As String, Optional ByVal mbolSGPlaceCode As Boolean = False)
+    Private Sub ImportCodeSheets(ByVal strFileName As String, ByVal SQLTableName As String, ByVal TableName As String, Optional ByVal mbolSGPlaceCode As Boolean = False)
         Dim strDBType As String = CalnoRixRegReader.getDatabaseType()
         Dim dtTable As DataTable
 
