@@ -1,6 +1,6 @@
 Imports TradEConnectDC
 
-''' <summary>The system configuration as frmMain.5 FillSystemConfiguration reads it at the start.</summary>
+''' <summary>The system configuration as frmMain.FormLoad FillSystemConfiguration reads it at the start.</summary>
 Public Class ConfigurationTests
     Public Sub New()
         DBHelper.EnsureDatabase()
@@ -27,7 +27,7 @@ Public Class ConfigurationTests
                 CType(frmConfig.AcceptButton, System.Windows.Forms.Button).PerformClick()
             End Using
             Assert.Equal(0L, DBHelper.ExecuteScalar("SELECT COUNT(*) FROM ttec_configuration_code WHERE Company_CR_Number = @p0", ""))
-            ' frmMain.12's support mail names the first configuration's company.
+            ' frmMain.LinksAndSupport's support mail names the first configuration's company.
             objFirst = New TradEConnectUC.Configurations(True)
             Assert.NotEqual("", objFirst(0).CompanyName1)
         Finally

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports CalnoRix.Utilities
 Imports TradEConnectDC
 
-''' <summary>frmMain's start-up upgrades (frmMain.13 to 17) on an older SQLite database, in a folder of their own.</summary>
+''' <summary>frmMain's start-up upgrades (frmMain.LiveUpdates, DatabaseUpgrades, CUSCOMAndAHTN2022, AHTN2022Import and AHTN2022Tables) on an older SQLite database, in a folder of their own.</summary>
 <Collection("Forms")>
 Public Class StartUpUpgradeTests
     <Fact>
