@@ -418,7 +418,6 @@ Partial Public Class frmMain
             frmIPTDECDeclaration.ShowDialog()
             Me.Cursor = Cursors.Default
 
-            frmIPTDECDeclaration.Dispose()
             objIPTDec = Nothing
             strJobNumber = Nothing
             excError = Nothing
@@ -559,7 +558,6 @@ Partial Public Class frmMain
             Me.Cursor = Cursors.Default
 
             objINPDec = Nothing
-            frmINPDECDeclaration.Dispose()
             strJobNumber = Nothing
             excError = Nothing
         Catch ex As System.Exception
@@ -698,7 +696,6 @@ Partial Public Class frmMain
             frmTNPDECDeclaration.ShowDialog()
             Me.Cursor = Cursors.Default
 
-            frmTNPDECDeclaration.Dispose()
             objTNPDec = Nothing
             excError = Nothing
         Catch ex As System.Exception

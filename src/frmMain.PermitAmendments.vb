@@ -70,7 +70,6 @@ Partial Public Class frmMain
 
             Me.Cursor = Cursors.Default
 
-            frmOutwardDeclaration.Dispose()
             objOutwardUC = Nothing
 
         Catch ex As Exception
@@ -255,7 +254,6 @@ Partial Public Class frmMain
 
             Me.Cursor = Cursors.Default
 
-            frmCOODeclaration.Dispose()
             objCOOUC = Nothing
 
         Catch ex As Exception
@@ -644,7 +642,6 @@ Partial Public Class frmMain
 
             Me.Cursor = Cursors.Default
 
-            frmCancellation.Dispose()
             objIPTUC = Nothing
 
         Catch ex As Exception
@@ -728,7 +725,6 @@ Partial Public Class frmMain
 
             Me.Cursor = Cursors.Default
 
-            frmCancellation.Dispose()
             objINPUC = Nothing
 
         Catch ex As Exception
@@ -812,7 +808,6 @@ Partial Public Class frmMain
 
             Me.Cursor = Cursors.Default
 
-            frmCancellation.Dispose()
             objTNPUC = Nothing
 
         Catch ex As Exception
@@ -892,7 +887,6 @@ Partial Public Class frmMain
 
             frmCancellation.ShowDialog()
             Me.Cursor = Cursors.Default
-            frmCancellation.Dispose()
             objOutwardUpdUC = Nothing
 
         Catch ex As Exception

@@ -351,7 +351,6 @@ Public Class pnlMain
 
             frm.ShowDialog()
             objPayment = Nothing
-            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             ' Errors go to the event log only for members of the local Administrators role. Every
@@ -417,7 +416,6 @@ Public Class pnlMain
 
             frm.ShowDialog()
             objNonPayment = Nothing
-            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -479,7 +477,6 @@ Public Class pnlMain
             frm.ShowDialog()
             Cursor = Cursors.Default
             objOutward = Nothing
-            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -542,7 +539,6 @@ Public Class pnlMain
             frm.ShowDialog()
             Cursor = Cursors.Default
             objTranshipment = Nothing
-            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
@@ -603,7 +599,6 @@ Public Class pnlMain
             frm.ShowDialog()
             Cursor = Cursors.Default
             objCO = Nothing
-            frm.Dispose()
         Catch ex As Exception
             Cursor = Cursors.Default
             If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then
