@@ -7,8 +7,6 @@ Imports CalnoRix.Utilities
 Partial Public NotInheritable Class frmTradeNetUpdates
     Inherits System.Windows.Forms.Form
 
-    Private mbolCodeImportFailed As Boolean
-
 #Region "Alter Table Column Values to truncate data"
     ''' <summary>
     ''' Returns True only after every result set on SQLEXPRESS has been processed. Other database
@@ -220,9 +218,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
             If File.Exists(CalnoRixRegReader.getDatabaseDirectory() & "AllCuscomCodes.xls") = True Then
                 ' The sheet and table names come from the list inside ImportCodeSheets. The empty
                 ' TableName only appears in its failure caption.
-                mbolCodeImportFailed = False
-                Me.ImportCodeSheets(CalnoRixRegReader.getDatabaseDirectory() & "AllCuscomCodes.xls", "", "", False)
-                If mbolCodeImportFailed = False Then
+                If Me.ImportCodeSheets(CalnoRixRegReader.getDatabaseDirectory() & "AllCuscomCodes.xls", "", "", False) Then
                     Me.PaneCaption1.Caption = "CUSCOM CodeMaintainence updates succesfully done."
                     Me.PaneCaption1.Update()
                     Thread.Sleep(1000)
@@ -505,10 +501,12 @@ Partial Public NotInheritable Class frmTradeNetUpdates
 
     ''' <summary>
     ''' Imports six sheets from one workbook, each on its own connection and transaction. A failing
-    ''' sheet is rolled back and the loop moves on, while sheets already committed stay.
+    ''' sheet is rolled back and the loop moves on, while sheets already committed stay. Returns
+    ''' False when a sheet's SQL failed.
     ''' </summary>
-    Private Sub ImportCodeSheets(ByVal strFileName As String, ByVal SQLTableName As String, ByVal TableName As String, Optional ByVal mbolSGPlaceCode As Boolean = False)
+    Private Function ImportCodeSheets(ByVal strFileName As String, ByVal SQLTableName As String, ByVal TableName As String, Optional ByVal mbolSGPlaceCode As Boolean = False) As Boolean
         Dim strDBType As String = CalnoRixRegReader.getDatabaseType()
+        Dim bolImported As Boolean = True
         Dim dtTable As DataTable
 
         Dim ExceptionEvent As System.Exception = New System.Exception
@@ -612,7 +610,7 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                     Catch ex As Exception
                         Me.PaneCaption1.Caption = "Code Updates Error - Updates Failed.  Error has been logged."
                         If My.User.IsInRole(ApplicationServices.BuiltInRole.Administrator) Then CalnoRixExceptionEvent.LogNoPrompt(ex)
-                        mbolCodeImportFailed = True
+                        bolImported = False
                         If SQLTrans IsNot Nothing Then SQLTrans.Rollback()
                         SQLTrans = Nothing
                     Finally
@@ -629,7 +627,8 @@ Partial Public NotInheritable Class frmTradeNetUpdates
 
 
         Next
-    End Sub
+        Return bolImported
+    End Function
 
     ''' <summary>
     ''' Empties ttec_casc_product_code_link_hs but keeps its rows whose CASC_Product_Code is 'MISC'.
