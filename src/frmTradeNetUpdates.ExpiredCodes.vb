@@ -107,8 +107,8 @@ Partial Public NotInheritable Class frmTradeNetUpdates
                             + "and substr(strftime('" + "%Y" + "',ExpiryDate),1,2) not in ('19','99')" _
                             + "; "
 
-                    Using conn As New System.Data.SqlClient.SqlConnection(connString)
-                        Using cmd As New System.Data.SqlClient.SqlCommand(sqlStmt, conn)
+                    Using conn As New System.Data.SQLite.SQLiteConnection(connString)
+                        Using cmd As New System.Data.SQLite.SQLiteCommand(sqlStmt, conn)
                             conn.Open()
                             cmd.Parameters.AddWithValue("@SystemDate", toSystemDate)
                             cmd.ExecuteNonQuery()

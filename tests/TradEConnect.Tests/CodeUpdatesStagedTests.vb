@@ -120,4 +120,20 @@ Public Class CodeUpdatesStagedTests
             DBHelper.ExecuteNonQuery("DELETE FROM " & arrTables(intTable, 0) & "_temp" & strWhere, "RL")
         Next
     End Sub
+
+    <Fact>
+    Public Sub ExpiredCodesAreDeletedAndCurrentOnesKept()
+        DBHelper.EnsureDatabase()
+        DBHelper.ExecuteNonQuery("DELETE FROM ttec_country_code WHERE Country_Code IN (@p0, @p1)", "RX", "RY")
+        DBHelper.ExecuteNonQuery("INSERT INTO ttec_country_code (Country_Code, Country_Name, ExpiryDate) VALUES (@p0, 'Expired', @p2), (@p1, 'Current', @p3)", _
+            "RX", "RY", Today.AddDays(-1), Today.AddDays(30))
+
+        Using frm As New frmTradeNetUpdates
+            GetType(frmTradeNetUpdates).GetMethod("PerformDeleteExpiredCode", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+        End Using
+
+        Assert.Null(DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code WHERE Country_Code = @p0", "RX"))
+        Assert.Equal("Current", DBHelper.ExecuteScalar("SELECT Country_Name FROM ttec_country_code WHERE Country_Code = @p0", "RY"))
+        DBHelper.ExecuteNonQuery("DELETE FROM ttec_country_code WHERE Country_Code = @p0", "RY")
+    End Sub
 End Class
