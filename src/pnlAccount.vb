@@ -21,13 +21,13 @@ Partial Public Class pnlAccount
     ''' </summary>
     Public WriteOnly Property Account(ByVal mobjAccount As Account) As Account
         Set(ByVal Value As Account)
-            mobjAccount = Value
+            Me.mobjAccount = Value
         End Set
     End Property
 
     Public WriteOnly Property AccountMgr(ByVal mobjAccountMgr As AccountMgr) As AccountMgr
         Set(ByVal Value As AccountMgr)
-            mobjAccountMgr = Value
+            Me.mobjAccountMgr = Value
         End Set
     End Property
 

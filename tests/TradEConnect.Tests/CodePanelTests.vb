@@ -296,4 +296,21 @@ Public Class CodePanelTests
         Assert.Equal("Jurong", DBHelper.ExecuteScalar("SELECT Place_Description FROM ttec_singapore_place_code WHERE Inhouse_Short_Code = @p0", strCopy))
         Assert.Equal("P01", DBHelper.ExecuteScalar("SELECT ProcessingCodeOne FROM ttec_customs_processing_code_link_hs WHERE Inhouse_Short_Code = @p0", strCopy))
     End Sub
+
+    <Fact>
+    Public Sub PanelsFollowEditsOfTheRecordAssignedThroughTheirProperty()
+        Dim strCode As String = NewCode()
+        Dim objAccount As New Account(strCode)
+        objAccount.Name1 = "First"
+        objAccount.Save()
+        Using pnlUsers As New pnlAccount
+            pnlUsers.LoadTitle()
+            pnlUsers.LoadList()
+            pnlUsers.Account(Nothing) = objAccount
+            Using objAnswer As New NewKeyAnswer({"Name1", "Renamed"}), frmEdit As New Account.frmAccount(objAccount)
+                frmEdit.ShowDialog()
+            End Using
+            Assert.Equal("Renamed", Row(pnlUsers, strCode).SubItems(1).Text)
+        End Using
+    End Sub
 End Class
