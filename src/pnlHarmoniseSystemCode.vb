@@ -29,12 +29,12 @@ Public Class pnlHarmoniseSystemCode
     ''' </summary>
     Public WriteOnly Property HarmoniseSystemCodeMgr(ByVal mobjHarmoniseSystemCodeMgr As TradEConnectUC.HarmoniseSystemCodeMgr) As TradEConnectUC.HarmoniseSystemCodeMgr
         Set(ByVal Value As TradEConnectUC.HarmoniseSystemCodeMgr)
-            mobjHarmoniseSystemCodeMgr = Value
+            Me.mobjHarmoniseSystemCodeMgr = Value
         End Set
     End Property
     Public WriteOnly Property HarmoniseSystemCode(ByVal mobjHarmoniseSystemCode As TradEConnectUC.HarmoniseSystemCode) As TradEConnectUC.HarmoniseSystemCode
         Set(ByVal Value As TradEConnectUC.HarmoniseSystemCode)
-            mobjHarmoniseSystemCode = Value
+            Me.mobjHarmoniseSystemCode = Value
         End Set
     End Property
 

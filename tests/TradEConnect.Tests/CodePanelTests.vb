@@ -300,10 +300,20 @@ Public Class CodePanelTests
     <Fact>
     Public Sub PanelsFollowEditsOfTheRecordAssignedThroughTheirProperty()
         Dim strCode As String = NewCode()
+        Dim objCode As New TradEConnectUC.HarmoniseSystemCode
+        objCode.InhouseShortCode = strCode
+        objCode.Description1 = "Horses"
+        objCode.Save()
         Dim objAccount As New Account(strCode)
         objAccount.Name1 = "First"
         objAccount.Save()
-        Using pnlUsers As New pnlAccount
+        Using pnlHS As New pnlHarmoniseSystemCode, pnlUsers As New pnlAccount
+            pnlHS.LoadTitle()
+            pnlHS.LoadList()
+            pnlHS.HarmoniseSystemCode(Nothing) = objCode
+            objCode.Description1 = "Mules"
+            objCode.Update()
+            Assert.Equal("Mules", Row(pnlHS, strCode).SubItems(3).Text)
             pnlUsers.LoadTitle()
             pnlUsers.LoadList()
             pnlUsers.Account(Nothing) = objAccount
