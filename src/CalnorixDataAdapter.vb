@@ -423,13 +423,12 @@ Partial Public Class CalnorixDataAdapter
                                                                     End Select
                                                                 End If
                                                             Next
+                                                            ' i advances only after an InwardTransport, so
+                                                            ' Transports(i) is the entry just added whatever
+                                                            ' other elements come between, as long as the
+                                                            ' Transports list was empty on entry.
+                                                            i = i + 1
                                                         End If
-                                                        ' i advances for every element under Transport, not
-                                                        ' only for InwardTransport. So Transports(i) points
-                                                        ' at the entry just added only while every element
-                                                        ' here is an InwardTransport and the Transports list
-                                                        ' was empty on entry.
-                                                        i = i + 1
                                                     End If
                                                 Next
                                                 ' The reset keeps a second Transport section from

@@ -207,6 +207,17 @@ Public Class DataAdapterTests
     End Sub
 
     <Fact>
+    Public Sub TransportLegsEachKeepTheirOwnRow()
+        Dim strCR As String = NewAccount()
+        Dim strError As String = ""
+        ' A comment ahead of the inward leg.
+        Assert.True(Import(DataFile("InPayment").Replace("<InwardTransport>", "<!-- leg 1 --><InwardTransport>"), strError), strError)
+
+        Dim objInPayment As TradEPermit.UC.Declaration = Reload("InPayment", "IPTDEC", 1, strCR)
+        Assert.Equal({"IN", "MV SEA STAR"}, {objInPayment.Transports(0).Direction, objInPayment.Transports(0).VesselName})
+    End Sub
+
+    <Fact>
     Public Sub JobNumbersFollowTheRangeAndRestartEachDay()
         Dim strCR As String = NewAccount()
         Dim strError As String = ""
