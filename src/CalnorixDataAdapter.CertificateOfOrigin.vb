@@ -366,6 +366,7 @@ Partial Public Class CalnorixDataAdapter
                                                             End If
                                                         Next
 
+                                                        rowIndex = rowIndex + 1
                                                     End If
                                                 Next
                                                 rowIndex = 0

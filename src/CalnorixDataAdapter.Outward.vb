@@ -737,12 +737,10 @@ Partial Public Class CalnorixDataAdapter
                                             ElseIf strFieldname = "OutwardTransport" Then
 
                                                 objOutward.Transports.Add(New TradEPermit.UC.Transport())
-                                                ' intPos2 is not advanced for an outward entry.
-                                                ' Transports(intPos2) reaches this new entry only
-                                                ' when every earlier entry in the list was an
-                                                ' InwardTransport from this block. The Transport
-                                                ' block is therefore expected to list its inward
-                                                ' transports before a single outward one.
+                                                ' intPos2 is advanced after an outward entry as
+                                                ' after an inward one, so Transports(intPos2) is
+                                                ' the entry just added whatever the order of the
+                                                ' legs in this block.
                                                 objOutward.Transports(intPos2).JobNumber = strJobNumber
                                                 objOutward.Transports(intPos2).CRNumber = strCRNumber
                                                 objOutward.Transports(intPos2).UserID = strUserID
@@ -884,6 +882,8 @@ Partial Public Class CalnorixDataAdapter
                                                     End If
 
                                                 Next
+
+                                                intPos2 = intPos2 + 1
 
                                             End If
                                         End If

@@ -551,6 +551,7 @@ Partial Public Class CalnorixDataAdapter
                                                                         End Select
                                                                     End If
                                                                 Next
+                                                                intItemCPCount = intItemCPCount + 1
                                                         End Select
                                                     End If
                                                 Next

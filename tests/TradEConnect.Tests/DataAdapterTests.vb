@@ -215,6 +215,19 @@ Public Class DataAdapterTests
 
         Dim objInPayment As TradEPermit.UC.Declaration = Reload("InPayment", "IPTDEC", 1, strCR)
         Assert.Equal({"IN", "MV SEA STAR"}, {objInPayment.Transports(0).Direction, objInPayment.Transports(0).VesselName})
+
+        ' A second outward leg, in each kind that reads outward legs.
+        Dim strOutwardLeg As String = "<OutwardTransport>" & DataFile("Outward").Split({"<OutwardTransport>", "</Transport>"}, StringSplitOptions.None)(1)
+        Dim intJob As Integer = 1
+        For Each strKind As String In {"Outward:OUTDEC", "TranshipmentMovement:TNPDEC", "CertificateOfOrigin:COODEC"}
+            Assert.True(Import(DataFile(strKind.Split(":"c)(0)).Replace("</Transport>", strOutwardLeg.Replace("MV OCEAN", "MV RIVER") & "</Transport>"), strError), strError)
+            intJob += 1
+            Dim lstVessels As New List(Of String)
+            For Each objTransport As TradEPermit.UC.Transport In Reload(strKind.Split(":"c)(0), strKind.Split(":"c)(1), intJob, strCR).Transports
+                If objTransport.Direction = "OU" Then lstVessels.Add(objTransport.VesselName)
+            Next
+            Assert.Equal({"MV OCEAN", "MV RIVER"}, lstVessels)
+        Next
     End Sub
 
     <Fact>
