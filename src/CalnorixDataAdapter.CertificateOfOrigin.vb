@@ -895,11 +895,9 @@ Partial Public Class CalnorixDataAdapter
                                                                 Case "HarmonizedSystemQuantity"
                                                                     objCertificateOfOrigin.Items(itemIndex).ItemQuantity = Convert.ToDouble(FourthLevelNode.InnerText.Trim)
                                                                     ' unitCode is taken only when it is the first
-                                                                    ' attribute. The element must carry at least one
-                                                                    ' attribute; without any, the index lookup throws
-                                                                    ' and the whole declaration fails with this field
-                                                                    ' named.
-                                                                    If FourthLevelNode.Attributes(0).Name = "unitCode" Then
+                                                                    ' attribute. An element without any attribute
+                                                                    ' leaves the unit unset.
+                                                                    If FourthLevelNode.Attributes.Count > 0 AndAlso FourthLevelNode.Attributes(0).Name = "unitCode" Then
                                                                         objCertificateOfOrigin.Items(itemIndex).ItemUOM = FourthLevelNode.Attributes(0).Value
                                                                     End If
                                                                 Case "OriginCountry"
@@ -939,7 +937,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                     objCertificateOfOrigin.Items(itemIndex).ItemCertificate.ItemCertificateQuantity = Convert.ToDouble(FifthLevelNode.InnerText.Trim)
                                                                                     ' Same first-attribute rule for unitCode as for
                                                                                     ' HarmonizedSystemQuantity.
-                                                                                    If FifthLevelNode.Attributes(0).Name = "unitCode" Then
+                                                                                    If FifthLevelNode.Attributes.Count > 0 AndAlso FifthLevelNode.Attributes(0).Name = "unitCode" Then
                                                                                         objCertificateOfOrigin.Items(itemIndex).ItemCertificate.ItemCertificateUOM = FifthLevelNode.Attributes(0).Value
                                                                                     End If
 
@@ -992,7 +990,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                     objCertificateOfOrigin.Items(itemIndex).ItemCertificate.TextileQuotaQuantity = Convert.ToDouble(FifthLevelNode.InnerText.Trim)
                                                                                     ' Same first-attribute rule for unitCode as for
                                                                                     ' HarmonizedSystemQuantity.
-                                                                                    If FifthLevelNode.Attributes(0).Name = "unitCode" Then
+                                                                                    If FifthLevelNode.Attributes.Count > 0 AndAlso FifthLevelNode.Attributes(0).Name = "unitCode" Then
                                                                                         objCertificateOfOrigin.Items(itemIndex).ItemCertificate.TextileQuotaUOM = FifthLevelNode.Attributes(0).Value
                                                                                     End If
                                                                                 Case "ItemInvoiceNumber"
@@ -1060,7 +1058,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 objCertificateOfOrigin.Summary.TotalOuterPackValue = Convert.ToDouble(FourthLevelNode.InnerText.Trim)
                                                                 ' Same first-attribute rule for unitCode as for item
                                                                 ' quantities.
-                                                                If FourthLevelNode.Attributes(0).Name = "unitCode" Then
+                                                                If FourthLevelNode.Attributes.Count > 0 AndAlso FourthLevelNode.Attributes(0).Name = "unitCode" Then
                                                                     objCertificateOfOrigin.Summary.TotalOuterPackUOM = FourthLevelNode.Attributes(0).Value
                                                                 End If
 
@@ -1068,7 +1066,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 objCertificateOfOrigin.Summary.TotalGrossWeightValue = Convert.ToDouble(FourthLevelNode.InnerText.Trim)
                                                                 ' Same first-attribute rule for unitCode as for item
                                                                 ' quantities.
-                                                                If FourthLevelNode.Attributes(0).Name = "unitCode" Then
+                                                                If FourthLevelNode.Attributes.Count > 0 AndAlso FourthLevelNode.Attributes(0).Name = "unitCode" Then
                                                                     objCertificateOfOrigin.Summary.TotalGrossWeightUOM = FourthLevelNode.Attributes(0).Value
                                                                 End If
 

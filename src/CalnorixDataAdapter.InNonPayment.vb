@@ -1709,25 +1709,23 @@ Partial Public Class CalnorixDataAdapter
                                                                                 objInNonPayment.Items(intItems).ItemQuantity = Convert.ToDouble(nod5.InnerText.Trim())
 
                                                                                 ' The unit code is read from the first attribute
-                                                                                ' only. The element must carry at least one
-                                                                                ' attribute, or the indexer raises and the whole
-                                                                                ' save fails. If the first attribute is not
-                                                                                ' unitCode, the unit of measure stays unset. The
-                                                                                ' same rule applies to every Attributes(0) read
-                                                                                ' below.
-                                                                                If nod5.Attributes(0).Name = "unitCode" Then
+                                                                                ' only. If the element has no attribute, or the
+                                                                                ' first one is not unitCode, the unit of measure
+                                                                                ' stays unset. The same rule applies to every
+                                                                                ' Attributes(0) read below.
+                                                                                If nod5.Attributes.Count > 0 AndAlso nod5.Attributes(0).Name = "unitCode" Then
                                                                                     objInNonPayment.Items(intItems).ItemUOM = nod5.Attributes(0).Value
                                                                                 End If
                                                                             Case "TotalDutiableQuantity"
                                                                                 objInNonPayment.Items(intItems).TotalDutiableQuantity = Convert.ToDouble(nod5.InnerText.Trim())
 
-                                                                                If nod5.Attributes(0).Name = "unitCode" Then
+                                                                                If nod5.Attributes.Count > 0 AndAlso nod5.Attributes(0).Name = "unitCode" Then
                                                                                     objInNonPayment.Items(intItems).TotalDutiableUOM = nod5.Attributes(0).Value
                                                                                 End If
                                                                             Case "DutiableQuantity"
                                                                                 objInNonPayment.Items(intItems).DutiableQuantity = Convert.ToDouble(nod5.InnerText.Trim())
 
-                                                                                If nod5.Attributes(0).Name = "unitCode" Then
+                                                                                If nod5.Attributes.Count > 0 AndAlso nod5.Attributes(0).Name = "unitCode" Then
                                                                                     objInNonPayment.Items(intItems).DutiableUOM = nod5.Attributes(0).Value
                                                                                 End If
 
@@ -1766,7 +1764,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                             ' The currency must be the first attribute of
                                                                                             ' Amount, following the same first-attribute rule as
                                                                                             ' the unit codes.
-                                                                                            If nod6.Attributes(0).Name = "currencyID" Then
+                                                                                            If nod6.Attributes.Count > 0 AndAlso nod6.Attributes(0).Name = "currencyID" Then
                                                                                                 objInNonPayment.Items(intItems).UnitPriceCurrencyCode = nod6.Attributes(0).Value
                                                                                             End If
 
@@ -1790,7 +1788,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                                                 ' The currency must be the first attribute of
                                                                                 ' Amount, following the same first-attribute rule.
-                                                                                If nod5.Attributes(0).Name = "currencyID" Then
+                                                                                If nod5.Attributes.Count > 0 AndAlso nod5.Attributes(0).Name = "currencyID" Then
                                                                                     objInNonPayment.Items(intItems).OptionalItemChargeCurrencyCode = nod5.Attributes(0).Value
                                                                                 End If
                                                                             Case "ExchangeRate"
@@ -1825,7 +1823,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                                                     ' The unit code must be the first attribute, as for
                                                                                     ' the item quantities.
-                                                                                    If nod5.Attributes(0).Name = "unitCode" Then
+                                                                                    If nod5.Attributes.Count > 0 AndAlso nod5.Attributes(0).Name = "unitCode" Then
                                                                                         objCASCProduct.CASCProductUOM = nod5.Attributes(0).Value
                                                                                     End If
 
@@ -1922,25 +1920,25 @@ Partial Public Class CalnorixDataAdapter
                                                                                 ' its first attribute.
                                                                                 objInNonPayment.Items(intItems).OuterPackQuantity = Convert.ToInt32(nod5.InnerText.Trim())
 
-                                                                                If nod5.Attributes(0).Name = "unitCode" Then
+                                                                                If nod5.Attributes.Count > 0 AndAlso nod5.Attributes(0).Name = "unitCode" Then
                                                                                     objInNonPayment.Items(intItems).OuterPackUOM = nod5.Attributes(0).Value
                                                                                 End If
                                                                             Case "InPackQuantity"
                                                                                 objInNonPayment.Items(intItems).InPackQuantity = Convert.ToInt32(nod5.InnerText.Trim())
 
-                                                                                If nod5.Attributes(0).Name = "unitCode" Then
+                                                                                If nod5.Attributes.Count > 0 AndAlso nod5.Attributes(0).Name = "unitCode" Then
                                                                                     objInNonPayment.Items(intItems).InPackUOM = nod5.Attributes(0).Value
                                                                                 End If
                                                                             Case "InnerPackQuantity"
                                                                                 objInNonPayment.Items(intItems).InnerPackQuantity = Convert.ToInt32(nod5.InnerText.Trim())
 
-                                                                                If nod5.Attributes(0).Name = "unitCode" Then
+                                                                                If nod5.Attributes.Count > 0 AndAlso nod5.Attributes(0).Name = "unitCode" Then
                                                                                     objInNonPayment.Items(intItems).InnerPackUOM = nod5.Attributes(0).Value
                                                                                 End If
                                                                             Case "InmostPackQuantity"
                                                                                 objInNonPayment.Items(intItems).InmostPackQuantity = Convert.ToInt32(nod5.InnerText.Trim())
 
-                                                                                If nod5.Attributes(0).Name = "unitCode" Then
+                                                                                If nod5.Attributes.Count > 0 AndAlso nod5.Attributes(0).Name = "unitCode" Then
                                                                                     objInNonPayment.Items(intItems).InmostPackUOM = nod5.Attributes(0).Value
                                                                                 End If
                                                                         End Select
@@ -2010,7 +2008,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                 ' code must be the first attribute.
                                                                                 objInNonPayment.Items(intItems).EngineCapacityValue = Convert.ToDouble(nod5.InnerText.Trim())
 
-                                                                                If nod5.Attributes(0).Name = "unitCode" Then
+                                                                                If nod5.Attributes.Count > 0 AndAlso nod5.Attributes(0).Name = "unitCode" Then
                                                                                     objInNonPayment.Items(intItems).EngineCapacityCode = nod5.Attributes(0).Value
                                                                                 End If
 
@@ -2144,7 +2142,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                             ' The unit code must be the first attribute,
                                                             ' following the same rule as the item quantities.
-                                                            If nod4.Attributes(0).Name = "unitCode" Then
+                                                            If nod4.Attributes.Count > 0 AndAlso nod4.Attributes(0).Name = "unitCode" Then
                                                                 objInNonPayment.Summary.TotalOuterPackUOM = nod4.Attributes(0).Value
                                                             End If
 
@@ -2153,7 +2151,7 @@ Partial Public Class CalnorixDataAdapter
 
                                                             ' The unit code must be the first attribute,
                                                             ' following the same rule as the item quantities.
-                                                            If nod4.Attributes(0).Name = "unitCode" Then
+                                                            If nod4.Attributes.Count > 0 AndAlso nod4.Attributes(0).Name = "unitCode" Then
                                                                 objInNonPayment.Summary.TotalGrossWeightUOM = nod4.Attributes(0).Value
                                                             End If
 

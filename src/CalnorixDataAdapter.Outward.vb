@@ -1967,22 +1967,20 @@ Partial Public Class CalnorixDataAdapter
                                                             If strFieldname = "HarmonizedSystemQuantity" Then
                                                                 objOutward.Items(intPos1).ItemQuantity = Convert.ToDouble(objXMLNode4.InnerText.Trim)
                                                                 ' Attributes(0) assumes the unit code is the first
-                                                                ' attribute. If the element has no attributes, the
-                                                                ' indexer throws and the parse ends in the catch,
-                                                                ' with this element's name as the field. If the
-                                                                ' first attribute is something else, the unit is
-                                                                ' left unset even when unitCode appears later.
-                                                                If objXMLNode4.Attributes(0).Name = "unitCode" Then
+                                                                ' attribute. If the element has no attributes, or
+                                                                ' the first attribute is something else, the unit
+                                                                ' is left unset even when unitCode appears later.
+                                                                If objXMLNode4.Attributes.Count > 0 AndAlso objXMLNode4.Attributes(0).Name = "unitCode" Then
                                                                     objOutward.Items(intPos1).ItemUOM = objXMLNode4.Attributes(0).Value
                                                                 End If
                                                             ElseIf strFieldname = "TotalDutiableQuantity" Then
                                                                 objOutward.Items(intPos1).TotalDutiableQuantity = Convert.ToDouble(objXMLNode4.InnerText.Trim)
-                                                                If objXMLNode4.Attributes(0).Name = "unitCode" Then
+                                                                If objXMLNode4.Attributes.Count > 0 AndAlso objXMLNode4.Attributes(0).Name = "unitCode" Then
                                                                     objOutward.Items(intPos1).TotalDutiableUOM = objXMLNode4.Attributes(0).Value
                                                                 End If
                                                             ElseIf strFieldname = "DutiableQuantity" Then
                                                                 objOutward.Items(intPos1).DutiableQuantity = Convert.ToDouble(objXMLNode4.InnerText.Trim)
-                                                                If objXMLNode4.Attributes(0).Name = "unitCode" Then
+                                                                If objXMLNode4.Attributes.Count > 0 AndAlso objXMLNode4.Attributes(0).Name = "unitCode" Then
                                                                     objOutward.Items(intPos1).DutiableUOM = objXMLNode4.Attributes(0).Value
                                                                 End If
                                                             ElseIf strFieldname = "AlcoholPercent" Then
@@ -2034,7 +2032,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 ElseIf strFieldname = "CASCProductQuantity" Then
 
                                                                     objOutward.Items(intPos1).ItemCASCProducts(intPos2).CASCProductQuantity = Convert.ToDouble(objXMLNode4.InnerText.Trim)
-                                                                    If objXMLNode4.Attributes(0).Name = "unitCode" Then
+                                                                    If objXMLNode4.Attributes.Count > 0 AndAlso objXMLNode4.Attributes(0).Name = "unitCode" Then
                                                                         objOutward.Items(intPos1).ItemCASCProducts(intPos2).CASCProductUOM = objXMLNode4.Attributes(0).Value
                                                                     End If
                                                                 ElseIf strFieldname = "AdditionalCASCIdentification" Then
@@ -2144,22 +2142,22 @@ Partial Public Class CalnorixDataAdapter
                                                                 ' the same first-attribute rule as the item
                                                                 ' quantities.
                                                                 objOutward.Items(intPos1).OuterPackQuantity = Convert.ToInt32(objXMLNode4.InnerText.Trim)
-                                                                If objXMLNode4.Attributes(0).Name = "unitCode" Then
+                                                                If objXMLNode4.Attributes.Count > 0 AndAlso objXMLNode4.Attributes(0).Name = "unitCode" Then
                                                                     objOutward.Items(intPos1).OuterPackUOM = objXMLNode4.Attributes(0).Value
                                                                 End If
                                                             ElseIf strFieldname = "InPackQuantity" Then
                                                                 objOutward.Items(intPos1).InPackQuantity = Convert.ToInt32(objXMLNode4.InnerText.Trim)
-                                                                If objXMLNode4.Attributes(0).Name = "unitCode" Then
+                                                                If objXMLNode4.Attributes.Count > 0 AndAlso objXMLNode4.Attributes(0).Name = "unitCode" Then
                                                                     objOutward.Items(intPos1).InPackUOM = objXMLNode4.Attributes(0).Value
                                                                 End If
                                                             ElseIf strFieldname = "InnerPackQuantity" Then
                                                                 objOutward.Items(intPos1).InnerPackQuantity = Convert.ToInt32(objXMLNode4.InnerText.Trim)
-                                                                If objXMLNode4.Attributes(0).Name = "unitCode" Then
+                                                                If objXMLNode4.Attributes.Count > 0 AndAlso objXMLNode4.Attributes(0).Name = "unitCode" Then
                                                                     objOutward.Items(intPos1).InnerPackUOM = objXMLNode4.Attributes(0).Value
                                                                 End If
                                                             ElseIf strFieldname = "InmostPackQuantity" Then
                                                                 objOutward.Items(intPos1).InmostPackQuantity = Convert.ToInt32(objXMLNode4.InnerText.Trim)
-                                                                If objXMLNode4.Attributes(0).Name = "unitCode" Then
+                                                                If objXMLNode4.Attributes.Count > 0 AndAlso objXMLNode4.Attributes(0).Name = "unitCode" Then
                                                                     objOutward.Items(intPos1).InmostPackUOM = objXMLNode4.Attributes(0).Value
                                                                 End If
                                                             End If
@@ -2231,7 +2229,7 @@ Partial Public Class CalnorixDataAdapter
                                                         Else
                                                             If strFieldname = "ItemCertificateQuantity" Then
                                                                 objOutward.Items(intPos1).ItemCertificate.ItemCertificateQuantity = Convert.ToDouble(objXMLNode4.InnerText.Trim)
-                                                                If objXMLNode4.Attributes(0).Name = "unitCode" Then
+                                                                If objXMLNode4.Attributes.Count > 0 AndAlso objXMLNode4.Attributes(0).Name = "unitCode" Then
                                                                     objOutward.Items(intPos1).ItemCertificate.ItemCertificateUOM = objXMLNode4.Attributes(0).Value
                                                                 End If
                                                             ElseIf strFieldname = "ItemValue" Then
@@ -2290,7 +2288,7 @@ Partial Public Class CalnorixDataAdapter
                                                                 objOutward.Items(intPos1).ItemCertificate.TextileCategoryCode = objXMLNode4.InnerText.Trim
                                                             ElseIf strFieldname = "TextileQuotaQuantity" Then
                                                                 objOutward.Items(intPos1).ItemCertificate.TextileQuotaQuantity = Convert.ToDouble(objXMLNode4.InnerText.Trim)
-                                                                If objXMLNode4.Attributes(0).Name = "unitCode" Then
+                                                                If objXMLNode4.Attributes.Count > 0 AndAlso objXMLNode4.Attributes(0).Name = "unitCode" Then
                                                                     objOutward.Items(intPos1).ItemCertificate.TextileQuotaUOM = objXMLNode4.Attributes(0).Value
                                                                 End If
                                                             ElseIf strFieldname = "ItemInvoiceNumber" Then
@@ -2433,14 +2431,14 @@ Partial Public Class CalnorixDataAdapter
 
                                                 objOutward.Summary.TotalOuterPackValue = Convert.ToDouble(objXMLNode3.InnerText.Trim)
                                                 ' The unit is read from the first attribute only,
-                                                ' and an element without attributes throws, as for
-                                                ' the item quantities.
-                                                If objXMLNode3.Attributes(0).Name = "unitCode" Then
+                                                ' and an element without attributes leaves it
+                                                ' unset, as for the item quantities.
+                                                If objXMLNode3.Attributes.Count > 0 AndAlso objXMLNode3.Attributes(0).Name = "unitCode" Then
                                                     objOutward.Summary.TotalOuterPackUOM = objXMLNode3.Attributes(0).Value
                                                 End If
                                             ElseIf strFieldname = "TotalGrossWeight" Then
                                                 objOutward.Summary.TotalGrossWeightValue = Convert.ToDouble(objXMLNode3.InnerText.Trim)
-                                                If objXMLNode3.Attributes(0).Name = "unitCode" Then
+                                                If objXMLNode3.Attributes.Count > 0 AndAlso objXMLNode3.Attributes(0).Name = "unitCode" Then
                                                     objOutward.Summary.TotalGrossWeightUOM = objXMLNode3.Attributes(0).Value
                                                 End If
                                             End If
@@ -2502,7 +2500,7 @@ Partial Public Class CalnorixDataAdapter
 
         Catch ex As Exception
             ' strFieldname holds the name of the last element visited, which is often a child
-            ' of the element being handled. For example, a bad unit attribute on
+            ' of the element being handled. For example, a non-numeric
             ' HarmonizedSystemQuantity reports that name rather than ItemQuantity. On success
             ' vstrErrorMessage is left untouched, so callers should rely on the return value.
             vstrErrorMessage = "JobNumber:" & strJobNumber & "; Field:" & strFieldname & "; Error: " & ex.Message

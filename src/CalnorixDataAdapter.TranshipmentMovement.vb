@@ -27,9 +27,8 @@ Partial Public Class CalnorixDataAdapter
         Dim strName As String = Nothing
 
         ' One Try covers parsing, saving and auditing. The first malformed value stops the
-        ' whole declaration instead of skipping that field: a non-numeric quantity, a date
-        ' text shorter than its fixed layout, or an element read for a unit attribute that has
-        ' none.
+        ' whole declaration instead of skipping that field: a non-numeric quantity or a date
+        ' text shorter than its fixed layout.
         Try
             ' Each counter below serves as the index of the entry last added to one collection
             ' and, plus one, as that entry's SequenceNumber. Indexing by counter instead of
@@ -1355,12 +1354,11 @@ Partial Public Class CalnorixDataAdapter
                                                                                     ' Quantities are parsed as Double with the current
                                                                                     ' thread culture. The unit is taken only from the
                                                                                     ' first attribute, and only when that attribute is
-                                                                                    ' named unitCode. If unitCode comes second, the UOM
-                                                                                    ' stays unset. An element with no attributes at all
-                                                                                    ' throws, which fails the parse with this element's
-                                                                                    ' name.
+                                                                                    ' named unitCode. If unitCode comes second, or the
+                                                                                    ' element has no attributes at all, the UOM stays
+                                                                                    ' unset.
                                                                                     objTranshipmentMovement.Items(intCommoCount).ItemQuantity = Convert.ToDouble(childNode_L3.InnerText.Trim)
-                                                                                    If childNode_L3.Attributes.Item(0).Name = "unitCode" Then
+                                                                                    If childNode_L3.Attributes.Count > 0 AndAlso childNode_L3.Attributes.Item(0).Name = "unitCode" Then
                                                                                         objTranshipmentMovement.Items(intCommoCount).ItemUOM = childNode_L3.Attributes.Item(0).Value
                                                                                     End If
                                                                                 Case "TotalDutiableQuantity"
@@ -1368,12 +1366,12 @@ Partial Public Class CalnorixDataAdapter
                                                                                     ' second attribute named unitCode is never looked
                                                                                     ' at.
                                                                                     objTranshipmentMovement.Items(intCommoCount).TotalDutiableQuantity = Convert.ToDouble(childNode_L3.InnerText.Trim)
-                                                                                    If childNode_L3.Attributes.Item(0).Name = "unitCode" Then
+                                                                                    If childNode_L3.Attributes.Count > 0 AndAlso childNode_L3.Attributes.Item(0).Name = "unitCode" Then
                                                                                         objTranshipmentMovement.Items(intCommoCount).TotalDutiableUOM = childNode_L3.Attributes.Item(0).Value
                                                                                     End If
                                                                                 Case "DutiableQuantity"
                                                                                     objTranshipmentMovement.Items(intCommoCount).DutiableQuantity = Convert.ToDouble(childNode_L3.InnerText.Trim)
-                                                                                    If childNode_L3.Attributes.Item(0).Name = "unitCode" Then
+                                                                                    If childNode_L3.Attributes.Count > 0 AndAlso childNode_L3.Attributes.Item(0).Name = "unitCode" Then
                                                                                         objTranshipmentMovement.Items(intCommoCount).DutiableUOM = childNode_L3.Attributes.Item(0).Value
                                                                                     End If
                                                                                 Case "AlcoholPercent"
@@ -1415,9 +1413,9 @@ Partial Public Class CalnorixDataAdapter
                                                                                                 objTranshipmentMovement.Items(intCommoCount).UnitPriceAmount = Convert.ToDouble(childNode_L4.InnerText.Trim)
                                                                                                 ' The currency is read only from the first
                                                                                                 ' attribute, and only when it is named currencyID.
-                                                                                                ' An Amount element without attributes throws and
-                                                                                                ' fails the parse.
-                                                                                                If childNode_L4.Attributes.Item(0).Name = "currencyID" Then
+                                                                                                ' An Amount element without attributes leaves it
+                                                                                                ' unset.
+                                                                                                If childNode_L4.Attributes.Count > 0 AndAlso childNode_L4.Attributes.Item(0).Name = "currencyID" Then
                                                                                                     objTranshipmentMovement.Items(intCommoCount).UnitPriceCurrencyCode = childNode_L4.Attributes.Item(0).Value
                                                                                                 End If
                                                                                             Case "ExchangeRate"
@@ -1441,7 +1439,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                                 ' amount. The exchange rate below is a separate
                                                                                                 ' element and is stored independently of the
                                                                                                 ' currency.
-                                                                                                If childNode_L4.Attributes.Item(0).Name = "currencyID" Then
+                                                                                                If childNode_L4.Attributes.Count > 0 AndAlso childNode_L4.Attributes.Item(0).Name = "currencyID" Then
                                                                                                     objTranshipmentMovement.Items(intCommoCount).OptionalItemChargeCurrencyCode = childNode_L4.Attributes.Item(0).Value
                                                                                                 End If
                                                                                             Case "ExchangeRate"
@@ -1478,8 +1476,8 @@ Partial Public Class CalnorixDataAdapter
                                                                                         objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).CASCProductQuantity = Convert.ToDouble(childNode_L3.InnerText.Trim)
                                                                                         ' Product quantity unit follows the same rule: first
                                                                                         ' attribute only, named unitCode, and an element
-                                                                                        ' without attributes throws.
-                                                                                        If childNode_L3.Attributes.Item(0).Name = "unitCode" Then
+                                                                                        ' without attributes leaves it unset.
+                                                                                        If childNode_L3.Attributes.Count > 0 AndAlso childNode_L3.Attributes.Item(0).Name = "unitCode" Then
                                                                                             objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).CASCProductUOM = childNode_L3.Attributes.Item(0).Value
                                                                                         End If
                                                                                     Case "AdditionalCASCIdentification"
@@ -1551,22 +1549,22 @@ Partial Public Class CalnorixDataAdapter
                                                                                     ' first-attribute unitCode rule as the item
                                                                                     ' quantities.
                                                                                     objTranshipmentMovement.Items(intCommoCount).OuterPackQuantity = Convert.ToInt32(childNode_L3.InnerText.Trim)
-                                                                                    If childNode_L3.Attributes.Item(0).Name = "unitCode" Then
+                                                                                    If childNode_L3.Attributes.Count > 0 AndAlso childNode_L3.Attributes.Item(0).Name = "unitCode" Then
                                                                                         objTranshipmentMovement.Items(intCommoCount).OuterPackUOM = childNode_L3.Attributes.Item(0).Value
                                                                                     End If
                                                                                 Case "InPackQuantity"
                                                                                     objTranshipmentMovement.Items(intCommoCount).InPackQuantity = Convert.ToInt32(childNode_L3.InnerText.Trim)
-                                                                                    If childNode_L3.Attributes.Item(0).Name = "unitCode" Then
+                                                                                    If childNode_L3.Attributes.Count > 0 AndAlso childNode_L3.Attributes.Item(0).Name = "unitCode" Then
                                                                                         objTranshipmentMovement.Items(intCommoCount).InPackUOM = childNode_L3.Attributes.Item(0).Value
                                                                                     End If
                                                                                 Case "InnerPackQuantity"
                                                                                     objTranshipmentMovement.Items(intCommoCount).InnerPackQuantity = Convert.ToInt32(childNode_L3.InnerText.Trim)
-                                                                                    If childNode_L3.Attributes.Item(0).Name = "unitCode" Then
+                                                                                    If childNode_L3.Attributes.Count > 0 AndAlso childNode_L3.Attributes.Item(0).Name = "unitCode" Then
                                                                                         objTranshipmentMovement.Items(intCommoCount).InnerPackUOM = childNode_L3.Attributes.Item(0).Value
                                                                                     End If
                                                                                 Case "InmostPackQuantity"
                                                                                     objTranshipmentMovement.Items(intCommoCount).InmostPackQuantity = Convert.ToInt32(childNode_L3.InnerText.Trim)
-                                                                                    If childNode_L3.Attributes.Item(0).Name = "unitCode" Then
+                                                                                    If childNode_L3.Attributes.Count > 0 AndAlso childNode_L3.Attributes.Item(0).Name = "unitCode" Then
                                                                                         objTranshipmentMovement.Items(intCommoCount).InmostPackUOM = childNode_L3.Attributes.Item(0).Value
                                                                                     End If
                                                                             End Select
@@ -1621,9 +1619,9 @@ Partial Public Class CalnorixDataAdapter
                                                                     objTranshipmentMovement.Items(intCommoCount).EngineCapacityValue = Convert.ToDouble(childNode_L2.InnerText.Trim)
                                                                     ' The engine capacity unit is read from the first
                                                                     ' attribute when it is named unitCode. An
-                                                                    ' EngineCapacity element without attributes throws
-                                                                    ' after its value has already been stored.
-                                                                    If childNode_L2.Attributes.Item(0).Name = "unitCode" Then
+                                                                    ' EngineCapacity element without attributes leaves
+                                                                    ' it unset.
+                                                                    If childNode_L2.Attributes.Count > 0 AndAlso childNode_L2.Attributes.Item(0).Name = "unitCode" Then
                                                                         objTranshipmentMovement.Items(intCommoCount).EngineCapacityCode = childNode_L2.Attributes.Item(0).Value
                                                                     End If
                                                             End Select
@@ -1660,12 +1658,12 @@ Partial Public Class CalnorixDataAdapter
                                                                 ' TotalOuterPack and TotalGrossWeight take their
                                                                 ' unit from the first attribute only, under the same
                                                                 ' unitCode rule as the item quantities.
-                                                                If childNode_L2.Attributes.Item(0).Name = "unitCode" Then
+                                                                If childNode_L2.Attributes.Count > 0 AndAlso childNode_L2.Attributes.Item(0).Name = "unitCode" Then
                                                                     objTranshipmentMovement.Summary.TotalOuterPackUOM = childNode_L2.Attributes.Item(0).Value
                                                                 End If
                                                             Case "TotalGrossWeight"
                                                                 objTranshipmentMovement.Summary.TotalGrossWeightValue = Convert.ToDouble(childNode_L2.InnerText.Trim)
-                                                                If childNode_L2.Attributes.Item(0).Name = "unitCode" Then
+                                                                If childNode_L2.Attributes.Count > 0 AndAlso childNode_L2.Attributes.Item(0).Name = "unitCode" Then
                                                                     objTranshipmentMovement.Summary.TotalGrossWeightUOM = childNode_L2.Attributes.Item(0).Value
                                                                 End If
                                                         End Select

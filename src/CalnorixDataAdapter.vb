@@ -901,7 +901,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                     ' Unlike the Attributes(0) reads elsewhere, this
                                                                                     ' loop matches currencyID by name. So attribute
                                                                                     ' order does not matter here, and an Amount with no
-                                                                                    ' attributes simply leaves the currency unset.
+                                                                                    ' attributes leaves the currency unset, as there.
                                                                                     For Each xmlAttribInvoiceTot As XmlAttribute In xmlNodeInvoiceTot.Attributes
                                                                                         If xmlAttribInvoiceTot.Name = "currencyID" Then
                                                                                             objInPayment.Invoices(invoiceIndex).TotalInvoiceCurrencyCode = xmlAttribInvoiceTot.Value
@@ -1118,23 +1118,22 @@ Partial Public Class CalnorixDataAdapter
                                                                                 Case "HarmonizedSystemQuantity"
                                                                                     objInPayment.Items(j).ItemQuantity = Convert.ToDouble(xmlNodeQuan.InnerText.Trim())
                                                                                     ' Attributes(0) assumes unitCode is the first
-                                                                                    ' attribute. If another attribute comes first,
-                                                                                    ' ItemUOM stays unset. If the element has no
-                                                                                    ' attributes at all, indexing throws and the whole
-                                                                                    ' parse fails. The same rule holds for every
+                                                                                    ' attribute. If another attribute comes first, or
+                                                                                    ' the element has no attributes at all, ItemUOM
+                                                                                    ' stays unset. The same rule holds for every
                                                                                     ' Attributes(0) read in the quantity, pack, price,
                                                                                     ' CASC, engine and summary sections.
-                                                                                    If xmlNodeQuan.Attributes(0).Name = "unitCode" Then
+                                                                                    If xmlNodeQuan.Attributes.Count > 0 AndAlso xmlNodeQuan.Attributes(0).Name = "unitCode" Then
                                                                                         objInPayment.Items(j).ItemUOM = xmlNodeQuan.Attributes(0).Value
                                                                                     End If
                                                                                 Case "TotalDutiableQuantity"
                                                                                     objInPayment.Items(j).TotalDutiableQuantity = Convert.ToDouble(xmlNodeQuan.InnerText.Trim())
-                                                                                    If xmlNodeQuan.Attributes(0).Name = "unitCode" Then
+                                                                                    If xmlNodeQuan.Attributes.Count > 0 AndAlso xmlNodeQuan.Attributes(0).Name = "unitCode" Then
                                                                                         objInPayment.Items(j).TotalDutiableUOM = xmlNodeQuan.Attributes(0).Value
                                                                                     End If
                                                                                 Case "DutiableQuantity"
                                                                                     objInPayment.Items(j).DutiableQuantity = Convert.ToDouble(xmlNodeQuan.InnerText.Trim())
-                                                                                    If xmlNodeQuan.Attributes(0).Name = "unitCode" Then
+                                                                                    If xmlNodeQuan.Attributes.Count > 0 AndAlso xmlNodeQuan.Attributes(0).Name = "unitCode" Then
                                                                                         objInPayment.Items(j).DutiableUOM = xmlNodeQuan.Attributes(0).Value
                                                                                     End If
                                                                                 Case "AlcoholPercent"
@@ -1164,7 +1163,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                         Select Case strNodeName
                                                                                             Case "Amount"
                                                                                                 objInPayment.Items(j).UnitPriceAmount = Convert.ToDouble(xmlNodeTransValue2.InnerText.Trim())
-                                                                                                If xmlNodeTransValue2.Attributes(0).Name = "currencyID" Then
+                                                                                                If xmlNodeTransValue2.Attributes.Count > 0 AndAlso xmlNodeTransValue2.Attributes(0).Name = "currencyID" Then
                                                                                                     objInPayment.Items(j).UnitPriceCurrencyCode = xmlNodeTransValue2.Attributes(0).Value
                                                                                                 End If
                                                                                             Case "ExchangeRate"
@@ -1180,7 +1179,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                         Select Case strNodeName
                                                                                             Case "Amount"
                                                                                                 objInPayment.Items(j).OptionalItemChargeAmount = Convert.ToDouble(xmlNodeTransValue3.InnerText.Trim())
-                                                                                                If xmlNodeTransValue3.Attributes(0).Name = "currencyID" Then
+                                                                                                If xmlNodeTransValue3.Attributes.Count > 0 AndAlso xmlNodeTransValue3.Attributes(0).Name = "currencyID" Then
                                                                                                     objInPayment.Items(j).OptionalItemChargeCurrencyCode = xmlNodeTransValue3.Attributes(0).Value
                                                                                                 End If
                                                                                             Case "ExchangeRate"
@@ -1210,7 +1209,7 @@ Partial Public Class CalnorixDataAdapter
                                                                                         objInPayment.Items(j).ItemCASCProducts(k).CASCProductCode = xmlNodeCASCProduct.InnerText.Trim()
                                                                                     Case "CASCProductQuantity"
                                                                                         objInPayment.Items(j).ItemCASCProducts(k).CASCProductQuantity = Convert.ToDouble(xmlNodeCASCProduct.InnerText.Trim())
-                                                                                        If xmlNodeCASCProduct.Attributes(0).Name = "unitCode" Then
+                                                                                        If xmlNodeCASCProduct.Attributes.Count > 0 AndAlso xmlNodeCASCProduct.Attributes(0).Name = "unitCode" Then
                                                                                             objInPayment.Items(j).ItemCASCProducts(k).CASCProductUOM = xmlNodeCASCProduct.Attributes(0).Value
                                                                                         End If
                                                                                     Case "AdditionalCASCIdentification"
@@ -1287,22 +1286,22 @@ Partial Public Class CalnorixDataAdapter
                                                                                     ' All four pack quantities are parsed as Int32, so
                                                                                     ' fractional or empty text throws.
                                                                                     objInPayment.Items(j).OuterPackQuantity = Convert.ToInt32(xmlNodePack.InnerText.Trim())
-                                                                                    If xmlNodePack.Attributes(0).Name = "unitCode" Then
+                                                                                    If xmlNodePack.Attributes.Count > 0 AndAlso xmlNodePack.Attributes(0).Name = "unitCode" Then
                                                                                         objInPayment.Items(j).OuterPackUOM = xmlNodePack.Attributes(0).Value
                                                                                     End If
                                                                                 Case "InPackQuantity"
                                                                                     objInPayment.Items(j).InPackQuantity = Convert.ToInt32(xmlNodePack.InnerText.Trim())
-                                                                                    If xmlNodePack.Attributes(0).Name = "unitCode" Then
+                                                                                    If xmlNodePack.Attributes.Count > 0 AndAlso xmlNodePack.Attributes(0).Name = "unitCode" Then
                                                                                         objInPayment.Items(j).InPackUOM = xmlNodePack.Attributes(0).Value
                                                                                     End If
                                                                                 Case "InnerPackQuantity"
                                                                                     objInPayment.Items(j).InnerPackQuantity = Convert.ToInt32(xmlNodePack.InnerText.Trim())
-                                                                                    If xmlNodePack.Attributes(0).Name = "unitCode" Then
+                                                                                    If xmlNodePack.Attributes.Count > 0 AndAlso xmlNodePack.Attributes(0).Name = "unitCode" Then
                                                                                         objInPayment.Items(j).InnerPackUOM = xmlNodePack.Attributes(0).Value
                                                                                     End If
                                                                                 Case "InmostPackQuantity"
                                                                                     objInPayment.Items(j).InmostPackQuantity = Convert.ToInt32(xmlNodePack.InnerText.Trim())
-                                                                                    If xmlNodePack.Attributes(0).Name = "unitCode" Then
+                                                                                    If xmlNodePack.Attributes.Count > 0 AndAlso xmlNodePack.Attributes(0).Name = "unitCode" Then
                                                                                         objInPayment.Items(j).InmostPackUOM = xmlNodePack.Attributes(0).Value
                                                                                     End If
                                                                             End Select
@@ -1364,7 +1363,7 @@ Partial Public Class CalnorixDataAdapter
                                                                             Select Case strNodeName
                                                                                 Case "EngineCapacity"
                                                                                     objInPayment.Items(j).EngineCapacityValue = Convert.ToDouble(xmlNodeMItem.InnerText.Trim())
-                                                                                    If xmlNodeMItem.Attributes(0).Name = "unitCode" Then
+                                                                                    If xmlNodeMItem.Attributes.Count > 0 AndAlso xmlNodeMItem.Attributes(0).Name = "unitCode" Then
                                                                                         objInPayment.Items(j).EngineCapacityCode = xmlNodeMItem.Attributes(0).Value
                                                                                     End If
                                                                                 Case "OriginalRegistrationDate"
@@ -1501,13 +1500,13 @@ Partial Public Class CalnorixDataAdapter
                                                                 objInPayment.Summary.TotalOuterPackValue = Convert.ToDouble(xmlNodeSummary.InnerText.Trim())
                                                                 ' As with the item quantities, the unit is read only
                                                                 ' from the first attribute, and an element without
-                                                                ' attributes throws.
-                                                                If xmlNodeSummary.Attributes(0).Name = "unitCode" Then
+                                                                ' attributes leaves it unset.
+                                                                If xmlNodeSummary.Attributes.Count > 0 AndAlso xmlNodeSummary.Attributes(0).Name = "unitCode" Then
                                                                     objInPayment.Summary.TotalOuterPackUOM = xmlNodeSummary.Attributes(0).Value
                                                                 End If
                                                             Case "TotalGrossWeight"
                                                                 objInPayment.Summary.TotalGrossWeightValue = Convert.ToDouble(xmlNodeSummary.InnerText.Trim())
-                                                                If xmlNodeSummary.Attributes(0).Name = "unitCode" Then
+                                                                If xmlNodeSummary.Attributes.Count > 0 AndAlso xmlNodeSummary.Attributes(0).Name = "unitCode" Then
                                                                     objInPayment.Summary.TotalGrossWeightUOM = xmlNodeSummary.Attributes(0).Value
                                                                 End If
                                                             Case "TotalTariff"

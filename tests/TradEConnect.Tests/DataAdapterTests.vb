@@ -230,6 +230,22 @@ Public Class DataAdapterTests
         Next
     End Sub
 
+    ''' <summary>Quantities, packs, weights and amounts sent without their unit or currency attribute.</summary>
+    <Theory>
+    <InlineData("InPayment", "IPTDEC")>
+    <InlineData("InNonPayment", "INPDEC")>
+    <InlineData("Outward", "OUTDEC")>
+    <InlineData("TranshipmentMovement", "TNPDEC")>
+    <InlineData("CertificateOfOrigin", "COODEC")>
+    Public Sub QuantitiesWithoutAUnitAreRead(ByVal strKind As String, ByVal strCode As String)
+        Dim strCR As String = NewAccount()
+        Dim strError As String = ""
+        Assert.True(Import(Text.RegularExpressions.Regex.Replace(DataFile(strKind), " (unitCode|currencyID)=""\w+""", ""), strError), strError)
+
+        Dim objDeclaration As TradEPermit.UC.Declaration = Reload(strKind, strCode, 1, strCR)
+        Assert.Equal({10.0, 25.5}, {objDeclaration.Items(0).ItemQuantity, objDeclaration.Summary.TotalGrossWeightValue})
+    End Sub
+
     <Fact>
     Public Sub JobNumbersFollowTheRangeAndRestartEachDay()
         Dim strCR As String = NewAccount()
