@@ -1869,16 +1869,16 @@ Partial Public Class CalnorixDataAdapter
                                                                                         intItemCASCProductAdditional = intItemCASCProductAdditional + 1
                                                                                     End If
                                                                                 Case "EndUseDescription"
+                                                                                    ' The end use goes to the additional identification read
+                                                                                    ' just before it.
                                                                                     For Each nod6 As Xml.XmlNode In nod5ChildNodes
                                                                                         strErrorField = nod6.Name
 
-                                                                                        If nod6.Name.Equals("EndUseLine") Then
-                                                                                            If Len(objCASCProduct.ItemCASCProductAdditionals(intItemCASCProductAdditional).EndUseDescription1) <= 0 Then
-                                                                                                objCASCProduct.ItemCASCProductAdditionals(intItemCASCProductAdditional).EndUseDescription1 = nod6.InnerText.Trim()
+                                                                                        If nod6.Name.Equals("EndUseLine") AndAlso intItemCASCProductAdditional > 0 Then
+                                                                                            If Len(objCASCProduct.ItemCASCProductAdditionals(intItemCASCProductAdditional - 1).EndUseDescription1) <= 0 Then
+                                                                                                objCASCProduct.ItemCASCProductAdditionals(intItemCASCProductAdditional - 1).EndUseDescription1 = nod6.InnerText.Trim()
                                                                                             End If
                                                                                         End If
-
-                                                                                        intItemCASCProductAdditional = intItemCASCProductAdditional + 1
                                                                                     Next
                                                                             End Select
                                                                         End If

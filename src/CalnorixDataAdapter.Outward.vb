@@ -2086,17 +2086,17 @@ Partial Public Class CalnorixDataAdapter
 
                                                                 ElseIf strFieldname = "EndUseDescription" Then
 
+                                                                    ' The end use goes to the additional identification read
+                                                                    ' just before it.
                                                                     For Each objXMLNode5 As Xml.XmlNode In xmlBase7
                                                                         strFieldname = objXMLNode5.Name
 
-                                                                        If strFieldname = "EndUseLine" Then
-                                                                            If Len(objOutward.Items(intPos1).ItemCASCProducts(intPos2).ItemCASCProductAdditionals(intPos3).EndUseDescription1) <= 0 Then
-                                                                                objOutward.Items(intPos1).ItemCASCProducts(intPos2).ItemCASCProductAdditionals(intPos3).EndUseDescription1 = objXMLNode5.InnerText.Trim
+                                                                        If strFieldname = "EndUseLine" AndAlso intPos3 > 0 Then
+                                                                            If Len(objOutward.Items(intPos1).ItemCASCProducts(intPos2).ItemCASCProductAdditionals(intPos3 - 1).EndUseDescription1) <= 0 Then
+                                                                                objOutward.Items(intPos1).ItemCASCProducts(intPos2).ItemCASCProductAdditionals(intPos3 - 1).EndUseDescription1 = objXMLNode5.InnerText.Trim
                                                                             End If
                                                                         End If
                                                                     Next
-
-                                                                    intPos3 = intPos3 + 1
 
                                                                 End If
                                                             End If

@@ -1507,14 +1507,15 @@ Partial Public Class CalnorixDataAdapter
                                                                                             intCASCAddiCount = intCASCAddiCount + 1
                                                                                         End If
                                                                                     Case "EndUseDescription"
+                                                                                        ' The end use goes to the additional identification read
+                                                                                        ' just before it.
                                                                                         For Each childNode_L4 As XmlNode In childNode_L3
                                                                                             strName = childNode_L4.Name
-                                                                                            If strName.Equals("EndUseLine") Then
-                                                                                                If Len(objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).ItemCASCProductAdditionals(intCASCAddiCount).EndUseDescription1) <= 0 Then
-                                                                                                    objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).ItemCASCProductAdditionals(intCASCAddiCount).EndUseDescription1 = childNode_L4.InnerText.Trim
+                                                                                            If strName.Equals("EndUseLine") AndAlso intCASCAddiCount > 0 Then
+                                                                                                If Len(objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).ItemCASCProductAdditionals(intCASCAddiCount - 1).EndUseDescription1) <= 0 Then
+                                                                                                    objTranshipmentMovement.Items(intCommoCount).ItemCASCProducts(intCASCGenCount).ItemCASCProductAdditionals(intCASCAddiCount - 1).EndUseDescription1 = childNode_L4.InnerText.Trim
                                                                                                 End If
                                                                                             End If
-                                                                                            intCASCAddiCount = intCASCAddiCount + 1
                                                                                         Next
                                                                                 End Select
                                                                             End If

@@ -1248,14 +1248,15 @@ Partial Public Class CalnorixDataAdapter
                                                                                             m = m + 1
                                                                                         End If
                                                                                     Case "EndUseDescription"
+                                                                                        ' The end use goes to the additional identification read
+                                                                                        ' just before it, which is entry m - 1.
                                                                                         For Each xmlNodeCASCProdEnd As XmlNode In xmlNode5
-                                                                                            strNodeName = xmlNodeItem.Name
-                                                                                            If strNodeName.Equals("EndUseLine") Then
-                                                                                                If Len(objInPayment.Items(j).ItemCASCProducts(k).ItemCASCProductAdditionals(m).EndUseDescription1) <= 0 Then
-                                                                                                    objInPayment.Items(j).ItemCASCProducts(k).ItemCASCProductAdditionals(m).EndUseDescription1 = xmlNodeCASCProdEnd.InnerText.Trim()
+                                                                                            strNodeName = xmlNodeCASCProdEnd.Name
+                                                                                            If strNodeName.Equals("EndUseLine") AndAlso m > 0 Then
+                                                                                                If Len(objInPayment.Items(j).ItemCASCProducts(k).ItemCASCProductAdditionals(m - 1).EndUseDescription1) <= 0 Then
+                                                                                                    objInPayment.Items(j).ItemCASCProducts(k).ItemCASCProductAdditionals(m - 1).EndUseDescription1 = xmlNodeCASCProdEnd.InnerText.Trim()
                                                                                                 End If
                                                                                             End If
-                                                                                            m = m + 1
                                                                                         Next
                                                                                 End Select
                                                                             End If

@@ -246,6 +246,24 @@ Public Class DataAdapterTests
         Assert.Equal({10.0, 25.5}, {objDeclaration.Items(0).ItemQuantity, objDeclaration.Summary.TotalGrossWeightValue})
     End Sub
 
+    ''' <summary>A CASC product's additional identification followed by its end use, then a second identification.</summary>
+    <Theory>
+    <InlineData("InPayment", "IPTDEC")>
+    <InlineData("InNonPayment", "INPDEC")>
+    <InlineData("Outward", "OUTDEC")>
+    <InlineData("TranshipmentMovement", "TNPDEC")>
+    Public Sub EndUseDescriptionsAreStored(ByVal strKind As String, ByVal strCode As String)
+        Dim strCR As String = NewAccount()
+        Dim strError As String = ""
+        Assert.True(Import(DataFile(strKind).Replace("<ShippingMarksInformation>", "<CASCProduct><CASCProductCode>CASC2</CASCProductCode>" &
+                    "<AdditionalCASCIdentification><CASCCodeOne>A1</CASCCodeOne></AdditionalCASCIdentification><EndUseDescription><EndUseLine>Laboratory use</EndUseLine></EndUseDescription>" &
+                    "<AdditionalCASCIdentification><CASCCodeOne>B1</CASCCodeOne></AdditionalCASCIdentification></CASCProduct><ShippingMarksInformation>"), strError), strError)
+
+        Dim lstAdditionals As List(Of TradEPermit.UC.ItemCASCProductAdditional) = Reload(strKind, strCode, 1, strCR).Items(0).ItemCASCProducts.Last().ItemCASCProductAdditionals
+        Assert.Equal(2, lstAdditionals.Count)
+        Assert.Equal({"A1", "Laboratory use", "B1"}, {lstAdditionals(0).CASCCodeOne, lstAdditionals(0).EndUseDescription1, lstAdditionals(1).CASCCodeOne})
+    End Sub
+
     <Fact>
     Public Sub JobNumbersFollowTheRangeAndRestartEachDay()
         Dim strCR As String = NewAccount()
