@@ -616,30 +616,30 @@ Partial Public Class CalnorixDataAdapter
                                                                                                     If Not strName = "#text" Then
                                                                                                         Select Case strName
                                                                                                             Case "Name"
-                                                                                                                ' Each Name child slices the trimmed inner text of
-                                                                                                                ' the whole PartyName element, not its own text, in
-                                                                                                                ' 35-character steps. The first Name takes
-                                                                                                                ' characters 1-35, a second 36-70 and a third
-                                                                                                                ' 71-105. A second slice is stored only when that
-                                                                                                                ' text is longer than 35 characters, and a third
-                                                                                                                ' only when it is longer than 70. For example, an
-                                                                                                                ' 80-character PartyName with three Name children
-                                                                                                                ' fills 35, 35 and 10 characters.
+                                                                                                                ' Each Name child is one line of the name, read from
+                                                                                                                ' its own text: the first fills PartyName1 (cut to 35
+                                                                                                                ' characters), a second PartyName2 and a third
+                                                                                                                ' PartyName3. A second or third Name longer than 35
+                                                                                                                ' characters gives only its characters 36-70 or 71-105.
                                                                                                                 If Len(partiesObj.PartyName1) <= 0 Then
-                                                                                                                    If Len(FifthLevelNode.InnerText.Trim) > 35 Then
-                                                                                                                        partiesObj.PartyName1 = Mid(FifthLevelNode.InnerText.Trim, 1, 35)
+                                                                                                                    If Len(SixthLevelNode.InnerText.Trim) > 35 Then
+                                                                                                                        partiesObj.PartyName1 = Mid(SixthLevelNode.InnerText.Trim, 1, 35)
                                                                                                                     Else
-                                                                                                                        partiesObj.PartyName1 = FifthLevelNode.InnerText.Trim
+                                                                                                                        partiesObj.PartyName1 = SixthLevelNode.InnerText.Trim
                                                                                                                     End If
                                                                                                                 ElseIf Len(partiesObj.PartyName2) <= 0 Then
-                                                                                                                    If Len(FifthLevelNode.InnerText.Trim) > 70 Then
-                                                                                                                        partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 36, 35)
-                                                                                                                    ElseIf Len(FifthLevelNode.InnerText.Trim) > 35 Then
-                                                                                                                        partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 36, 35)
+                                                                                                                    If Len(SixthLevelNode.InnerText.Trim) > 70 Then
+                                                                                                                        partiesObj.PartyName2 = Mid(SixthLevelNode.InnerText.Trim, 36, 35)
+                                                                                                                    ElseIf Len(SixthLevelNode.InnerText.Trim) > 35 Then
+                                                                                                                        partiesObj.PartyName2 = Mid(SixthLevelNode.InnerText.Trim, 36, 35)
+                                                                                                                    Else
+                                                                                                                        partiesObj.PartyName2 = SixthLevelNode.InnerText.Trim
                                                                                                                     End If
                                                                                                                 ElseIf Len(partiesObj.PartyName3) <= 0 Then
-                                                                                                                    If Len(FifthLevelNode.InnerText.Trim) > 70 Then
-                                                                                                                        partiesObj.PartyName3 = Mid(FifthLevelNode.InnerText.Trim, 71, 35)
+                                                                                                                    If Len(SixthLevelNode.InnerText.Trim) > 70 Then
+                                                                                                                        partiesObj.PartyName3 = Mid(SixthLevelNode.InnerText.Trim, 71, 35)
+                                                                                                                    ElseIf Len(SixthLevelNode.InnerText.Trim) <= 35 Then
+                                                                                                                        partiesObj.PartyName3 = SixthLevelNode.InnerText.Trim
                                                                                                                     End If
                                                                                                                 End If
                                                                                                         End Select
@@ -690,10 +690,11 @@ Partial Public Class CalnorixDataAdapter
                                                                                             Case "Name"
 
                                                                                                 If Len(partiesObj.PartyName1) <= 0 Then
-                                                                                                    ' Same 35-character slicing of the whole PartyName
-                                                                                                    ' text as for the exporter, but only two slices are
-                                                                                                    ' kept. A 50-character name fills PartyName1 with
-                                                                                                    ' characters 1-35 and PartyName2 with 36-50.
+                                                                                                    ' Each Name is one line of the name, as for the
+                                                                                                    ' exporter, but only two are kept. A 50-character
+                                                                                                    ' name sent as Names of 35 and 15 characters fills
+                                                                                                    ' PartyName1 with characters 1-35 and PartyName2
+                                                                                                    ' with 36-50.
                                                                                                     If Len(FifthLevelNode.InnerText.Trim) > 35 Then
                                                                                                         partiesObj.PartyName1 = Mid(FifthLevelNode.InnerText.Trim, 1, 35)
                                                                                                     Else
@@ -704,6 +705,8 @@ Partial Public Class CalnorixDataAdapter
                                                                                                         partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 36, 35)
                                                                                                     ElseIf Len(FifthLevelNode.InnerText.Trim) > 35 Then
                                                                                                         partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 36, 35)
+                                                                                                    Else
+                                                                                                        partiesObj.PartyName2 = FifthLevelNode.InnerText.Trim
                                                                                                     End If
                                                                                                 End If
                                                                                         End Select
@@ -778,18 +781,20 @@ Partial Public Class CalnorixDataAdapter
                                                                                                         Select Case strName
                                                                                                             Case "Name"
                                                                                                                 If Len(partiesObj.PartyName1) <= 0 Then
-                                                                                                                    ' Same two-slice, 35-character split as for the
+                                                                                                                    ' Same two-line, 35-character split as for the
                                                                                                                     ' consignee.
-                                                                                                                    If Len(FifthLevelNode.InnerText.Trim) > 35 Then
-                                                                                                                        partiesObj.PartyName1 = Mid(FifthLevelNode.InnerText.Trim, 1, 35)
+                                                                                                                    If Len(SixthLevelNode.InnerText.Trim) > 35 Then
+                                                                                                                        partiesObj.PartyName1 = Mid(SixthLevelNode.InnerText.Trim, 1, 35)
                                                                                                                     Else
-                                                                                                                        partiesObj.PartyName1 = FifthLevelNode.InnerText.Trim
+                                                                                                                        partiesObj.PartyName1 = SixthLevelNode.InnerText.Trim
                                                                                                                     End If
                                                                                                                 ElseIf Len(partiesObj.PartyName2) <= 0 Then
-                                                                                                                    If Len(FifthLevelNode.InnerText.Trim) > 70 Then
-                                                                                                                        partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 36, 35)
-                                                                                                                    ElseIf Len(FifthLevelNode.InnerText.Trim) > 35 Then
-                                                                                                                        partiesObj.PartyName2 = Mid(FifthLevelNode.InnerText.Trim, 36, 35)
+                                                                                                                    If Len(SixthLevelNode.InnerText.Trim) > 70 Then
+                                                                                                                        partiesObj.PartyName2 = Mid(SixthLevelNode.InnerText.Trim, 36, 35)
+                                                                                                                    ElseIf Len(SixthLevelNode.InnerText.Trim) > 35 Then
+                                                                                                                        partiesObj.PartyName2 = Mid(SixthLevelNode.InnerText.Trim, 36, 35)
+                                                                                                                    Else
+                                                                                                                        partiesObj.PartyName2 = SixthLevelNode.InnerText.Trim
                                                                                                                     End If
                                                                                                                 End If
                                                                                                         End Select

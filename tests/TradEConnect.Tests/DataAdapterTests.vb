@@ -265,6 +265,22 @@ Public Class DataAdapterTests
     End Sub
 
     <Fact>
+    Public Sub CertificateOfOriginKeepsEachNameLine()
+        Dim strCR As String = NewAccount()
+        Dim strError As String = ""
+        Dim strNames As String = "<PartyName><Name>Trading Pte Ltd</Name><Name>Sydney Branch</Name></PartyName>"
+        Assert.True(Import(DataFile("CertificateOfOrigin") _
+            .Replace("<PartyName><Name>Consignee Pty Ltd</Name></PartyName>", strNames) _
+            .Replace("<PartyName><Name>Exporter Pte Ltd</Name></PartyName>", strNames) _
+            .Replace("</Party>", "<ManufacturerParty><PartyDetail>" & strNames & "</PartyDetail></ManufacturerParty></Party>"), strError), strError)
+
+        Dim objCertificate As TradEPermit.UC.Declaration = Reload("CertificateOfOrigin", "COODEC", 1, strCR)
+        For Each strType As String In {"CN", "EX", "MF"}
+            Assert.Equal({"Trading Pte Ltd", "Sydney Branch"}, {Party(objCertificate, strType).PartyName1, Party(objCertificate, strType).PartyName2})
+        Next
+    End Sub
+
+    <Fact>
     Public Sub JobNumbersFollowTheRangeAndRestartEachDay()
         Dim strCR As String = NewAccount()
         Dim strError As String = ""
