@@ -271,6 +271,8 @@ StartLoop:
             requestHandle = Nothing
             DownloadWorker.CancelAsync()
             DownloadWorker.Dispose()
+            Dim dlde As New DownloadCompleteSafe(AddressOf DownloadComplete)
+            Invoke(dlde, True)
             Exit Sub
         End Try
 

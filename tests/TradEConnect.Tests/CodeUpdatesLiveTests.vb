@@ -40,6 +40,58 @@ Public Class CodeUpdatesLiveTests
         Return objHost
     End Function
 
+    Private Shared mstrSheetHead As String
+
+    ''' <summary>Answers each request on the listener, as a proxy would, with the code sheet it names under the head lines mstrSheetHead, then closes.</summary>
+    Private Shared Sub ServeSheets(ByVal objState As Object)
+        Dim objListener As TcpListener = CType(objState, TcpListener)
+        Try
+            Do
+                Using objClient As TcpClient = objListener.AcceptTcpClient()
+                    Dim objStream As NetworkStream = objClient.GetStream()
+                    Dim objReader As New StreamReader(objStream)
+                    Dim strUrl As String = objReader.ReadLine().Split(" "c)(1)
+                    Do Until objReader.ReadLine() = ""
+                    Loop
+                    Dim bytSheet() As Byte = File.ReadAllBytes(CodeUpdatesTests.CodesFile(Path.GetFileName(strUrl)))
+                    Dim bytHead() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.0 200 OK" & vbCrLf & mstrSheetHead & "Connection: close" & vbCrLf & vbCrLf)
+                    objStream.Write(bytHead, 0, bytHead.Length)
+                    objStream.Write(bytSheet, 0, bytSheet.Length)
+                End Using
+            Loop
+        Catch ex As SocketException
+        End Try
+    End Sub
+
+    ''' <summary>A download that fails partway (here on a length shorter than the sheet sent, which Mono reads past) ends with the failure shown and Update Now enabled again.</summary>
+    <Theory>
+    <InlineData("Content-Length: 500" & vbCrLf, "code updates have failed")>
+    Public Sub LiveUpdateEndsWithItsStatus(ByVal strHead As String, ByVal strStatus As String)
+        Dim objListener As New TcpListener(IPAddress.Loopback, 0)
+        objListener.Start()
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & CType(objListener.LocalEndpoint, IPEndPoint).Port)
+        mstrSheetHead = strHead
+        Dim objServer As New Threading.Thread(AddressOf ServeSheets)
+        objServer.IsBackground = True
+        objServer.Start(objListener)
+        Try
+            Using frm As New frmCodeUpdates
+                frm.Show()
+                GetType(frmCodeUpdates).GetMethod("btnUpdate_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Nothing, EventArgs.Empty})
+                Dim lblStatus As Label = CType(CodeUpdatesTests.Member(frm, "_lblStatusinfo"), Label)
+                Dim dtEnd As Date = Now.AddSeconds(30)
+                Do Until lblStatus.Text.Contains(strStatus) OrElse Now > dtEnd
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                Loop
+                Assert.Contains(strStatus, lblStatus.Text)
+                Assert.True(CType(CodeUpdatesTests.Member(frm, "_btnUpdate"), Button).Enabled)
+            End Using
+        Finally
+            objListener.Stop()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub LiveUpdateFetchesEveryFileUnderTheNamesTheImportReads()
         Dim strDir As String = CalnoRixRegReader.getDatabaseDirectory()
