@@ -212,8 +212,9 @@ StartLoop:
                 bufferSize = responseHandle.GetResponseStream().Read(buffer, 0, 4096)
                 readTimes += bufferSize
 
-                'Calculate percentage
-                Dim percent As Short = CShort(readTimes * 100 / fileSize)
+                'Calculate percentage (0 while the server gives no length)
+                Dim percent As Short = 0
+                If fileSize > 0 Then percent = CShort(readTimes * 100L / fileSize)
                 'Change texts
                 Invoke(ncte, fileSize, readTimes, percent, speed)
 

@@ -63,8 +63,9 @@ Public Class CodeUpdatesLiveTests
         End Try
     End Sub
 
-    ''' <summary>A download that fails partway (here on a length shorter than the sheet sent, which Mono reads past) ends with the failure shown and Update Now enabled again.</summary>
+    ''' <summary>A download without a length goes through; one that fails partway (here on a length shorter than the sheet sent, which Mono reads past) ends with the failure shown. Either way Update Now is enabled again.</summary>
     <Theory>
+    <InlineData("", "completed successfully")>
     <InlineData("Content-Length: 500" & vbCrLf, "code updates have failed")>
     Public Sub LiveUpdateEndsWithItsStatus(ByVal strHead As String, ByVal strStatus As String)
         Dim objListener As New TcpListener(IPAddress.Loopback, 0)
