@@ -314,10 +314,12 @@ StartLoop:
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
                 fn_PerformExecuteOperation("HSCode", dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
             End If
@@ -331,10 +333,12 @@ StartLoop:
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
                 fn_PerformExecuteOperation("CASCProductCode", dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
             End If
@@ -348,10 +352,12 @@ StartLoop:
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
                 fn_PerformExecuteOperation("CountryCode", dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
             End If
@@ -365,10 +371,12 @@ StartLoop:
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
                 fn_PerformExecuteOperation("CustomsProcedureCode", dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
             End If
@@ -382,10 +390,12 @@ StartLoop:
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
                 fn_PerformExecuteOperation("PortCode", dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
             End If
@@ -399,10 +409,12 @@ StartLoop:
             If Not fi.Length = 0 Then
                 fn_DirectFetchExcelFile(fi.FullName, LDT_Table:=dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
                 fn_PerformExecuteOperation("SGPlaceCode", dat)
                 If UpdateWorker.CancellationPending = True Then
+                    e.Cancel = True
                     Exit Sub
                 End If
             End If
@@ -412,8 +424,14 @@ StartLoop:
 
     Private Sub UpdateWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles UpdateWorker.RunWorkerCompleted
         ShrinkDatabase()
-        lblStatusinfo.Text = "Download Status :" & ControlChars.CrLf _
-            & "Code Maintenance update completed successfully."
+        ' An update that threw shows its error, and one that was cancelled keeps the message of what
+        ' cancelled it (a sheet that could not be read); only one that ran through reports success.
+        If e.Error IsNot Nothing Then
+            lblStatusinfo.Text = "Code Updates Error - Updates Failed." & ControlChars.NewLine & e.Error.Message
+        ElseIf e.Cancelled = False Then
+            lblStatusinfo.Text = "Download Status :" & ControlChars.CrLf _
+                & "Code Maintenance update completed successfully."
+        End If
         lblStatusinfo.ForeColor = Color.Black
         lblStatusinfo.Update()
         TradeEProgressBar.Visible = False

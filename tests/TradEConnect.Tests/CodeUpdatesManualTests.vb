@@ -1,5 +1,7 @@
 Imports System.ComponentModel
 Imports System.Reflection
+Imports System.Windows.Forms
+Imports CalnoRix.Utilities
 Imports TradEConnectDC
 
 ''' <summary>Manual code updates: one sheet per code table, with an ADD, an UPD and a DEL row (keys numbered 1, 2, 3).</summary>
@@ -156,5 +158,30 @@ Public Class CodeUpdatesManualTests
         Assert.False(PerformOperation("HSCode", dtSheet))
 
         Assert.Equal("old", Convert.ToString(DBHelper.ExecuteScalar("SELECT Description_1 FROM ttec_harmonise_system_code WHERE Inhouse_Short_Code = 'T9000001'")).Trim)
+    End Sub
+
+    ''' <summary>Runs the update worker, as Update Now does, on a sheet saved where it reads the given table's file; returns the status it ends with.</summary>
+    Private Shared Function UpdateStatus(ByVal strSheet As String, ByVal strSavedAs As String, ByVal strFlag As String, ByVal strTable As String) As String
+        File.Copy(CodeUpdatesTests.DataFile(strSheet), CalnoRixRegReader.getDatabaseDirectory() & strSavedAs, True)
+        Using frm As New frmCodeUpdates
+            frm.Show()
+            GetType(frmCodeUpdates).GetField(strFlag, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, strTable)
+            Dim objWorker As BackgroundWorker = CType(CodeUpdatesTests.Member(frm, "_UpdateWorker"), BackgroundWorker)
+            objWorker.RunWorkerAsync()
+            Do While objWorker.IsBusy
+                Application.DoEvents()
+            Loop
+            File.Delete(CalnoRixRegReader.getDatabaseDirectory() & strSavedAs)
+            Return CType(CodeUpdatesTests.Member(frm, "_lblStatusinfo"), Label).Text
+        End Using
+    End Function
+
+    ''' <summary>An update that throws (a sheet without the HS_Code it sorts on) or that a sheet it can't read cancels shows an error, not success.</summary>
+    <Theory>
+    <InlineData("WrongHeaders.xls", "AllHSCode.xls", "mstrImportHSCode", "HSCode")>
+    <InlineData("InPayment.xml", "SGPlaceCode.xls", "mstrImportSGPlaceCode", "SGPlaceCode")>
+    Public Sub FailedUpdateShowsAnError(ByVal strSheet As String, ByVal strSavedAs As String, ByVal strFlag As String, ByVal strTable As String)
+        DBHelper.EnsureDatabase()
+        Assert.Contains("Code Updates Error", UpdateStatus(strSheet, strSavedAs, strFlag, strTable))
     End Sub
 End Class
