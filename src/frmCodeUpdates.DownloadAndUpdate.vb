@@ -317,7 +317,9 @@ StartLoop:
                     e.Cancel = True
                     Exit Sub
                 End If
-                fn_PerformExecuteOperation("HSCode", dat)
+                ' A table whose rows stopped on an error (logged where it happened) marks the run as
+                ' failed in e.Result; the tables after it still go in.
+                If fn_PerformExecuteOperation("HSCode", dat) = False Then e.Result = False
                 If UpdateWorker.CancellationPending = True Then
                     e.Cancel = True
                     Exit Sub
@@ -336,7 +338,7 @@ StartLoop:
                     e.Cancel = True
                     Exit Sub
                 End If
-                fn_PerformExecuteOperation("CASCProductCode", dat)
+                If fn_PerformExecuteOperation("CASCProductCode", dat) = False Then e.Result = False
                 If UpdateWorker.CancellationPending = True Then
                     e.Cancel = True
                     Exit Sub
@@ -355,7 +357,7 @@ StartLoop:
                     e.Cancel = True
                     Exit Sub
                 End If
-                fn_PerformExecuteOperation("CountryCode", dat)
+                If fn_PerformExecuteOperation("CountryCode", dat) = False Then e.Result = False
                 If UpdateWorker.CancellationPending = True Then
                     e.Cancel = True
                     Exit Sub
@@ -374,7 +376,7 @@ StartLoop:
                     e.Cancel = True
                     Exit Sub
                 End If
-                fn_PerformExecuteOperation("CustomsProcedureCode", dat)
+                If fn_PerformExecuteOperation("CustomsProcedureCode", dat) = False Then e.Result = False
                 If UpdateWorker.CancellationPending = True Then
                     e.Cancel = True
                     Exit Sub
@@ -412,7 +414,7 @@ StartLoop:
                     e.Cancel = True
                     Exit Sub
                 End If
-                fn_PerformExecuteOperation("SGPlaceCode", dat)
+                If fn_PerformExecuteOperation("SGPlaceCode", dat) = False Then e.Result = False
                 If UpdateWorker.CancellationPending = True Then
                     e.Cancel = True
                     Exit Sub
@@ -424,10 +426,13 @@ StartLoop:
 
     Private Sub UpdateWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles UpdateWorker.RunWorkerCompleted
         ShrinkDatabase()
-        ' An update that threw shows its error, and one that was cancelled keeps the message of what
-        ' cancelled it (a sheet that could not be read); only one that ran through reports success.
+        ' An update that threw shows its error, one with a table whose rows stopped on an error says
+        ' so, and one that was cancelled keeps the message of what cancelled it (a sheet that could not
+        ' be read); only one that ran through reports success.
         If e.Error IsNot Nothing Then
             lblStatusinfo.Text = "Code Updates Error - Updates Failed." & ControlChars.NewLine & e.Error.Message
+        ElseIf e.Cancelled = False AndAlso e.Result IsNot Nothing Then
+            lblStatusinfo.Text = "Code Updates Error - Updates Failed.  Error has been logged."
         ElseIf e.Cancelled = False Then
             lblStatusinfo.Text = "Download Status :" & ControlChars.CrLf _
                 & "Code Maintenance update completed successfully."
