@@ -395,7 +395,7 @@ StartLoop:
                     e.Cancel = True
                     Exit Sub
                 End If
-                fn_PerformExecuteOperation("PortCode", dat)
+                If fn_PerformExecuteOperation("PortCode", dat) = False Then e.Result = False
                 If UpdateWorker.CancellationPending = True Then
                     e.Cancel = True
                     Exit Sub

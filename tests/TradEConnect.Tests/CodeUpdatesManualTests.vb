@@ -179,6 +179,7 @@ Public Class CodeUpdatesManualTests
     ''' <summary>An update whose rows stop on an error (a release date that is no date), that throws (a sheet without the HS_Code it sorts on) or that a sheet it can't read cancels shows an error, not success.</summary>
     <Theory>
     <InlineData("CountryPortBadDate.xls", "CountryPortCode.xls", "mstrImportCountryCode", "CountryCode")>
+    <InlineData("CountryPortBadDate.xls", "CountryPortCode.xls", "mstrImportPortCode", "PortCode")>
     <InlineData("WrongHeaders.xls", "AllHSCode.xls", "mstrImportHSCode", "HSCode")>
     <InlineData("InPayment.xml", "SGPlaceCode.xls", "mstrImportSGPlaceCode", "SGPlaceCode")>
     Public Sub FailedUpdateShowsAnError(ByVal strSheet As String, ByVal strSavedAs As String, ByVal strFlag As String, ByVal strTable As String)
