@@ -88,7 +88,7 @@ Partial Public Class frmMain
             '' End 4.1.3.1
             If Not String.IsNullOrEmpty(strNewUpdate) Then
                 '' 4.1.3.1
-                System.Diagnostics.Process.Start(CalnoRixRegReader.getSystemDirectory & "LiveUpdate.exe", pstrNewAppUpdateVersion).WaitForExit()
+                System.Diagnostics.Process.Start(CalnoRixRegReader.getSystemDirectory & "LiveUpdate.exe", QuotedArgument(pstrNewAppUpdateVersion)).WaitForExit()
                 '' End 4.1.3.1
                 '' To Update ver.dat
                 '' *Delete ver_old.dat
@@ -276,7 +276,7 @@ Partial Public Class frmMain
             Dim rslt As DialogResult = MessageBox.Show("The system will exit to take effect for Updates." & vbCrLf & "Please save your work before you continue update or click cancel to skip update.", "TradEConnect - Live Update", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
             If rslt = Windows.Forms.DialogResult.OK Then
                 '' 4.1.3.1
-                System.Diagnostics.Process.Start(CalnoRixRegReader.getSystemDirectory & "LiveUpdate.exe", pstrNewAppUpdateVersion).WaitForExit()
+                System.Diagnostics.Process.Start(CalnoRixRegReader.getSystemDirectory & "LiveUpdate.exe", QuotedArgument(pstrNewAppUpdateVersion)).WaitForExit()
                 '' End 4.1.3.1
                 '' To Update ver.dat
                 '' *Delete ver_old.dat

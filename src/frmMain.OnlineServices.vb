@@ -2,7 +2,8 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 Imports CalnoRix.Utilities
 
-' frmMain's online services: Update MAS Exchange Rate and the version order of the live-update checks.
+' frmMain's online services: Update MAS Exchange Rate, and the version order of the live-update checks and the quoting
+' of the version the updater is started with.
 Partial Public Class frmMain
 
     ''' <summary>
@@ -82,6 +83,14 @@ Partial Public Class frmMain
             End If
         Next
         Return False
+    End Function
+
+    ''' <summary>
+    ''' The value as one quoted argument of a command line: its quotes, and the backslashes before a quote or at its end,
+    ''' are escaped, so the started program gets the value whole as one argument.
+    ''' </summary>
+    Private Shared Function QuotedArgument(ByVal strValue As String) As String
+        Return """" & Regex.Replace(Regex.Replace(strValue, "(\\*)""", "$1$1\"""), "(\\+)$", "$1$1") & """"
     End Function
 
 End Class

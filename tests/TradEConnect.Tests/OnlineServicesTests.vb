@@ -54,6 +54,23 @@ Public Class OnlineServicesTests
     End Sub
 
     <Fact>
+    Public Sub TheUpdaterGetsTheServedVersionAsOneArgument()
+        Dim strSystem As String = CalnoRixRegReader.getSystemDirectory()
+        Dim strServed As String = Path.Combine(LocalVendorHost.Folder, "tradenet", "update", "ver.dat")
+        Directory.CreateDirectory(Path.GetDirectoryName(strServed))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "Started", "bin", "Debug", "net48", "LiveUpdate.exe"), strSystem & "LiveUpdate.exe", True)
+        File.WriteAllText(strSystem & "ver.dat", "TradeNet 4.1.9" & vbCrLf & "Customs 2024.1" & vbCrLf)
+        File.WriteAllText(strServed, "TradeNet 4.2.0 Beta" & vbCrLf & "Customs 2024.1" & vbCrLf)
+        Using frm As New frmMain
+            CallMain(frm, "PerformCheckAndForceUpdates")
+        End Using
+        Assert.Contains("LiveUpdate.exe args=[4.2.0 Beta] cwd=", File.ReadAllText(strSystem & "started.log"))
+        For Each strFile As String In {"LiveUpdate.exe", "started.log", "ver.dat", "ver_old.dat"}
+            File.Delete(strSystem & strFile)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub AnnouncementShowsOnceForTheSameTextAgainForANewOne()
         AppPublicVariables.pstrUserID = "ANN" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim strXml As String = "<ANN><A><C>3</C><D>Maintenance on Sunday." & vbLf & "Send permits before then.</D></A></ANN>"
