@@ -147,18 +147,14 @@ Partial Public Class frmMain
                 strVerCustoms = 0
             End If
             '' 4.1.3.1
-            If File.Exists(CalnoRixRegReader.getSystemDirectory & "ver.dat") Then
-                File.Delete(CalnoRixRegReader.getSystemDirectory & "ver_old.dat")
-                File.Move(CalnoRixRegReader.getSystemDirectory & "ver.dat", CalnoRixRegReader.getSystemDirectory & "ver_old.dat")
-            End If
             Try
                 Dim objWebClient As New WebClient
-                objWebClient.DownloadFile("http://www.vendor.example/tradenet/update/ver.dat", CalnoRixRegReader.getSystemDirectory & "ver.dat")
+                objWebClient.DownloadFile("http://www.vendor.example/tradenet/update/ver.dat", CalnoRixRegReader.getSystemDirectory & "ver_new.dat")
                 objWebClient = Nothing
             Catch ex As Exception
             End Try
 
-            Using sr As StreamReader = File.OpenText(CalnoRixRegReader.getSystemDirectory & "ver.dat")
+            Using sr As StreamReader = File.OpenText(CalnoRixRegReader.getSystemDirectory & "ver_new.dat")
                 Do While Not sr.EndOfStream
                     Dim mystring As String = sr.ReadLine
                     Dim tokens As String() = mystring.Split(" ")

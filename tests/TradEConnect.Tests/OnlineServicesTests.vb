@@ -54,6 +54,23 @@ Public Class OnlineServicesTests
     End Sub
 
     <Fact>
+    Public Sub TheHourlyCheckKeepsOfferingAnUpdateUntilItIsInstalled()
+        Dim strSystem As String = CalnoRixRegReader.getSystemDirectory()
+        Dim strServed As String = Path.Combine(LocalVendorHost.Folder, "tradenet", "update", "ver.dat")
+        Directory.CreateDirectory(Path.GetDirectoryName(strServed))
+        File.WriteAllText(strSystem & "ver.dat", "TradeNet 4.1.9" & vbCrLf & "Customs 2024.1" & vbCrLf)
+        File.WriteAllText(strServed, "TradeNet 4.1.10" & vbCrLf & "Customs 2024.1" & vbCrLf)
+        Using frm As New frmMain
+            Assert.True(CallMain(frm, "PerformLiveUpdates"))
+            Assert.True(CallMain(frm, "PerformLiveUpdates"))
+        End Using
+        Assert.StartsWith("TradeNet 4.1.9", File.ReadAllText(strSystem & "ver.dat"))
+        For Each strFile As String In {"ver.dat", "ver_old.dat", "ver_new.dat"}
+            File.Delete(strSystem & strFile)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub TheUpdaterGetsTheServedVersionAsOneArgument()
         Dim strSystem As String = CalnoRixRegReader.getSystemDirectory()
         Dim strServed As String = Path.Combine(LocalVendorHost.Folder, "tradenet", "update", "ver.dat")
