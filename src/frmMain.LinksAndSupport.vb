@@ -380,7 +380,7 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Returns the text found in the first log line that holds the identify command. It returns
-    ''' an empty string when no such line exists or when the check below is True.
+    ''' an empty string when no such line exists or when there is no log.
     ''' </summary>
     Private Function GetLocClientId() As String
         Dim strline As String
@@ -398,7 +398,7 @@ Partial Public Class frmMain
 
         ' The log is read through a copy at C:\tmp.txt. An existing copy is never replaced, so
         ' a file left from an earlier run is read as it stands.
-        If System.IO.File.Exists(strclient + "\TeamViewer\TeamViewer3_Logfile.log") = False Then
+        If System.IO.File.Exists(strclient) = True Then
             If System.IO.File.Exists(strFileName) = False Then
                 System.IO.File.Copy(strclient, "C:\tmp.txt")
             End If

@@ -55,4 +55,21 @@ Public Class ReportErrorsTests
             objConfig.WriteSetting("TradEConnect_SMTP_Port", strPort, "appSettings")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub LiveSupportReadsTheClientIdFromTheRemoteSupportLog()
+        Dim strAppData As String = Path.Combine(Path.GetTempPath(), "appdata-" & Guid.NewGuid().ToString("N"))
+        Dim strOldAppData As String = Environment.GetEnvironmentVariable("APPDATA")
+        Environment.SetEnvironmentVariable("APPDATA", strAppData)
+        Try
+            Using frm As New frmMain
+                Dim objGetLocClientId As MethodInfo = GetType(frmMain).GetMethod("GetLocClientId", BindingFlags.NonPublic Or BindingFlags.Instance)
+                ' The remote-support tool has written no log yet.
+                Assert.Equal("", objGetLocClientId.Invoke(frm, Nothing))
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("APPDATA", strOldAppData)
+            If Directory.Exists(strAppData) Then Directory.Delete(strAppData, True)
+        End Try
+    End Sub
 End Class
