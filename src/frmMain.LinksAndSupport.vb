@@ -394,14 +394,11 @@ Partial Public Class frmMain
         bolFlag = False
         strtemp = ""
         strclient = System.Environment.GetEnvironmentVariable("APPDATA") + "\TeamViewer\TeamViewer3_Logfile.log"
-        strFileName = "C:\tmp.txt"
+        strFileName = dirSystem + "tmp.txt"
 
-        ' The log is read through a copy at C:\tmp.txt. An existing copy is never replaced, so
-        ' a file left from an earlier run is read as it stands.
+        ' The log is read through a copy, tmp.txt in the system folder, made afresh on each call.
         If System.IO.File.Exists(strclient) = True Then
-            If System.IO.File.Exists(strFileName) = False Then
-                System.IO.File.Copy(strclient, "C:\tmp.txt")
-            End If
+            System.IO.File.Copy(strclient, strFileName, True)
             Using sr As StreamReader = File.OpenText(strFileName)
                 While Not sr.EndOfStream
                     strline = sr.ReadLine()

@@ -66,10 +66,18 @@ Public Class ReportErrorsTests
                 Dim objGetLocClientId As MethodInfo = GetType(frmMain).GetMethod("GetLocClientId", BindingFlags.NonPublic Or BindingFlags.Instance)
                 ' The remote-support tool has written no log yet.
                 Assert.Equal("", objGetLocClientId.Invoke(frm, Nothing))
+                ' Each lookup reads the log as it is now.
+                Dim strLog As String = Path.Combine(strAppData, "TeamViewer", "TeamViewer3_Logfile.log")
+                Directory.CreateDirectory(Path.GetDirectoryName(strLog))
+                For Each strID As String In {"123456789", "987654321"}
+                    File.WriteAllText(strLog, "2024/05/02 09:00:01.000 1234 5678 S0 CT.Receive.CMD_IDENTIFY From=0 To=" & strID & vbCrLf)
+                    Assert.Equal(strID, objGetLocClientId.Invoke(frm, Nothing))
+                Next
             End Using
         Finally
             Environment.SetEnvironmentVariable("APPDATA", strOldAppData)
             If Directory.Exists(strAppData) Then Directory.Delete(strAppData, True)
+            File.Delete(CalnoRixRegReader.getSystemDirectory() & "tmp.txt")
         End Try
     End Sub
 End Class
