@@ -346,7 +346,7 @@ Partial Public Class frmMain
                 If Len(GetClientId()) > 0 Then
                     SendEmailToSupport()
                 Else
-                    If GetLocClientId() > 0 Then
+                    If Len(GetLocClientId()) > 0 Then
                         SendEmailToSupport()
 
                     End If
