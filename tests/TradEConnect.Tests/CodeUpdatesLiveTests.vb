@@ -63,6 +63,19 @@ Public Class CodeUpdatesLiveTests
         End Try
     End Sub
 
+    ''' <summary>Shows the form and clicks Update Now; returns the status once it holds the given text, or when the seconds run out.</summary>
+    Private Shared Function ClickUpdateNow(ByVal frm As frmCodeUpdates, ByVal strStatus As String, ByVal intSeconds As Integer) As String
+        frm.Show()
+        GetType(frmCodeUpdates).GetMethod("btnUpdate_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Nothing, EventArgs.Empty})
+        Dim lblStatus As Label = CType(CodeUpdatesTests.Member(frm, "_lblStatusinfo"), Label)
+        Dim dtEnd As Date = Now.AddSeconds(intSeconds)
+        Do Until lblStatus.Text.Contains(strStatus) OrElse Now > dtEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return lblStatus.Text
+    End Function
+
     ''' <summary>A download without a length goes through; one that fails partway (here on a length shorter than the sheet sent, which Mono reads past) ends with the failure shown. Either way Update Now is enabled again.</summary>
     <Theory>
     <InlineData("", "completed successfully")>
@@ -77,15 +90,7 @@ Public Class CodeUpdatesLiveTests
         objServer.Start(objListener)
         Try
             Using frm As New frmCodeUpdates
-                frm.Show()
-                GetType(frmCodeUpdates).GetMethod("btnUpdate_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Nothing, EventArgs.Empty})
-                Dim lblStatus As Label = CType(CodeUpdatesTests.Member(frm, "_lblStatusinfo"), Label)
-                Dim dtEnd As Date = Now.AddSeconds(30)
-                Do Until lblStatus.Text.Contains(strStatus) OrElse Now > dtEnd
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                Loop
-                Assert.Contains(strStatus, lblStatus.Text)
+                Assert.Contains(strStatus, ClickUpdateNow(frm, strStatus, 30))
                 Assert.True(CType(CodeUpdatesTests.Member(frm, "_btnUpdate"), Button).Enabled)
             End Using
         Finally
@@ -104,15 +109,7 @@ Public Class CodeUpdatesLiveTests
         Dim objHost As Process = StartWebHost()
         Try
             Using frm As New frmCodeUpdates
-                frm.Show()
-                GetType(frmCodeUpdates).GetMethod("btnUpdate_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Nothing, EventArgs.Empty})
-                Dim lblStatus As Label = CType(CodeUpdatesTests.Member(frm, "_lblStatusinfo"), Label)
-                Dim dtEnd As Date = Now.AddSeconds(60)
-                Do Until lblStatus.Text.Contains("completed successfully") OrElse Now > dtEnd
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                Loop
-                Assert.Contains("completed successfully", lblStatus.Text)
+                Assert.Contains("completed successfully", ClickUpdateNow(frm, "completed successfully", 60))
             End Using
             Assert.Equal(File.ReadAllBytes(CodeUpdatesTests.CodesFile("HSCode.xls")), File.ReadAllBytes(strDir & "AllHSCode.xls"))
             Assert.Equal(File.ReadAllBytes(CodeUpdatesTests.CodesFile("AllProductCode.xls")), File.ReadAllBytes(strDir & "AllProductCode.xls"))
